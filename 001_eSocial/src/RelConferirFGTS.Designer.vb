@@ -1,0 +1,215 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class RelConferirFGTS
+    Inherits System.Windows.Forms.Form
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.btnCancelar = New System.Windows.Forms.Button()
+        Me.btnOK = New System.Windows.Forms.Button()
+        Me.GroupBox2 = New System.Windows.Forms.GroupBox()
+        Me.optAmbienteProducaoRestrita = New System.Windows.Forms.RadioButton()
+        Me.optAmbienteProducao = New System.Windows.Forms.RadioButton()
+        Me.GroupBox3 = New System.Windows.Forms.GroupBox()
+        Me.txtMatricula = New System.Windows.Forms.TextBox()
+        Me.optMatricula = New System.Windows.Forms.RadioButton()
+        Me.optTodosFuncionarios = New System.Windows.Forms.RadioButton()
+        Me.GroupBox4 = New System.Windows.Forms.GroupBox()
+        Me.chkSomenteDiferenca = New System.Windows.Forms.CheckBox()
+        Me.GroupBox2.SuspendLayout()
+        Me.GroupBox3.SuspendLayout()
+        Me.GroupBox4.SuspendLayout()
+        Me.SuspendLayout()
+        '
+        'btnCancelar
+        '
+        Me.btnCancelar.DialogResult = System.Windows.Forms.DialogResult.Cancel
+        Me.btnCancelar.Location = New System.Drawing.Point(459, 277)
+        Me.btnCancelar.Margin = New System.Windows.Forms.Padding(4, 4, 4, 4)
+        Me.btnCancelar.Name = "btnCancelar"
+        Me.btnCancelar.Size = New System.Drawing.Size(105, 28)
+        Me.btnCancelar.TabIndex = 6
+        Me.btnCancelar.Text = "Cancelar"
+        Me.btnCancelar.UseVisualStyleBackColor = True
+        '
+        'btnOK
+        '
+        Me.btnOK.DialogResult = System.Windows.Forms.DialogResult.OK
+        Me.btnOK.Location = New System.Drawing.Point(349, 277)
+        Me.btnOK.Margin = New System.Windows.Forms.Padding(4, 4, 4, 4)
+        Me.btnOK.Name = "btnOK"
+        Me.btnOK.Size = New System.Drawing.Size(105, 28)
+        Me.btnOK.TabIndex = 5
+        Me.btnOK.Text = "OK"
+        Me.btnOK.UseVisualStyleBackColor = True
+        '
+        'GroupBox2
+        '
+        Me.GroupBox2.Controls.Add(Me.optAmbienteProducaoRestrita)
+        Me.GroupBox2.Controls.Add(Me.optAmbienteProducao)
+        Me.GroupBox2.Location = New System.Drawing.Point(15, 15)
+        Me.GroupBox2.Margin = New System.Windows.Forms.Padding(4, 4, 4, 4)
+        Me.GroupBox2.Name = "GroupBox2"
+        Me.GroupBox2.Padding = New System.Windows.Forms.Padding(4, 4, 4, 4)
+        Me.GroupBox2.Size = New System.Drawing.Size(548, 80)
+        Me.GroupBox2.TabIndex = 1
+        Me.GroupBox2.TabStop = False
+        Me.GroupBox2.Text = "Ambiente"
+        '
+        'optAmbienteProducaoRestrita
+        '
+        Me.optAmbienteProducaoRestrita.AutoSize = True
+        Me.optAmbienteProducaoRestrita.Checked = True
+        Me.optAmbienteProducaoRestrita.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.optAmbienteProducaoRestrita.Location = New System.Drawing.Point(315, 32)
+        Me.optAmbienteProducaoRestrita.Margin = New System.Windows.Forms.Padding(3, 2, 3, 2)
+        Me.optAmbienteProducaoRestrita.Name = "optAmbienteProducaoRestrita"
+        Me.optAmbienteProducaoRestrita.Size = New System.Drawing.Size(195, 21)
+        Me.optAmbienteProducaoRestrita.TabIndex = 1
+        Me.optAmbienteProducaoRestrita.TabStop = True
+        Me.optAmbienteProducaoRestrita.Text = "Produção Restrita (testes)"
+        Me.optAmbienteProducaoRestrita.UseVisualStyleBackColor = True
+        '
+        'optAmbienteProducao
+        '
+        Me.optAmbienteProducao.AutoSize = True
+        Me.optAmbienteProducao.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.optAmbienteProducao.Location = New System.Drawing.Point(48, 32)
+        Me.optAmbienteProducao.Margin = New System.Windows.Forms.Padding(3, 2, 3, 2)
+        Me.optAmbienteProducao.Name = "optAmbienteProducao"
+        Me.optAmbienteProducao.Size = New System.Drawing.Size(140, 21)
+        Me.optAmbienteProducao.TabIndex = 0
+        Me.optAmbienteProducao.Text = "Produção (oficial)"
+        Me.optAmbienteProducao.UseVisualStyleBackColor = True
+        '
+        'GroupBox3
+        '
+        Me.GroupBox3.Controls.Add(Me.txtMatricula)
+        Me.GroupBox3.Controls.Add(Me.optMatricula)
+        Me.GroupBox3.Controls.Add(Me.optTodosFuncionarios)
+        Me.GroupBox3.Location = New System.Drawing.Point(19, 102)
+        Me.GroupBox3.Margin = New System.Windows.Forms.Padding(4, 4, 4, 4)
+        Me.GroupBox3.Name = "GroupBox3"
+        Me.GroupBox3.Padding = New System.Windows.Forms.Padding(4, 4, 4, 4)
+        Me.GroupBox3.Size = New System.Drawing.Size(545, 79)
+        Me.GroupBox3.TabIndex = 3
+        Me.GroupBox3.TabStop = False
+        Me.GroupBox3.Text = "Funcionários"
+        '
+        'txtMatricula
+        '
+        Me.txtMatricula.Enabled = False
+        Me.txtMatricula.Location = New System.Drawing.Point(412, 36)
+        Me.txtMatricula.Margin = New System.Windows.Forms.Padding(4, 4, 4, 4)
+        Me.txtMatricula.Name = "txtMatricula"
+        Me.txtMatricula.Size = New System.Drawing.Size(72, 22)
+        Me.txtMatricula.TabIndex = 2
+        '
+        'optMatricula
+        '
+        Me.optMatricula.AutoSize = True
+        Me.optMatricula.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.optMatricula.Location = New System.Drawing.Point(315, 36)
+        Me.optMatricula.Margin = New System.Windows.Forms.Padding(3, 2, 3, 2)
+        Me.optMatricula.Name = "optMatricula"
+        Me.optMatricula.Size = New System.Drawing.Size(90, 21)
+        Me.optMatricula.TabIndex = 1
+        Me.optMatricula.Text = "Matrícula:"
+        Me.optMatricula.UseVisualStyleBackColor = True
+        '
+        'optTodosFuncionarios
+        '
+        Me.optTodosFuncionarios.AutoSize = True
+        Me.optTodosFuncionarios.Checked = True
+        Me.optTodosFuncionarios.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.optTodosFuncionarios.Location = New System.Drawing.Point(48, 36)
+        Me.optTodosFuncionarios.Margin = New System.Windows.Forms.Padding(3, 2, 3, 2)
+        Me.optTodosFuncionarios.Name = "optTodosFuncionarios"
+        Me.optTodosFuncionarios.Size = New System.Drawing.Size(69, 21)
+        Me.optTodosFuncionarios.TabIndex = 0
+        Me.optTodosFuncionarios.TabStop = True
+        Me.optTodosFuncionarios.Text = "Todos"
+        Me.optTodosFuncionarios.UseVisualStyleBackColor = True
+        '
+        'GroupBox4
+        '
+        Me.GroupBox4.Controls.Add(Me.chkSomenteDiferenca)
+        Me.GroupBox4.Location = New System.Drawing.Point(19, 191)
+        Me.GroupBox4.Margin = New System.Windows.Forms.Padding(4, 4, 4, 4)
+        Me.GroupBox4.Name = "GroupBox4"
+        Me.GroupBox4.Padding = New System.Windows.Forms.Padding(4, 4, 4, 4)
+        Me.GroupBox4.Size = New System.Drawing.Size(545, 79)
+        Me.GroupBox4.TabIndex = 4
+        Me.GroupBox4.TabStop = False
+        Me.GroupBox4.Text = "Opções"
+        '
+        'chkSomenteDiferenca
+        '
+        Me.chkSomenteDiferenca.AutoSize = True
+        Me.chkSomenteDiferenca.Location = New System.Drawing.Point(48, 34)
+        Me.chkSomenteDiferenca.Margin = New System.Windows.Forms.Padding(4, 4, 4, 4)
+        Me.chkSomenteDiferenca.Name = "chkSomenteDiferenca"
+        Me.chkSomenteDiferenca.Size = New System.Drawing.Size(197, 20)
+        Me.chkSomenteDiferenca.TabIndex = 0
+        Me.chkSomenteDiferenca.Text = "Imprimir somente diferenças"
+        Me.chkSomenteDiferenca.UseVisualStyleBackColor = True
+        '
+        'RelConferirFGTS
+        '
+        Me.AcceptButton = Me.btnOK
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(8.0!, 16.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.CancelButton = Me.btnCancelar
+        Me.ClientSize = New System.Drawing.Size(581, 325)
+        Me.Controls.Add(Me.GroupBox4)
+        Me.Controls.Add(Me.GroupBox3)
+        Me.Controls.Add(Me.GroupBox2)
+        Me.Controls.Add(Me.btnCancelar)
+        Me.Controls.Add(Me.btnOK)
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
+        Me.Margin = New System.Windows.Forms.Padding(3, 2, 3, 2)
+        Me.MaximizeBox = False
+        Me.MinimizeBox = False
+        Me.Name = "RelConferirFGTS"
+        Me.ShowInTaskbar = False
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
+        Me.Text = "Conferência de FGTS"
+        Me.GroupBox2.ResumeLayout(False)
+        Me.GroupBox2.PerformLayout()
+        Me.GroupBox3.ResumeLayout(False)
+        Me.GroupBox3.PerformLayout()
+        Me.GroupBox4.ResumeLayout(False)
+        Me.GroupBox4.PerformLayout()
+        Me.ResumeLayout(False)
+
+    End Sub
+
+    Friend WithEvents btnCancelar As Button
+    Friend WithEvents btnOK As Button
+    Friend WithEvents GroupBox2 As GroupBox
+    Friend WithEvents optAmbienteProducaoRestrita As RadioButton
+    Friend WithEvents optAmbienteProducao As RadioButton
+    Friend WithEvents GroupBox3 As GroupBox
+    Friend WithEvents txtMatricula As TextBox
+    Friend WithEvents optMatricula As RadioButton
+    Friend WithEvents optTodosFuncionarios As RadioButton
+    Friend WithEvents GroupBox4 As GroupBox
+    Friend WithEvents chkSomenteDiferenca As CheckBox
+End Class

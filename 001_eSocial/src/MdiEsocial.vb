@@ -337,7 +337,7 @@ Partial Friend Class MdiEsocial
 
         If EmpregadorHelper.EmpregadorSelecionado() Then
 
-            CrystalHelper.ShowReportDialog(RelConfTotalFolha, Me)
+            CrystalHelper.ShowReportDialog(RelListaRetorno, Me)
 
         End If
 

@@ -47,6 +47,14 @@ Friend Class RelListaRetorno
     Private mMonC As IRecordset
 
     ''' <summary>
+    ''' RelConferirIRRF sets these to run this check over the S-5002 (IRRF) returns only, under its
+    ''' own report and title; Nothing in mEventosConferidos keeps every event listed in btnOK_Click.
+    ''' </summary>
+    Protected mEventosConferidos As String
+    Protected mRelatorio As String = "eSocial_ConfTotalFolha"
+    Protected mTitulo As String = "Conferência dos totalizadores da Folha"
+
+    ''' <summary>
     ''' Closes the recordset opened in Load, then disposes the form.
     ''' </summary>
     Private Sub RelRetornoFolha_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
@@ -68,7 +76,7 @@ Friend Class RelListaRetorno
         Dim myHelper As New CrystalHelper
         ' The report template is opened and pointed at the current database file before any data
         ' is collected.
-        myHelper.OpenReport(MyApp.CombinarPastaModelos("eSocial_ConfTotalFolha.rpt"))
+        myHelper.OpenReport(MyApp.CombinarPastaModelos(mRelatorio & ".rpt"))
         myHelper.ChangeTablesLocation(MyApp.db.DatabasePathAndName, False)
 
         ' 1 is the official environment and 2 the restricted test environment, matched against
@@ -98,7 +106,7 @@ Friend Class RelListaRetorno
 
         ' With prefix "r" this yields " AND r.TipoEvento IN (1200,1210,2299,2399,5001,5002,5003)".
         ' The prefix must match the alias of EsocialMsgEventoRetorno in the main query.
-        filtroTipoEvento = String.Format(" AND {0}.TipoEvento IN ({1})", prefixo, String.Join(",", listaEventos))
+        filtroTipoEvento = String.Format(" AND {0}.TipoEvento IN ({1})", prefixo, If(mEventosConferidos, String.Join(",", listaEventos)))
 
         ' --- Filtrar funcionários
 
@@ -244,8 +252,8 @@ Friend Class RelListaRetorno
         If mFiltro.Count > 0 Then
             ' The table name must match the one in the report file; the rows are RelatorioTtx
             ' objects.
-            myHelper.SetTableDataSource("eSocial_ConfTotalFolha_ttx", mFiltro)
-            myHelper.PreviewReport("Conferência dos totalizadores da Folha", MyApp.MainForm)
+            myHelper.SetTableDataSource(mRelatorio & "_ttx", mFiltro)
+            myHelper.PreviewReport(mTitulo, MyApp.MainForm)
         Else
             MsgBox("Não há nada a ser impresso.")
         End If

@@ -131,7 +131,9 @@ Class CrystalHelper
     Public Sub PreviewReport(windowTitle As String, Optional owner As Form = Nothing)
         Dim viewer = New frmCrystalRdcViewer()
         viewer.PreviewReport(moCrReport, windowTitle, owner)
-        Application.DoEvents()
+        ' Paints the viewer before activating it. Application.DoEvents here, inside the report
+        ' dialog's OK handler, kept that dialog's ShowDialog from returning under Mono.
+        viewer.Refresh()
         viewer.Activate()
     End Sub
 

@@ -49,7 +49,7 @@ Friend Class AdoNetDatabase
         _isJetDb = (connectionString.IndexOf("Jet", StringComparison.InvariantCultureIgnoreCase) >= 0)
 
         If _isJetDb Then
-            _factory = System.Data.Common.DbProviderFactories.GetFactory("System.Data.OleDb")
+            _factory = System.Data.Common.DbProviderFactories.GetFactory(If(System.Configuration.ConfigurationManager.AppSettings("JetProviderInvariantName"), "System.Data.OleDb"))
         Else
             _factory = System.Data.Common.DbProviderFactories.GetFactory("System.Data.SqlClient")
         End If
@@ -74,7 +74,9 @@ Friend Class AdoNetDatabase
 
     Private Function CreateConnection() As System.Data.Common.DbConnection
         If _isJetDb Then
-            Return New System.Data.OleDb.OleDbConnection(_connectionString)
+            Dim conn As System.Data.Common.DbConnection = _factory.CreateConnection()
+            conn.ConnectionString = _connectionString
+            Return conn
         Else
             Return New System.Data.SqlClient.SqlConnection(_connectionString)
         End If
@@ -109,7 +111,10 @@ Friend Class AdoNetDatabase
 
     Private Function CreateCommand(ByVal commandText As String) As System.Data.Common.DbCommand
         If _isJetDb Then
-            Return New System.Data.OleDb.OleDbCommand(commandText, CType(_connection, System.Data.OleDb.OleDbConnection))
+            Dim cmd As System.Data.Common.DbCommand = _factory.CreateCommand()
+            cmd.CommandText = commandText
+            cmd.Connection = _connection
+            Return cmd
         Else
             Return New System.Data.SqlClient.SqlCommand(commandText, CType(_connection, System.Data.SqlClient.SqlConnection))
         End If
@@ -159,7 +164,8 @@ Friend Class AdoNetDatabase
         Dim cb As System.Data.Common.DbCommandBuilder
 
         If _isJetDb Then
-            da = New System.Data.OleDb.OleDbDataAdapter(commandText, CType(_connection, System.Data.OleDb.OleDbConnection))
+            da = _factory.CreateDataAdapter()
+            da.SelectCommand = CreateCommand(commandText)
         Else
             da = New System.Data.SqlClient.SqlDataAdapter(commandText, CType(_connection, System.Data.SqlClient.SqlConnection))
         End If
@@ -172,8 +178,10 @@ Friend Class AdoNetDatabase
             _idFieldName = idFieldName
 
             If _isJetDb Then
-                cb = New System.Data.OleDb.OleDbCommandBuilder(CType(da, System.Data.OleDb.OleDbDataAdapter))
-                AddHandler CType(da, System.Data.OleDb.OleDbDataAdapter).RowUpdated, AddressOf OnRowUpdated
+                cb = _factory.CreateCommandBuilder()
+                cb.DataAdapter = da
+                ' Other providers write the new identity back themselves.
+                If TypeOf da Is System.Data.OleDb.OleDbDataAdapter Then AddHandler CType(da, System.Data.OleDb.OleDbDataAdapter).RowUpdated, AddressOf OnRowUpdated
             Else
                 cb = New System.Data.SqlClient.SqlCommandBuilder(CType(da, System.Data.SqlClient.SqlDataAdapter))
                 AddHandler CType(da, System.Data.SqlClient.SqlDataAdapter).RowUpdating, AddressOf OnRowUpdating

@@ -172,9 +172,9 @@ Friend Class FolhaHelper
                     ' TipoIdent outside 1 to 3 keeps the TpInscEstab read from the row.
                     If String.IsNullOrEmpty(nrInscEstab) Then
                         Select Case CInt(!TipoIdent)
-                            Case 1 : tpInscEstab = Welralix.Sped.Esocial.TpInscEvento.CNPJ
-                            Case 2 : tpInscEstab = Welralix.Sped.Esocial.TpInscEvento.CNO
-                            Case 3 : tpInscEstab = Welralix.Sped.Esocial.TpInscEvento.CAEPF
+                            Case 1 : tpInscEstab = Welralix.Sped.Esocial.TiposInscricao.CNPJ
+                            Case 2 : tpInscEstab = Welralix.Sped.Esocial.TiposInscricao.CNO
+                            Case 3 : tpInscEstab = Welralix.Sped.Esocial.TiposInscricao.CAEPF
                         End Select
                         nrInscEstab = ConvStr(!Identificacao)
                     End If
@@ -190,7 +190,7 @@ Friend Class FolhaHelper
                                            $" AND NaoEnviarAoEsocial = {DbHelper.BooleanToDbString(False)}", True, Nothing)
             If TabHelper.DeptoIsLotacao(rs) Then
                 If TabHelper.DeptoIsEstabelecimento(rs) Then
-                    tpInscEstab = Welralix.Sped.Esocial.TpInscEvento.CNO
+                    tpInscEstab = Welralix.Sped.Esocial.TiposInscricao.CNO
                     nrInscEstab = FiltrarNumeros(rs!Ident)
                 End If
                 codLotacao = TabHelper.CodLotacao(False, codDepto)

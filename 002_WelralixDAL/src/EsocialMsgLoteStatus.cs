@@ -7,6 +7,7 @@ namespace Welralix.DAL
     {
         Enviado = 1, // Lote enviado ao eSocial
         Processado = 2, // Todos os eventos do lote forem processados pelo eSocial
-        Descartado = 3 // Eventos do lote foram descartados, seja por erro de integridade ou por realizar o envio novamente
+        Descartado = 3, // Eventos do lote foram descartados, seja por erro de integridade ou por realizar o envio novamente
+        Recusado = Processado // an event of a processed batch that has no receipt was refused
     }
 }

@@ -10,7 +10,9 @@ namespace Welralix.Sped.Esocial
 {
 	public class GerenciadorLote
 	{
-		private const string UrlSvcBase = "https://webservices.{0}.esocial.gov.br/servicos/empregador/{1}";
+		// The application setting EsocialServicosUrl replaces the base ({0} = "envio"/"consulta", {1} = service path).
+		internal static readonly string UrlSvcConfig = System.Configuration.ConfigurationManager.AppSettings["EsocialServicosUrl"];
+		private static readonly string UrlSvcBase = UrlSvcConfig ?? "https://webservices.{0}.esocial.gov.br/servicos/empregador/{1}";
 
 		public List<LoteEventos> Lotes { get; internal set; }
 		public int EventoCount { get; private set; }

@@ -9,7 +9,7 @@ namespace Welralix.Sped.Esocial
 {
     public class GerenciadorLoteConsulta
     {
-        private const string UrlServicoConsulta = "https://webservices.producaorestrita.esocial.gov.br/servicos/empregador/consultarloteeventos/WsConsultarLoteEventos.svc";
+        private static readonly string UrlServicoConsulta = string.Format(GerenciadorLote.UrlSvcConfig ?? "https://webservices.producaorestrita.esocial.gov.br/servicos/empregador/{1}", "consulta", "consultarloteeventos/WsConsultarLoteEventos.svc");
 
         public string CaminhoArquivoRetornoProcessamento { get; set; }
 

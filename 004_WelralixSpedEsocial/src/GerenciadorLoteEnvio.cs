@@ -14,7 +14,7 @@ namespace Welralix.Sped.Esocial
     /// </summary>
     public class GerenciadorLoteEnvio
     {
-        private const string UrlServicoEnvio = "https://webservices.producaorestrita.esocial.gov.br/servicos/empregador/enviarloteeventos/WsEnviarLoteEventos.svc";
+        private static readonly string UrlServicoEnvio = string.Format(GerenciadorLote.UrlSvcConfig ?? "https://webservices.producaorestrita.esocial.gov.br/servicos/empregador/{1}", "envio", "enviarloteeventos/WsEnviarLoteEventos.svc");
 
         private EnvioLoteEventos.eSocial _envio = null;
         private int _eventoCount = 0;

@@ -143,7 +143,7 @@ namespace Welralix.Sped.Esocial
             _dbLote.ProtocoloEnvio = ProtocoloEnvio;
             // The reception time may be null when the reply lacks the reception data.
             _dbLote.DataHoraRecepcao = RetornoEnvio?.retornoEnvioLoteEventos?.dadosRecepcaoLote?.dhRecepcao;
-            _dbLote.Status = (byte)StatusEsocialLote.ENVIADO;
+            _dbLote.Status = (byte)EsocialMsgLoteStatus.Enviado;
 
             using (EsocialMsgLotesModel dbLoteModel = new EsocialMsgLotesModel())
             {
@@ -173,7 +173,7 @@ namespace Welralix.Sped.Esocial
             var eventos = RetornoProcessamento?.retornoProcessamentoLoteEventos?.retornoEventos?.evento;
             if (eventos == null) return;
 
-            _dbLote.Status = (byte)StatusEsocialLote.PROCESSADO;
+            _dbLote.Status = (byte)EsocialMsgLoteStatus.Processado;
 
             using (EsocialMsgLotesModel dbLoteModel = new EsocialMsgLotesModel())
             {

@@ -44,7 +44,8 @@ Friend Class AdoNetDatabase
 
     Public Function OpenDatabase(ByVal connectionString As String) As Boolean
         _connectionString = connectionString
-        ' Any connection string containing "Jet", in any case, selects OleDb, for example
+        ' Any connection string containing "Jet", in any case, selects the Jet provider (the
+        ' JetProviderInvariantName setting, else OleDb), for example
         ' "Provider=Microsoft.Jet.OLEDB.4.0;..."; every other string is treated as SQL Server.
         _isJetDb = (connectionString.IndexOf("Jet", StringComparison.InvariantCultureIgnoreCase) >= 0)
 

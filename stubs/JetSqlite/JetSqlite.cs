@@ -140,7 +140,7 @@ namespace JetSqlite
         public override bool Read() => _r.Read();
     }
 
-    /// <summary>After each insert the new AutoNumber is read back into the row, as Jet's own write-back did under OleDb.</summary>
+    /// <summary>After each insert the new AutoNumber is read back into the row, as the program's own OleDb-only handlers do.</summary>
     public sealed class JetDataAdapter : DbDataAdapter
     {
         private static readonly Regex InsertInto = new Regex(@"^INSERT INTO (\S+)", RegexOptions.IgnoreCase);
@@ -178,7 +178,8 @@ namespace JetSqlite
     public sealed class JetCommandBuilder : DbCommandBuilder
     {
         public JetCommandBuilder() { QuotePrefix = "["; QuoteSuffix = "]"; }
-        protected override void ApplyParameterInfo(DbParameter p, DataRow row, StatementType type, bool whereClause) { }
+        // Parameters are reused for other columns from row to row, so each takes its column's type anew.
+        protected override void ApplyParameterInfo(DbParameter p, DataRow row, StatementType type, bool whereClause) => p.DbType = (DbType)row["ProviderType"];
         protected override string GetParameterName(int i) => "@p" + i;
         protected override string GetParameterName(string name) => "@" + name;
         protected override string GetParameterPlaceholder(int i) => "@p" + i;

@@ -1,6 +1,7 @@
 ''' <summary>
 ''' Reads and writes keys of section NomeSecao in file NomeArquivo through the ANSI profile
-''' functions. Both fields must be set first.
+''' functions. Both fields must be set first. The API gets copies of the strings, and "" for Nothing:
+''' Mono hands every string argument of a Declare back converted and cannot pass Nothing.
 ''' </summary>
 Friend Class CAdmINI
     Private Const mcstrNomeModulo As String = "CAdmINI"
@@ -85,7 +86,7 @@ Friend Class CAdmINI
         Do
             NumBytes = NumBytes + 256
             bufTemp = Space(NumBytes)
-            intNumBytesRet = GetPrivateProfileString(NomeSecao, NomeChave, ValorPadrao, bufTemp, NumBytes, NomeArquivo)
+            intNumBytesRet = GetPrivateProfileString((NomeSecao), (NomeChave), ValorPadrao & "", bufTemp, NumBytes, (NomeArquivo))
         Loop Until intNumBytesRet <> NumBytes - inc
 
         If intNumBytesRet > 0 Then
@@ -100,6 +101,6 @@ Friend Class CAdmINI
     End Sub
 
     Public Sub GravarValorString(ByRef NomeChave As String, ByRef ValorChave As String)
-        WritePrivateProfileString(NomeSecao, NomeChave, ValorChave, NomeArquivo)
+        WritePrivateProfileString((NomeSecao), (NomeChave), ValorChave & "", (NomeArquivo))
     End Sub
 End Class

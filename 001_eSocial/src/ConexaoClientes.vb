@@ -133,7 +133,7 @@ Friend Class ConexaoClientes
         Dim sSerNum As String
         Dim ret As Integer
         sSerNum = "C:\"
-        GetVolumeInformation(sSerNum, Nothing, 0, ret, 0, 0, Nothing, 0)
+        GetVolumeInformation(sSerNum, "", 0, ret, 0, 0, "", 0)
         PegarNumeroSerialHd = ret
     End Function
 

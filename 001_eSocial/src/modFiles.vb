@@ -196,8 +196,8 @@ Module modFiles
         End If
 
         ' A missing path and one that cannot be queried both report FAILED. A folder counts as not
-        ' a file.
-        dwAttr = GetFileAttributes(NomeArquivo)
+        ' a file. The API gets a copy of the name, since Mono hands string arguments back converted.
+        dwAttr = GetFileAttributes((NomeArquivo))
 
         If dwAttr = FAILED Then
             Exit Function
@@ -231,7 +231,7 @@ Module modFiles
             Exit Function
         End If
 
-        dwAttr = GetFileAttributes(NomePasta)
+        dwAttr = GetFileAttributes((NomePasta))
 
         If dwAttr = FAILED Then
             Exit Function

@@ -161,49 +161,35 @@ static void ini_put(Ini *f, int at, char *line)
     f->l[at] = line; f->n++;
 }
 
-static void ini_drop(Ini *f, int from, int to)
-{
-    for (int i = from; i < to; i++) free(f->l[i]);
-    memmove(f->l + from, f->l + to, (f->n - to) * sizeof *f->l);
-    f->n -= to - from;
-}
-
-/* Sets key=value in the section (both added at the end when absent, the file created on the first
- * write); a null value deletes the key, a null key the whole section. Nonzero on success. */
+/* Sets key=value in the section, both added at the end when absent; the file is created on the first
+ * write. Nonzero on success. Deleting (a null key or value) is not called by the program: a VB
+ * Declare under Mono cannot pass Nothing. */
 static int put_string(const char *app, const char *key, const char *str, const char *file)
 {
-    char *path = unixpath(file), *line;
-    Ini f = ini_load(path);
+    char *path, *line = NULL, *head = NULL;
     const char *v;
-    int end, s, k, ok = 1;
+    int end, s, k, ok = 0;
+    Ini f;
     FILE *fp;
-    if (!app) { free(path); ini_free(&f); return 0; }
+    if (!app || !key || !str || asprintf(&line, "%s=%s", key, str) < 0) return 0;
+    path = unixpath(file);
+    f = ini_load(path);
     s = ini_section(&f, app, &end);
-    k = s >= 0 && key ? ini_key(&f, s, end, key, &v) : -1;
-    if (!key || !str) {
-        if (s < 0) { free(path); ini_free(&f); return 1; }
-        if (!key) ini_drop(&f, s, end);
-        else if (k >= 0) ini_drop(&f, k, k + 1);
-    } else {
-        if (asprintf(&line, "%s=%s", key, str) < 0) { free(path); ini_free(&f); return 0; }
-        if (k >= 0) { free(f.l[k]); f.l[k] = line; }
-        else {
-            if (s < 0) {
-                char *head;
-                if (asprintf(&head, "[%s]", app) < 0) { free(line); free(path); ini_free(&f); return 0; }
-                ini_put(&f, f.n, head);
-                s = f.n - 1;
-                end = f.n;
-            }
-            while (end > s + 1 && !*f.l[end - 1]) end--;   /* after the section's last non-blank line */
-            ini_put(&f, end, line);
+    k = s >= 0 ? ini_key(&f, s, end, key, &v) : -1;
+    if (k >= 0) { free(f.l[k]); f.l[k] = line; }
+    else {
+        if (s < 0 && asprintf(&head, "[%s]", app) >= 0) {
+            ini_put(&f, f.n, head);
+            s = f.n - 1;
+            end = f.n;
         }
+        while (end > s + 1 && !*f.l[end - 1]) end--;   /* after the section's last non-blank line */
+        ini_put(&f, end, line);
     }
-    fp = fopen(path, "w");
-    if (fp) {
+    if ((fp = fopen(path, "w"))) {
         for (int i = 0; i < f.n; i++) fprintf(fp, "%s\r\n", f.l[i]);
         ok = fclose(fp) == 0;
-    } else ok = 0;
+    }
     free(path); ini_free(&f);
     return ok;
 }

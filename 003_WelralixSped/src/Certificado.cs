@@ -116,6 +116,10 @@ namespace Welralix.Sped
                     continue;
 
                 string asnExtFormat = xExt.Format(false);
+                // Mono renders each otherName as "Unknown (160)=<hex DER>": rewrite the ICP-Brasil ones
+                // as Windows' "2.16.76.1.3.n=04 len bytes" text read below.
+                asnExtFormat = System.Text.RegularExpressions.Regex.Replace(asnExtFormat, "0605604C0103([0-9A-F]{2})A0[0-9A-F]{2}([0-9A-F]+)",
+                    m => "2.16.76.1.3." + Convert.ToInt32(m.Groups[1].Value, 16) + "=" + System.Text.RegularExpressions.Regex.Replace(m.Groups[2].Value, "(..)(?!$)", "$1 "));
                 string objID;
 
                 // The company OID is tested before the person OID, so a certificate carrying both

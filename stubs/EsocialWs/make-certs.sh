@@ -4,10 +4,11 @@
 # otherName 2.16.76.1.3.3) and the server certificate of the local eSocial web-service stand-in
 # (localhost, 127.0.0.1); installs them for Mono: the employer's certificate and key into
 # CurrentUser/My (certmgr), the CA into Mono's trusted roots (cert-sync --user).
-# Usage: make-certs.sh [dir (default: certs beside this script)] [cnpj (default 12345678000195)]
-# Files: ca.crt, empregador.pfx, servidor.pfx (PKCS#12 password "esocial"). Existing files are kept.
+# Usage: make-certs.sh [dir (default ~/.esocialws)] [cnpj (default 12345678000195)]
+# Files: ca.crt, empregador.pfx, servidor.pfx (PKCS#12 password "esocial"). Existing files are kept
+# (delete the folder to make new ones); cert-sync --user leaves only this CA in the user's Mono trust.
 set -euo pipefail
-dir=${1:-$(dirname "$0")/certs}; cnpj=${2:-12345678000195}; pw=esocial
+dir=${1:-$HOME/.esocialws}; cnpj=${2:-12345678000195}; pw=esocial
 mkdir -p "$dir"; cd "$dir"
 leaf() { # name subject extensions
   openssl req -newkey rsa:2048 -nodes -keyout "$1.key" -out "$1.csr" -subj "$2" 2>/dev/null
@@ -16,7 +17,7 @@ leaf() { # name subject extensions
   openssl pkcs12 -export -in "$1.crt" -inkey "$1.key" -out "$1.pfx" -passout "pass:$pw" -certpbe PBE-SHA1-3DES -keypbe PBE-SHA1-3DES -macalg sha1
 }
 if [ ! -f servidor.pfx ]; then
-  openssl req -x509 -newkey rsa:2048 -nodes -keyout ca.key -out ca.crt -days 3650 -subj "/C=BR/O=ICP-Brasil/OU=Teste/CN=AC Teste eSocial" \
+  openssl req -x509 -newkey rsa:2048 -nodes -keyout ca.key -out ca.crt -days 3650 -subj "/C=BR/O=ICP-Brasil/OU=Teste/CN=AC Teste eSocial $(date +%Y%m%d%H%M%S)" \
     -addext basicConstraints=critical,CA:true -addext keyUsage=critical,keyCertSign,cRLSign 2>/dev/null
   leaf empregador "/C=BR/O=ICP-Brasil/OU=Teste/CN=EMPREGADOR TESTE:$cnpj" \
     "subjectAltName=otherName:2.16.76.1.3.3;OCTETSTRING:$cnpj\nkeyUsage=digitalSignature,nonRepudiation,keyEncipherment\nextendedKeyUsage=clientAuth"

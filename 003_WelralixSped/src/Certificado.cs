@@ -48,7 +48,8 @@ namespace Welralix.Sped
             using (X509Store store = new X509Store(StoreName.My, StoreLocation.CurrentUser))
             {
                 store.Open(OpenFlags.OpenExistingOnly);
-                allCerts = store.Certificates;
+                // A copy: Mono empties the store's own collection when the store is closed.
+                allCerts = new X509Certificate2Collection(store.Certificates);
             }
 
             // Keeps only certificates whose validity period covers the current local time; the

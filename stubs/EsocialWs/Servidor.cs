@@ -84,7 +84,7 @@ namespace EsocialWs
                 catch (Exception e)
                 {
                     status = "500 Internal Server Error";
-                    Console.WriteLine("fault: " + e);
+                    Console.WriteLine("fault: " + e.Message);
                     resposta = Envelope(new XElement(S + "Fault", new XElement("faultcode", "s:Client"), new XElement("faultstring", e.Message)));
                 }
                 var bytes = Encoding.UTF8.GetBytes(resposta);

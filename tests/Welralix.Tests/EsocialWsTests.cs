@@ -52,7 +52,7 @@ namespace Welralix.Tests
         public void LoteDaReciboAoEventoAssinadoEOcorrenciasAoAlterado()
         {
             string dir = Path.Combine(Environment.GetEnvironmentVariable("HOME"), ".esocialws");
-            using (var p = System.Diagnostics.Process.Start(new System.Diagnostics.ProcessStartInfo("bash", Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "make-certs.sh")) { UseShellExecute = false }))
+            using (var p = System.Diagnostics.Process.Start(new System.Diagnostics.ProcessStartInfo("bash", Path.Combine(Path.GetDirectoryName(typeof(EsocialWsTests).Assembly.Location), "make-certs.sh")) { UseShellExecute = false }))
             {
                 p.WaitForExit();
                 Assert.Equal(0, p.ExitCode);

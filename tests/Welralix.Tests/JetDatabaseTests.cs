@@ -1,6 +1,5 @@
 using System;
 using System.Collections.Generic;
-using System.Configuration;
 using System.Data.Common;
 using System.IO;
 using Welralix.DAL;
@@ -10,8 +9,8 @@ using Xunit;
 namespace Welralix.Tests
 {
     /// <summary>
-    /// A database file made from 001's Schema.sql, opened the way the program does: the provider named by the
-    /// JetProviderInvariantName setting, a Jet connection string, and DbConnector for the 002 models.
+    /// A database file made from 001's Schema.sql, opened the way the program does: the Jet stand-in's factory (this
+    /// test host reads no App.config, so not through DbProviderFactories), a Jet connection string, and DbConnector.
     /// </summary>
     public class JetDatabaseTests : IDisposable
     {
@@ -21,11 +20,11 @@ namespace Welralix.Tests
         public JetDatabaseTests()
         {
             File.WriteAllBytes(_path, new byte[0]);
-            DbProviderFactory factory = DbProviderFactories.GetFactory(ConfigurationManager.AppSettings["JetProviderInvariantName"]);
+            DbProviderFactory factory = JetSqlite.JetSqliteFactory.Instance;
             _db = factory.CreateConnection();
             _db.ConnectionString = $"Provider=Microsoft.Jet.OLEDB.4.0;Data Source={_path};OLE DB Services = -2;";
             _db.Open();
-            Executar(File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Schema.sql")));
+            Executar(File.ReadAllText(Path.Combine(Path.GetDirectoryName(GetType().Assembly.Location), "Schema.sql")));
             Executar("INSERT INTO Funcionarios (FuncionarioID, Empresa, Matricula, Nome, CategTrabalhadorEsocial, Atividade, DataRescisao) VALUES (1, 1, 12, 'José da Silva', 701, 3, '2024-03-05 00:00:00');" +
                      "INSERT INTO Funcionarios (FuncionarioID, Empresa, Matricula, MatriculaEsocial, Nome, CategTrabalhadorEsocial, Atividade) VALUES (2, 1, 13, 'M-2', 'Maria', 5, 1);" +
                      "INSERT INTO Eventos (Codigo, Nome, CodIncidIrrf) VALUES (5, 'Salario', '11')");

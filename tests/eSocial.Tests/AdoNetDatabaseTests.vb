@@ -13,7 +13,7 @@ Public Class AdoNetDatabaseTests
     Public Sub New()
         File.WriteAllBytes(_path, New Byte() {})
         _db.OpenDatabase(DbHelper.JetConnStr(_path))
-        _db.ExecuteNonQuery(File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Schema.sql")))
+        _db.ExecuteNonQuery(File.ReadAllText(Path.Combine(Path.GetDirectoryName(Me.GetType().Assembly.Location), "Schema.sql")))
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

@@ -1,5 +1,3 @@
-Imports Welralix.Sped.Esocial
-
 ''' <summary>
 ''' Report of the selected employer's events processed in a period that came back with a receipt
 ''' number (accepted). RelEventosRecusados lists those without one; the split is the one of
@@ -29,15 +27,16 @@ Friend Class RelEventosAceitos
         rpt.OpenReport(MyApp.CombinarPastaModelos(relatorio & ".rpt"))
         rpt.ChangeTablesLocation(MyApp.db.DatabasePathAndName, False)
 
-        ' Len(NULL) is NULL, so events with no receipt at all need the IS NULL test. The end of the
-        ' period moves to 23:59:59 of the chosen day, so Between covers that whole day.
+        ' Production batches (Ambiente 1), as in EventosEnviadosViewer. Len(NULL) is NULL, so events
+        ' with no receipt at all need the IS NULL test. The end of the period moves to 23:59:59 of the
+        ' chosen day, so Between covers that whole day.
         Dim eventos As DataTable = RelatoriosHelper.Consultar(
             "SELECT ev.TipoEvento, ev.Competencia, ev.DescrRegistroWelralix, ev.DataHoraProcessamento, ev.NrRecibo, lt.ProtocoloEnvio" &
             " FROM EsocialMsgEventos AS ev INNER JOIN EsocialMsgLotes AS lt ON ev.IdEsocialMsgLote = lt.Id" &
-            " WHERE lt.Ambiente = ? AND lt.Status = 2 AND lt.EmpregadorNrInsc = ? AND ev.DataHoraProcessamento Between ? And ?" &
+            " WHERE lt.Ambiente = 1 AND lt.Status = 2 AND lt.EmpregadorNrInsc = ? AND ev.DataHoraProcessamento Between ? And ?" &
             If(mAceitos, " AND Len(ev.NrRecibo) > 0", " AND (Len(ev.NrRecibo) = 0 OR ev.NrRecibo IS NULL)") &
             " ORDER BY ev.TipoEvento, ev.DataHoraProcessamento DESC",
-            CInt(IdeEvento.Ambiente), MyApp.EmpregadorSelecionado.Empregador.NrInscricaoArquivo,
+            MyApp.EmpregadorSelecionado.Empregador.NrInscricaoArquivo,
             dtpDe.Value.Date, dtpAte.Value.Date.AddDays(1).AddSeconds(-1))
 
         If eventos.Rows.Count > 0 Then

@@ -329,6 +329,15 @@ Friend Class AdoNetRecordset
         End Set
     End Property
 
+    Default Public Property Item(ByVal fieldIndex As Object) As Object Implements IRecordset.Item
+        Get
+            Return FieldVal(fieldIndex)
+        End Get
+        Set(ByVal Value As Object)
+            FieldVal(fieldIndex) = Value
+        End Set
+    End Property
+
     Public ReadOnly Property NoMatch() As Boolean Implements IRecordset.NoMatch
         Get
             Return Me.BOF Or Me.EOF

@@ -73,7 +73,7 @@ Friend Class CAdmINI
         ObterValorLong = Val(ObterValorString(NomeChave, CStr(ValorPadrao)))
     End Function
 
-    Public Function ObterValorString(ByRef NomeChave As String, ByRef ValorPadrao As String) As String
+    Public Function ObterValorString(ByRef NomeChave As String, Optional ByRef ValorPadrao As String = Nothing) As String
         Dim NumBytes As Short
         Dim intNumBytesRet As Short
         Dim inc As Short

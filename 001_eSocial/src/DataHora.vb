@@ -78,9 +78,9 @@ AND_Error:
         End If
 
         If MonthYearFormat Then
-            lngDateResult = DateAdd(DateInterval.Month, iNDays, lngDateResult)
+            lngDateResult = DateAdd(DateInterval.Month, iNDays, CDate(lngDateResult))
         Else
-            lngDateResult = DateAdd(DateInterval.Day, iNDays, lngDateResult)
+            lngDateResult = DateAdd(DateInterval.Day, iNDays, CDate(lngDateResult))
         End If
 
         ' A step past MinDate or MaxDate returns Nothing instead of clamping.
@@ -168,7 +168,7 @@ Change_Exit:
     Public Function NumeroDeAnos(ByVal DataInicial As Date, ByVal DataFinal As Date) As Short
         ' Each date is packed as year.MMDD, so the floored difference counts completed years. For
         ' example, 15/03/2000 to 14/03/2010 gives 2010.0314 - 2000.0315 = 9.9999, so 9.
-        Return Int(Year(DataFinal) + Month(DataFinal) * 0.01 + Day(DataFinal) * 0.0001 - (Year(DataInicial) + Month(DataInicial) * 0.01 + Day(DataInicial) * 0.0001))
+        Return Int(Year(DataFinal) + Month(DataFinal) * 0.01 + DateAndTime.Day(DataFinal) * 0.0001 - (Year(DataInicial) + Month(DataInicial) * 0.01 + DateAndTime.Day(DataInicial) * 0.0001))
     End Function
 
     Public Function PegarMes(ByVal NumeroMes As Short, Optional ByVal MesLongo As Boolean = False) As String
@@ -740,11 +740,11 @@ TimeToSeconds_Err:
     End Function
 
     Public Function GetCleanDateTime(ByVal InputDateTime As Date) As Date
-        Return DateTimeSerial(Year(InputDateTime), Month(InputDateTime), Day(InputDateTime), Hour(InputDateTime), Minute(InputDateTime), Second(InputDateTime))
+        Return DateTimeSerial(Year(InputDateTime), Month(InputDateTime), DateAndTime.Day(InputDateTime), Hour(InputDateTime), Minute(InputDateTime), Second(InputDateTime))
     End Function
 
     Public Function GetDateFromDateTime(ByVal InputDateTime As Date) As Date
-        Return DateSerial(Year(InputDateTime), Month(InputDateTime), Day(InputDateTime))
+        Return DateSerial(Year(InputDateTime), Month(InputDateTime), DateAndTime.Day(InputDateTime))
     End Function
 
     Public Function GetTimeFromDateTime(ByVal InputDateTime As Date) As Date

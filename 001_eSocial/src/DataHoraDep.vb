@@ -12,7 +12,7 @@ Module DataHoraDep
         Dim Dt As Date
         ' Day 0 of month Mes+1 is the last day of Mes, so Mes 2 in a leap year gives 29.
         Dt = DateSerial(Ano, Mes + 1, 0)
-        UltimoDiaMes = Day(Dt)
+        UltimoDiaMes = DateAndTime.Day(Dt)
     End Function
 
 End Module

@@ -10,11 +10,11 @@ Module DbHelper
     Public Function DateToDBString(ByVal InputDate As Date) As String
         ' Jet date literals are read month first whatever the Windows locale: 5 March is written
         ' with 3 before 5.
-        Return mcCerca & Month(InputDate) & mcBarra & Day(InputDate) & mcBarra & Year(InputDate) & mcCerca
+        Return mcCerca & Month(InputDate) & mcBarra & DateAndTime.Day(InputDate) & mcBarra & Year(InputDate) & mcCerca
     End Function
 
     Public Function DateTimeToDBString(ByVal InputDate As Date) As String
-        Return mcCerca & Month(InputDate) & mcBarra & Day(InputDate) & mcBarra & Year(InputDate) & " " & Vb6Format(InputDate, "hh:nn:ss") & mcCerca
+        Return mcCerca & Month(InputDate) & mcBarra & DateAndTime.Day(InputDate) & mcBarra & Year(InputDate) & " " & Vb6Format(InputDate, "hh:nn:ss") & mcCerca
     End Function
 
     Public Function BooleanToDbString(ByVal inputValue As Boolean) As String

@@ -17,6 +17,16 @@ Friend Enum ENavegacaoAtualizar
     navFuncionarioMoveFirst
     navFuncionarioFindFirst
     navFuncionarioCorrente
+    navBDAberto
+    navBDPrestesFechar
+    navSelecao
+    navCorrente
+    navEmpresa
+    navMatricula
+    navParticipantes
+    navRefreshListaEmpresas
+    navRefreshListaFuncionarios
+    navFuncionario
 End Enum
 
 ''' <summary>

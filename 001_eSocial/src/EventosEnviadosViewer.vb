@@ -11,7 +11,7 @@ Public Class EventosEnviadosViewer
 
         sEmpresas = String.Join(",", MyApp.EmpregadorSelecionado.ListaEmpresasSelecionadas)
         sFilterEmpresa = $" WHERE Empresa IN ({sEmpresas})"
-        sFilterFuncionarios = $" AND IIf(Atividade={TipoAtividadeFunc.TRABALHANDO}," & $" {DbHelper.AnoMesToDbString("DataRescisao", MyApp.Competencia.AnoMes)}, True)"
+        sFilterFuncionarios = $" AND IIf(Atividade={CInt(Atividade.Ativo)}," & $" {DbHelper.AnoMesToDbString("DataRescisao", MyApp.Competencia.AnoMes)}, True)"
 
         dRecordset = MyApp.db.ExecuteDataSet($"SELECT FuncionarioID FROM Funcionarios" & sFilterEmpresa & sFilterFuncionarios & $" AND Matricula = {Val(txtMatricula.Text)}", True)
         ' No match leaves the id at 0.

@@ -6,6 +6,7 @@ Friend Class FolhaHelper
 #Region " Declarações "
 
     Public Enum IndApuracao As SByte
+        Nenhum = 0
         ''' <summary>Mensal</summary>
         Mensal = 1
         ''' <summary>Anual</summary>

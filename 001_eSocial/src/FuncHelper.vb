@@ -233,8 +233,8 @@ Friend Class FuncHelper
     ''' type returns 0.
     ''' </summary>
     Friend Shared Function ConvTipoAdmissao(tipoAdmissaoWelralix As Object, funcionarioId As Integer,
-                                            ByRef tpInscAnt As SByte, ByRef cnpjEmpregAnt As String, ByRef matricAnt As String,
-                                            ByRef dtTransf As Date) As SByte
+                                            Optional ByRef tpInscAnt As SByte = 0, Optional ByRef cnpjEmpregAnt As String = Nothing, Optional ByRef matricAnt As String = Nothing,
+                                            Optional ByRef dtTransf As Date = Nothing) As SByte
 
         tpInscAnt = Nothing
         cnpjEmpregAnt = Nothing
@@ -584,9 +584,9 @@ Friend Class FuncHelper
     ''' salario and idHistCargosSalarios are left unchanged.
     ''' </summary>
     Friend Shared Function CovidAlteracaoSalario(funcionarioID As Integer,
-                                                 ByRef dtAlteracao As Date, ByRef salario As Decimal,
-                                                 ByRef observacao As String,
-                                                 ByRef idHistCargosSalarios As Integer) As Boolean
+                                                 ByRef dtAlteracao As Date, Optional ByRef salario As Decimal = 0,
+                                                 Optional ByRef observacao As String = Nothing,
+                                                 Optional ByRef idHistCargosSalarios As Integer = 0) As Boolean
 
         ' Código 2206-alteração de salário em razão da pandemia do COVID-19
         ' Será verificado apenas o último caso registrado

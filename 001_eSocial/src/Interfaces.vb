@@ -45,6 +45,11 @@ Friend Interface IRecordset
     ''' </summary>
     Property FieldVal(ByVal fieldIndex) As Object
 
+    ''' <summary>
+    ''' Default member, so rs("X"), rs!X and rs.Item("X") read and write FieldVal.
+    ''' </summary>
+    Default Property Item(ByVal fieldIndex As Object) As Object
+
     Sub MoveFirst()
 
     Sub MoveLast()

@@ -25,7 +25,7 @@ Public Class LotesPendentesToolForm
 
         ' Single quotes are doubled so the number fits inside the SQL literal. Oldest batches come
         ' first.
-        Dim rs As AdoNetRecordset = db.ExecuteDataSet($"SELECT Id, DataHoraRecepcao, ProtocoloEnvio, TransmissorNrInsc FROM EsocialMsgLotes" & $" WHERE Ambiente = {IdeEvento.Ambiente}" & $" AND EmpregadorNrInsc = '{Replace(EmpregadorSelecionado.Empregador.NrInscricaoArquivo, "'", "''")}'" & $" AND Status = {1}" & $" ORDER BY DataHoraRecepcao")
+        Dim rs As AdoNetRecordset = db.ExecuteDataSet($"SELECT Id, DataHoraRecepcao, ProtocoloEnvio, TransmissorNrInsc FROM EsocialMsgLotes" & $" WHERE Ambiente = {IdeEvento.Ambiente}" & $" AND EmpregadorNrInsc = '{Replace(MyApp.EmpregadorSelecionado.Empregador.NrInscricaoArquivo, "'", "''")}'" & $" AND Status = {1}" & $" ORDER BY DataHoraRecepcao")
 
 
         While Not rs.EOF

@@ -107,7 +107,7 @@ Public Enum TipoEvento
 End Enum
 
 ''' <summary>
-''' Values 8 to 10 are skipped; Dissidio and RescisaoComplementar are set explicitly to 11 and 12.
+''' The generators walk From Sal13Parcela1 To a later member, so the order of the values matters.
 ''' </summary>
 Public Enum TipoFolha
     Folha = 1
@@ -117,8 +117,13 @@ Public Enum TipoFolha
     Plr
     Rescisao
     Ferias
+    Sal13Parcela3
+    Sal13Parcela5
+    Sal13Parcela6
     Dissidio = 11
     RescisaoComplementar = 12
+    Sal13Sal
+    FolhaComplementar
 End Enum
 
 ''' <summary>
@@ -274,4 +279,31 @@ Public Enum Atividade
     Afastado
     Desligado
     RescCompl
+End Enum
+
+''' <summary>
+''' Character codes Edicao reads in a Unicode byte array.
+''' </summary>
+Friend Enum eASCII As Byte
+    SPACE = 32
+    COMMA = 44
+    DASH = 45
+    DOT = 46
+    ZERO = 48
+    NINE = 57
+End Enum
+
+''' <summary>
+''' Eventos.TipoRubrica of the holiday and termination items.
+''' </summary>
+Public Enum TipoRubrica
+    trFerias = 3
+    trRescisao = 4
+End Enum
+
+''' <summary>
+''' indApurIR 0: income tax worked out from the payroll sent to eSocial.
+''' </summary>
+Public Enum InYesNo
+    No = 0
 End Enum

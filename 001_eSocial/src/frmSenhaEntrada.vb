@@ -5,8 +5,8 @@ Friend Class frmSenhaEntrada
 	
 	Const mcstrNomeModulo As String = "frmSenhaEntrada"
 	
-	Private mdb As DAL.AdoNetDatabase
-	Private mrstMonitor As DAL.IRecordset
+	Private mdb As AdoNetDatabase
+	Private mrstMonitor As IRecordset
 	Private mblnSenhaValida As Boolean
 	Private mstrSenhaOperacional As String
 	
@@ -15,7 +15,7 @@ Friend Class frmSenhaEntrada
 	''' authentication. It also replaces MainShared.gUser with a Security object bound to
 	''' BancoDados.
 	''' </summary>
-	Public Function VerificaSenha(ByRef OwnerMdiForm As System.Windows.Forms.Form, ByVal BancoDados As DAL.AdoNetDatabase, ByRef Monitor As DAL.IRecordset, ByRef NomeBD As String) As Boolean
+	Public Function VerificaSenha(ByRef OwnerMdiForm As System.Windows.Forms.Form, ByVal BancoDados As AdoNetDatabase, ByRef Monitor As IRecordset, ByRef NomeBD As String) As Boolean
 		
         txtNomeEmpresa.Text = NomeBD
 
@@ -34,7 +34,7 @@ Friend Class frmSenhaEntrada
         MainShared.gUser = New Security
         MainShared.gUser.ConectarBD(mdb)
 
-        Dim rs As DAL.IRecordset = mdb.ExecuteReader("SELECT * FROM Usuarios")
+        Dim rs As IRecordset = mdb.ExecuteReader("SELECT * FROM Usuarios")
 
         ' With no rows in Usuarios, default Administrador and Operador users are created from the
         ' monitor's SenhaGer and SenhaOper, and Operador is saved as the remembered user.
@@ -72,7 +72,7 @@ Friend Class frmSenhaEntrada
 	
 	Private Sub ManipularArqIni(ByVal Gravar As Boolean)
 		
-		Dim objIni As New WelralixNET.CAdmINI
+		Dim objIni As New CAdmINI
 		Dim strValor As String
 		
 		objIni.NomeArquivo = MyApp.ArquivoIni

@@ -120,7 +120,7 @@ Namespace VersaoCompleta
 
             ' Agreement handling applies only when the agreement date falls in the competência
             ' month.
-            mTemDissidioNoMes = Opções.Dissidio.TemDissidio AndAlso AnoMes(Opções.Dissidio.DtAcordoColetivo) = Competencia.AnoMes
+            mTemDissidioNoMes = Opções.Dissidio.TemDissidio AndAlso AnoMes(Opções.Dissidio.DtAcordoColetivo) = MyApp.Competencia.AnoMes
 
             mEvt.evtRemun.dmDev = New List(Of S1200.eSocialEvtRemunDmDev)
 
@@ -165,14 +165,14 @@ Namespace VersaoCompleta
             Else
                 Pagamento(TipoFolha.Folha, mFuncF)
 
-                If mFunc.FieldVal("Atividade") = Atividade.RescindidoRescisaoComplementar Then Pagamento(TipoFolha.RescisaoComplementar, mFuncF)
+                If mFunc.FieldVal("Atividade") = Atividade.RescCompl Then Pagamento(TipoFolha.RescisaoComplementar, mFuncF)
             End If
         End Sub
 
         Private Sub PagamentoHistorico(tpFolha As TipoFolha)
             Dim [rem] = db.ExecuteDataSet("SELECT Codigo, Valor, Unidades FROM HistFolha" _
                       & $" WHERE FuncionarioID = {mFuncId}" _
-                      & $" AND {DbHelper.AnoMesToDbString("DataCalculo", Competencia.AnoMes, "=")}" _
+                      & $" AND {DbHelper.AnoMesToDbString("DataCalculo", MyApp.Competencia.AnoMes, "=")}" _
                       & $" AND TipoFolha = {CInt(tpFolha)} ORDER BY Codigo", True, Nothing)
 
             If [rem].RecordCount = 0 Then Exit Sub
@@ -196,7 +196,7 @@ Namespace VersaoCompleta
                     ' A worker in supplementary termination gets no current-period demonstrativo.
                     ' This also drops the 13th-salary history sheets, which pass through here, so
                     ' only the RescisaoComplementar one is sent.
-                    If mFunc.FieldVal("Atividade") = Atividade.RescindidoRescisaoComplementar Then
+                    If mFunc.FieldVal("Atividade") = Atividade.RescCompl Then
                         dmDev = Nothing
                         Exit Sub
                     End If
@@ -232,7 +232,7 @@ Namespace VersaoCompleta
                 rTL = db.ExecuteDataSet("SELECT CodDepto" _
                                         & " FROM TomLancamentos" _
                                         & $" WHERE FuncionarioID = {mFuncId}" _
-                                        & $" AND {DbHelper.AnoMesToDbString("DataCalculo", Competencia.AnoMes, "=")}" _
+                                        & $" AND {DbHelper.AnoMesToDbString("DataCalculo", MyApp.Competencia.AnoMes, "=")}" _
                                         & " GROUP BY CodDepto ORDER BY CodDepto", True, Nothing)
                 bTomador = rTL.RecordCount > 0
             End If
@@ -241,7 +241,7 @@ Namespace VersaoCompleta
                 Do Until rTL.EOF
                     Dim rTom As AdoNetRecordset = db.ExecuteDataSet("SELECT * FROM TomLancamentos" _
                                                                           & $" WHERE FuncionarioID = {mFuncId}" _
-                                                                          & $" AND {DbHelper.AnoMesToDbString("DataCalculo", Competencia.AnoMes, "=")}" _
+                                                                          & $" AND {DbHelper.AnoMesToDbString("DataCalculo", MyApp.Competencia.AnoMes, "=")}" _
                                                                           & $" AND CodDepto = {rTL.FieldVal("CodDepto")}" _
                                                                           & $" ORDER BY Codigo", True, Nothing)
 
@@ -259,7 +259,7 @@ Namespace VersaoCompleta
                                               & " AND ff.Codigo NOT IN (SELECT tl.Codigo " _
                                               & " FROM TomLancamentos AS tl " _
                                               & $" WHERE tl.FuncionarioID = ff.FuncionarioID" _
-                                              & $"  AND {DbHelper.AnoMesToDbString("tl.DataCalculo", Competencia.AnoMes, "=")}" _
+                                              & $"  AND {DbHelper.AnoMesToDbString("tl.DataCalculo", MyApp.Competencia.AnoMes, "=")}" _
                                               & "  GROUP BY tl.Codigo) ORDER BY ff.Codigo", True, Nothing)
                 If rFunc.RecordCount > 0 Then
                     PagamentoDetalhesLotacao(dmDev, mFunc.FieldVal("CodDepto"), rFunc)
@@ -407,7 +407,7 @@ proximo:
         Private Sub PerApur_InfoSaudeColet(remunPerApur As S1200.eSocialEvtRemunDmDevIdeEstabLotRemunPerApur)
             If Not gclsBancoDados(ESistemasWelralix.qiBeneficios) Then Exit Sub
 
-            Dim planos = FuncOperadoraPlanoSaude.ObterPlanos(mFuncId, Competencia.Data)
+            Dim planos = FuncOperadoraPlanoSaude.ObterPlanos(mFuncId, MyApp.Competencia.Data)
             If planos.Count = 0 Then Exit Sub
 
             ' A second call for a merged lotação replaces this list rather than extending it.
@@ -456,7 +456,7 @@ proximo:
                 ' A month outside 1 to 12 leaves dmDev untouched, so no retroactive block is
                 ' produced. Example: month 5 gives day 1 of May of the competência year.
                 If mes < 1 OrElse mes > 12 Then Exit Sub
-                dataEfeitoAcordo = New Date(Competencia.Ano, mes, 1)
+                dataEfeitoAcordo = New Date(MyApp.Competencia.Ano, mes, 1)
             End If
 
             Dim tpConv As String = Nothing
@@ -480,7 +480,7 @@ proximo:
 
             adc.tpAcConv = tpConv
             If tpFolha = TipoFolha.Dissidio Then
-                adc.compAcConv = ConvDtPeriodo(Competencia.Data)
+                adc.compAcConv = ConvDtPeriodo(MyApp.Competencia.Data)
                 adc.dtEfAcConv = dataEfeitoAcordo
                 adc.dtEfAcConvSpecified = True
                 adc.dsc = "Acordo Coletivo"
@@ -496,7 +496,7 @@ proximo:
                 ' Agreement months are turned into periods of the competência year, with
                 ' duplicates removed. Example: entries for months 3, 3 and 4 give two periods,
                 ' March and April.
-                meses = Opções.Dissidio.Meses.Select(Function(mes) New Date(Competencia.Ano, mes.Mes, 1)).Distinct().ToList()
+                meses = Opções.Dissidio.Meses.Select(Function(mes) New Date(MyApp.Competencia.Ano, mes.Mes, 1)).Distinct().ToList()
             End If
 
             adc.idePeriodo = New List(Of S1200.eSocialEvtRemunDmDevIdeADCIdePeriodo)
@@ -642,7 +642,7 @@ proximo:
                                                  & " FROM FuncionarioLancamentos AS fl" _
                                                  & " INNER JOIN Eventos AS e ON e.Codigo = fl.Codigo" _
                                                  & $" WHERE fl.FuncionarioID = {mFuncId}" _
-                                                 & $" AND fl.DataCalculo = {DbHelper.DateToDBString(Competencia.Data)}" _
+                                                 & $" AND fl.DataCalculo = {DbHelper.DateToDBString(MyApp.Competencia.Data)}" _
                                                  & $" AND e.EntraCalc = {DbHelper.BooleanToDbString(False)}" _
                                                  & $" AND e.TipoRubrica IN ({CInt(TipoRubrica.trFerias)}, {CInt(TipoRubrica.trRescisao)})" _
                                                  & " ORDER BY Codigo", True, Nothing)

@@ -174,7 +174,7 @@ Namespace VersaoCompleta
                 detalhePagto = MyApp.db.ExecuteDataSet("SELECT * FROM HistFolha" &
                                                      String.Format(" WHERE FuncionarioID = {0}", mFuncId) &
                                                      String.Format(" AND DataCalculo = {0}", DbHelper.DateToDBString(MyApp.CompetenciaAnterior.Data)) &
-                                                     String.Format(" AND TipoFolha = {0}", CInt(EFolha.Folha)), True, Nothing)
+                                                     String.Format(" AND TipoFolha = {0}", CInt(TipoFolha.Folha)), True, Nothing)
                 If detalhePagto.RecordCount > 0 Then
                     dt = DtPagtoVerificandoDesligamento(mEmpMes.FieldVal("DtPagtoFolhaAnterior"))
                     tipoPagto = 1
@@ -200,7 +200,7 @@ Namespace VersaoCompleta
                 detalhePagto = MyApp.db.ExecuteDataSet("SELECT * FROM HistFolha" &
                                                      String.Format(" WHERE FuncionarioID = {0}", mFuncId) &
                                                      String.Format(" AND {0}", DbHelper.AnoMesToDbString("DataCalculo", DataHora.AnoMes(dt), "=")) &
-                                                     String.Format(" AND TipoFolha = {0}", CInt(EFolha.Rescisao)), True, Nothing)
+                                                     String.Format(" AND TipoFolha = {0}", CInt(TipoFolha.Rescisao)), True, Nothing)
                 If detalhePagto.RecordCount > 0 Then
                     ' The value stays in tipoPagto after this block. In a termination month, the
                     ' advance and PLR payments below are therefore also sent as type 2 or 3.
@@ -214,7 +214,7 @@ Namespace VersaoCompleta
             detalhePagto = MyApp.db.ExecuteDataSet("SELECT * FROM HistFolha" &
                                                    String.Format(" WHERE FuncionarioID = {0}", mFuncId) &
                                                    String.Format(" AND DataCalculo = {0}", DbHelper.DateToDBString(MyApp.Competencia.Data)) &
-                                                   String.Format(" AND TipoFolha = {0}", CInt(EFolha.Adiantamento)), True, Nothing)
+                                                   String.Format(" AND TipoFolha = {0}", CInt(TipoFolha.Adiantamento)), True, Nothing)
             ' With no advance rows nothing is sent. With rows, the advance is sent only when code
             ' 295, read as the net value, is present.
             If detalhePagto.RecordCount = 0 Then
@@ -230,7 +230,7 @@ Namespace VersaoCompleta
             detalhePagto = MyApp.db.ExecuteDataSet("SELECT * FROM HistFolha" &
                                                    String.Format(" WHERE FuncionarioID = {0}", mFuncId) &
                                                    String.Format(" AND DataCalculo = {0}", DbHelper.DateToDBString(MyApp.Competencia.Data)) &
-                                                   String.Format(" AND TipoFolha = {0}", CInt(EFolha.PLR)), True, Nothing)
+                                                   String.Format(" AND TipoFolha = {0}", CInt(TipoFolha.PLR)), True, Nothing)
             If detalhePagto.RecordCount > 0 Then
                 dt = DtPagtoVerificandoDesligamento(mEmpMes.FieldVal("DtPagtoPlr"))
                 identDemonstrativo = FolhaHelper.IdentificacaoDemonstrativo(TipoFolha.Plr, mMatriculaNoDemonstrativo)
@@ -255,7 +255,7 @@ Namespace VersaoCompleta
                 detalhePagto = MyApp.db.ExecuteDataSet("SELECT * FROM HistFolha" &
                                                        String.Format(" WHERE FuncionarioID = {0}", mFuncId) &
                                                        String.Format(" AND DataCalculo = {0}", DbHelper.DateToDBString(MyApp.Competencia.Data)) &
-                                                       String.Format(" AND TipoFolha = {0}", CInt(EFolha.Sal13)), True, Nothing)
+                                                       String.Format(" AND TipoFolha = {0}", CInt(TipoFolha.Sal13)), True, Nothing)
                 If detalhePagto.RecordCount > 0 Then
                     dt = DtPagtoVerificandoDesligamento(mEmpMes.FieldVal("DtPagto13Parc2"))
                     identDemonstrativo = FolhaHelper.IdentificacaoDemonstrativo(TipoFolha.Sal13, mMatriculaNoDemonstrativo)
@@ -305,7 +305,7 @@ Namespace VersaoCompleta
             If tipoPagtoAnoAnterior AndAlso DataHora.AnoMes(mEmpMes.FieldVal("DtPagtoFolhaAnterior")) = DataHora.AnoMes(mGuia.Empregador.DtInicioEsocialOficialPeriodicos) Then
                 detalhePagto = MyApp.db.ExecuteDataSet("SELECT h.Codigo, h.Valor, e.CodIncidIrrf FROM HistFolha as h INNER JOIN Eventos as e ON h.Codigo = e.Codigo" &
                                                      String.Format(" WHERE h.FuncionarioID = {0}", mFuncId) &
-                                                     String.Format(" AND h.TipoFolha = {0}", CInt(EFolha.Folha)) &
+                                                     String.Format(" AND h.TipoFolha = {0}", CInt(TipoFolha.Folha)) &
                                                      String.Format(" AND h.DataCalculo = {0}", DbHelper.DateToDBString(MyApp.CompetenciaAnterior.Data)) &
                                                      String.Format(" AND h.Codigo > {0}", 1), True, Nothing)
                 If detalhePagto.RecordCount > 0 Then
@@ -519,7 +519,7 @@ Namespace VersaoCompleta
             Dim hist As AdoNetRecordset = MyApp.db.ExecuteDataSet("SELECT * FROM HistFolha" &
                                                        String.Format(" WHERE FuncionarioID = {0}", mFuncId) &
                                                        String.Format(" AND DataCalculo = {0}", DbHelper.DateToDBString(dtFer)) &
-                                                       String.Format(" And TipoFolha = {0}", CInt(EFolha.Ferias)), True, Nothing)
+                                                       String.Format(" And TipoFolha = {0}", CInt(TipoFolha.Ferias)), True, Nothing)
             Dim qtd As Single
             Dim fator As Single
             Dim inRetificando As Boolean

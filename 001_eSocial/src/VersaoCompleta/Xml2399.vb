@@ -49,7 +49,7 @@ Friend Class Xml2399
                 $"SELECT h.Codigo, h.Valor, h.Unidades, e.Tipo AS TipoEvento, e.NatRubrica, e.CodIncidIrrf FROM HistFolha AS h INNER JOIN Eventos AS e ON e.Codigo = h.Codigo" &
                 $" WHERE h.FuncionarioID = {mFuncId}" &
                 $" AND {DbHelper.AnoMesToDbString("h.DataCalculo", DataHora.AnoMes(CDate(mFunc.FieldVal("DataRescisao"))), "=")}" &
-                $" AND h.TipoFolha = {CInt(Folha.TipoFolha.Rescisao)}" &
+                $" AND h.TipoFolha = {CInt(TipoFolha.Rescisao)}" &
                 $" ORDER BY h.Codigo", True, Nothing)
 
         ' Dismissals dated before the employer's start of periodic events never carry termination

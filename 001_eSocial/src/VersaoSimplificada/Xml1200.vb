@@ -132,7 +132,7 @@ Friend Class Xml1200
 
         ' The dissídio is applied only in the month of the collective-agreement date.
         mTemDissidioNoMes = Opções.Dissidio.TemDissidio AndAlso
-            DataHora.AnoMes(Opções.Dissidio.DtAcordoColetivo) = Competencia.AnoMes
+            DataHora.AnoMes(Opções.Dissidio.DtAcordoColetivo) = MyApp.Competencia.AnoMes
 
         mEvt.evtRemun.dmDev = New List(Of eSocialEvtRemunDmDev)
 
@@ -200,7 +200,7 @@ Friend Class Xml1200
 
         ' A termination in the current month replaces the monthly payroll block with the
         ' rescission history.
-        If CInt(mFunc.FieldVal("Atividade")) = 3 AndAlso DataHora.AnoMes(mFunc.FieldVal("DataRescisao")) = Competencia.AnoMes Then
+        If CInt(mFunc.FieldVal("Atividade")) = 3 AndAlso DataHora.AnoMes(mFunc.FieldVal("DataRescisao")) = MyApp.Competencia.AnoMes Then
             PagamentoHistorico(TipoFolha.Rescisao)
             Return
         End If
@@ -221,7 +221,7 @@ Friend Class Xml1200
         If DataHora.TemData(dtCalculo) Then
             anoMes = DataHora.AnoMes(dtCalculo)
         Else
-            anoMes = Competencia.AnoMes
+            anoMes = MyApp.Competencia.AnoMes
         End If
 
         rsHistFolha = db.ExecuteDataSet(
@@ -302,7 +302,7 @@ Friend Class Xml1200
 
             rsLcto = db.ExecuteDataSet($"SELECT CodDepto FROM TomLancamentos" &
                 $" WHERE FuncionarioID = {mFuncId}" &
-                $" AND {DbHelper.AnoMesToDbString("DataCalculo", Competencia.AnoMes, "=")}" &
+                $" AND {DbHelper.AnoMesToDbString("DataCalculo", MyApp.Competencia.AnoMes, "=")}" &
                 " GROUP BY CodDepto" &
                 " ORDER BY CodDepto", True, Nothing)
 
@@ -324,7 +324,7 @@ Friend Class Xml1200
                 rsLctoDepto = db.ExecuteDataSet(
                     "SELECT * FROM TomLancamentos" &
                     $" WHERE FuncionarioID = {mFuncId}" &
-                    $" AND {DbHelper.AnoMesToDbString("DataCalculo", Competencia.AnoMes, "=")}" &
+                    $" AND {DbHelper.AnoMesToDbString("DataCalculo", MyApp.Competencia.AnoMes, "=")}" &
                     $" AND CodDepto = {rsLcto.FieldVal("CodDepto")}" &
                     " ORDER BY Codigo", True, Nothing)
 
@@ -346,7 +346,7 @@ Friend Class Xml1200
                 $" AND ff.Codigo NOT IN (SELECT tl.Codigo " &
                 $" FROM TomLancamentos AS tl " &
                 $" WHERE tl.FuncionarioID = ff.FuncionarioID" &
-                $"  AND {DbHelper.AnoMesToDbString("tl.DataCalculo", Competencia.AnoMes, "=")}" &
+                $"  AND {DbHelper.AnoMesToDbString("tl.DataCalculo", MyApp.Competencia.AnoMes, "=")}" &
                 $"  GROUP BY tl.Codigo)" &
                 " ORDER BY ff.Codigo", True, Nothing)
             If rsLctoOutros.RecordCount > 0 Then PagamentoDetalhesLotacao(dmDev, mFunc.FieldVal("CodDepto"), rsLctoOutros, tabelaRubrica)
@@ -480,7 +480,7 @@ Friend Class Xml1200
 
             ' Se a data de calculo for posterior a esta resolução, apurar o imposto de
             ' renda no e-social.
-            If Competencia.AnoMes >= 202107 Then
+            If MyApp.Competencia.AnoMes >= 202107 Then
 
                 ' Resolução 101/2021
                 '
@@ -553,7 +553,7 @@ Friend Class Xml1200
             ' The union's month must be 1–12; otherwise no dissídio block is generated.
             If codConv < 1 OrElse codConv > 12 Then Return
 
-            mesApurAcordo = New Date(Competencia.Ano, codConv, 1)
+            mesApurAcordo = New Date(MyApp.Competencia.Ano, codConv, 1)
 
         End If
 
@@ -591,7 +591,7 @@ Friend Class Xml1200
             ' (rubric 10, Feb), (20, Feb), (10, Mar) gives Feb and Mar.
             listaPeriodos = Opções.
                 Dissidio.Meses.
-                Select(Function(mes) New Date(Competencia.Ano, mes.Mes, 1)).
+                Select(Function(mes) New Date(MyApp.Competencia.Ano, mes.Mes, 1)).
                 Distinct.ToList
         End If
         ideADC.idePeriodo = New List(Of eSocialEvtRemunDmDevIdeADCIdePeriodo)
@@ -673,7 +673,7 @@ Friend Class Xml1200
 
                 ' Se a data de calculo for posterior a esta resolução, apurar o imposto de
                 ' renda no e-social.
-                If Competencia.AnoMes >= 202107 Then
+                If MyApp.Competencia.AnoMes >= 202107 Then
 
                     ' Resolução 101/2021
                     '
@@ -744,7 +744,7 @@ Friend Class Xml1200
                 " UNION" &
                 " SELECT fl.Codigo, fl.Valor, fl.Unidades FROM FuncionarioLancamentos AS fl INNER JOIN Eventos AS e ON e.Codigo = fl.Codigo" &
                 $" WHERE fl.FuncionarioID = {mFuncId}" &
-                $" AND fl.DataCalculo = {DbHelper.DateToDBString(Competencia.Data)}" &
+                $" AND fl.DataCalculo = {DbHelper.DateToDBString(MyApp.Competencia.Data)}" &
                 $" AND e.EntraCalc = {DbHelper.BooleanToDbString(False)}" &
                 $" AND e.TipoRubrica IN ({3}, {4})" &
                 " ORDER BY Codigo", True, Nothing)

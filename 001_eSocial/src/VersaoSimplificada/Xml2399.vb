@@ -254,7 +254,7 @@ Friend Class Xml2399
         ' Only the first vacation row is read. The vacation payroll is reported only when its last
         ' payment month equals the competence month, and it is then looked up in the month of
         ' UltPerFerIni.
-        If DataHora.AnoMes(CDate(ferias("UltPerFerPagto"))) = Competencia.AnoMes Then
+        If DataHora.AnoMes(CDate(ferias("UltPerFerPagto"))) = MyApp.Competencia.AnoMes Then
             '
             PagamentoHistorico(TipoFolha.Ferias, CDate(ferias("UltPerFerIni")))
             '
@@ -282,7 +282,7 @@ Friend Class Xml2399
             '
         Else
             '
-            anoMes = Competencia.AnoMes
+            anoMes = MyApp.Competencia.AnoMes
             '
         End If
         '

@@ -25,6 +25,7 @@ namespace Welralix.Tests
         [XmlElement] public decimal[] vrRubr;
     }
 
+    [Collection("EsocialWs")]
     public class EsocialWsTests
     {
         public const string NsRemun = "http://www.esocial.gov.br/schema/evt/evtRemun/v_S_01_03_00";
@@ -48,8 +49,9 @@ namespace Welralix.Tests
                 return XDocument.Load(resp.GetResponseStream()).Root.Element(S + "Body").Element(svc + operacao + "Response").Element(svc + operacao + "Result").Elements().Single();
         }
 
-        [Fact]
-        public void LoteDaReciboAoEventoAssinadoEOcorrenciasAoAlterado()
+        // Makes and installs the test certificates, takes the employer's as employer and transmitter,
+        // and starts the stand-in on the port given (0: any free one).
+        internal static EsocialWs.Servidor IniciarServidor(int porta)
         {
             string dir = Path.Combine(Environment.GetEnvironmentVariable("HOME"), ".esocialws");
             using (var p = System.Diagnostics.Process.Start(new System.Diagnostics.ProcessStartInfo("bash", Path.Combine(Path.GetDirectoryName(typeof(EsocialWsTests).Assembly.Location), "make-certs.sh")) { UseShellExecute = false }))
@@ -62,8 +64,15 @@ namespace Welralix.Tests
             Assert.Equal(TipoPessoa.Juridica, GerenciadorCertificados.Empregador.TipoPessoa);
             Assert.Equal(Cnpj, GerenciadorCertificados.Empregador.NrInscricao);
 
-            var servidor = new EsocialWs.Servidor(0, new X509Certificate2(Path.Combine(dir, "servidor.pfx"), "esocial"));
+            var servidor = new EsocialWs.Servidor(porta, new X509Certificate2(Path.Combine(dir, "servidor.pfx"), "esocial"));
             new Thread(servidor.Executar) { IsBackground = true }.Start();
+            return servidor;
+        }
+
+        [Fact]
+        public void LoteDaReciboAoEventoAssinadoEOcorrenciasAoAlterado()
+        {
+            var servidor = IniciarServidor(0);
             string url = $"https://localhost:{servidor.Porta}/servicos/empregador/";
 
             var eventos = new[] { "ID1123456780000002024020110000000001", "ID1123456780000002024020110000000002" }.Select(id =>

@@ -498,7 +498,7 @@ Friend Class CBancoDados
 
     Private Function InicioNomeArquivo(ByRef rstrCaminhoCompleto As String) As Short
         Dim i As Short
-        i = InStrRev(rstrCaminhoCompleto, "\")
+        i = InStrRev(rstrCaminhoCompleto, Path.DirectorySeparatorChar)
         Return i + 1
     End Function
 

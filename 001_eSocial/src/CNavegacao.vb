@@ -46,6 +46,22 @@ Friend Class CNavegacao
         Dim sFormCorrente As String = Nothing
         Dim ctlFocoCorrente As Control = Nothing
 
+        ' The names CBancoDados and the combos use, taken as the actions below.
+        Select Case Acao
+            Case ENavegacaoAtualizar.navBDAberto, ENavegacaoAtualizar.navCorrente, ENavegacaoAtualizar.navRefreshListaEmpresas
+                Acao = ENavegacaoAtualizar.navPopulaEmpresa
+            Case ENavegacaoAtualizar.navBDPrestesFechar
+                Acao = ENavegacaoAtualizar.navFechaBD
+            Case ENavegacaoAtualizar.navSelecao, ENavegacaoAtualizar.navParticipantes
+                Acao = ENavegacaoAtualizar.navMovimentoFalso
+            Case ENavegacaoAtualizar.navEmpresa
+                Acao = ENavegacaoAtualizar.navEmpresaFindFirst
+            Case ENavegacaoAtualizar.navMatricula, ENavegacaoAtualizar.navFuncionario
+                Acao = ENavegacaoAtualizar.navFuncionarioFindFirst
+            Case ENavegacaoAtualizar.navRefreshListaFuncionarios
+                Acao = ENavegacaoAtualizar.navEmpresaCorrente
+        End Select
+
         'Memoriza o último form/control ativo
         If System.Windows.Forms.Form.ActiveForm IsNot Nothing Then
             sFormCorrente = System.Windows.Forms.Form.ActiveForm.Name

@@ -79,6 +79,13 @@ Partial Friend Class MdiEsocial
             Return
         End If
 
+        Iniciar()
+    End Sub
+
+    ''' <summary>
+    ''' What the main window does once the licence check in MdiEsocial_Load has passed.
+    ''' </summary>
+    Friend Sub Iniciar()
         MyApp.Init(Me)
 
         ' Seção parcialmente baseada no código gerado pelo assistente de BDs
@@ -90,6 +97,7 @@ Partial Friend Class MdiEsocial
 
         gclsBancoDados = New CBancoDados
         gclsNavegacao = New CNavegacao
+        MyApp.nav = gclsNavegacao
 
         With gclsBancoDados
             .NomeArquivoINI = MyApp.ArquivoIni

@@ -4,7 +4,7 @@ Module modFiles
 
     Private Const mcstrNomeModulo As String = "modFiles"
 
-    Private Const mcBarraInv As String = "\"
+    Private ReadOnly mcBarraInv As String = Path.DirectorySeparatorChar
     Private Const mcDoisPontos As String = ":"
     Private Const mcBarraBarra As String = "\\"
 

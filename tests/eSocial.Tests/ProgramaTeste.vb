@@ -1,0 +1,139 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Windows.Forms
+
+''' <summary>
+''' The program behind the licence check, for tests of its jobs: the main window with its Load (the licence check)
+''' left unwired and MdiEsocial.Iniciar run (what Load does once the check passes), on a database file made from
+''' Schema.sql and an INI of its own (MyApp.ArquivoIni under Pasta). The modal windows the jobs open are answered
+''' from Respostas in order; message boxes are closed and their texts kept in Mensagens; any other window with no
+''' answer queued is closed. Make and dispose it inside one test (forms and default instances belong to the thread).
+''' </summary>
+Friend Class ProgramaTeste
+    Implements IDisposable
+
+    Public ReadOnly Pasta As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
+    Public ReadOnly ArquivoBd As String = Path.Combine(Pasta, "esocial.mdb")
+    Public ReadOnly Mdi As New MdiEsocial
+    Public ReadOnly Respostas As New Queue(Of Action(Of Form))
+    Public ReadOnly Mensagens As New List(Of String)
+    Private ReadOnly _xdg As String = Environment.GetEnvironmentVariable("XDG_DATA_HOME")
+    Private WithEvents _timer As New Timer With {.Interval = 50}
+    Private _respondida As Form
+
+    ''' <summary>
+    ''' Makes the database (Monitor.DataCorrente = competencia) and, with iniciar, starts the program (an INI or rows
+    ''' the start should see go in before Iniciar).
+    ''' </summary>
+    Public Sub New(Optional iniciar As Boolean = True, Optional competencia As Date = #3/1/2024#)
+        Directory.CreateDirectory(Path.Combine(Pasta, "Welralix"))
+        Environment.SetEnvironmentVariable("XDG_DATA_HOME", Pasta)
+        File.WriteAllBytes(ArquivoBd, {})
+        Executar(File.ReadAllText(Path.Combine(Path.GetDirectoryName(GetType(ProgramaTeste).Assembly.Location), "Schema.sql")))
+        Executar("UPDATE Monitor SET DataCorrente = ?", competencia)
+        RemoveHandler Mdi.Load, DirectCast([Delegate].CreateDelegate(GetType(EventHandler), Mdi, "MdiEsocial_Load"), EventHandler)
+        _timer.Start()
+        If iniciar Then Me.Iniciar()
+    End Sub
+
+    Public Sub Iniciar()
+        Mdi.Iniciar()
+        For Each saida In {MyApp.PastaSaida, MyApp.PastaModelos, MyApp.PastaSistema}
+            Directory.CreateDirectory(saida)
+        Next
+    End Sub
+
+    ''' <summary>Runs SQL with ? parameters: on the program's connection while a database is open, else on the file.</summary>
+    Public Function Executar(sql As String, ParamArray valores() As Object) As Integer
+        Dim db = If(gclsBancoDados?.BancoDados, New AdoNetDatabase)
+        If db.Connection Is Nothing Then db.OpenDatabase(DbHelper.JetConnStr(ArquivoBd))
+        Using cmd = db.Connection.CreateCommand()
+            cmd.CommandText = sql
+            For Each valor In valores
+                Dim p = cmd.CreateParameter()
+                p.Value = valor
+                cmd.Parameters.Add(p)
+            Next
+            Executar = cmd.ExecuteNonQuery()
+        End Using
+        If db IsNot gclsBancoDados?.BancoDados Then db.CloseDatabase()
+    End Function
+
+    ''' <summary>One row; the properties of valores name the columns, e.g. New With {.Empresa = 1, .Nome = "A"}.</summary>
+    Public Sub Inserir(tabela As String, valores As Object)
+        Dim campos = valores.GetType().GetProperties()
+        Executar($"INSERT INTO {tabela} ({String.Join(", ", campos.Select(Function(c) c.Name))}) VALUES ({String.Join(", ", campos.Select(Function(c) "?"))})",
+                 campos.Select(Function(c) c.GetValue(valores)).ToArray())
+    End Sub
+
+    ''' <summary>Opens the file as one named on the command line is opened, logging in (first login: Operador, no password).</summary>
+    Public Function Abrir(Optional usuario As String = "Operador", Optional senha As String = "") As Boolean
+        Respostas.Enqueue(Entrar(usuario, senha))
+        Return gclsBancoDados.CarregaBancoDados(EOperacoesCarregaBD.cbdCompleto, ArquivoBd)
+    End Function
+
+    Public Shared Function Entrar(usuario As String, senha As String) As Action(Of Form)
+        Return Sub(f)
+                   Dim login = DirectCast(f, frmSenhaEntrada)
+                   login.txtNomeUsuario.Text = usuario
+                   login.txtSenhaUsuario.Text = senha
+                   login.cmdOK.PerformClick()
+               End Sub
+    End Function
+
+    ''' <summary>
+    ''' Ticks the employer (tree key: the CNPJ root) and its companies (all when none given) in the tool-strip
+    ''' drop-down and presses OK.
+    ''' </summary>
+    Public Sub SelecionarEmpregador(raiz As String, ParamArray empresas() As Short)
+        Dim controle = Mdi.EmpregadorDropDown
+        Respostas.Enqueue(Sub(f)
+                              Dim no = controle.trvEmpregadores.Nodes(raiz)
+                              no.Checked = True
+                              For Each empresa As TreeNode In no.Nodes
+                                  If empresas.Length = 0 OrElse empresas.Contains(CType(empresa.Tag, EmpregadorEmpresas).CodEmpresa) Then empresa.Checked = True
+                              Next
+                              controle.btnOK.PerformClick()
+                          End Sub)
+        Clicar(controle)
+    End Sub
+
+    Public Shared Sub Clicar(controle As Control)
+        GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(controle, {EventArgs.Empty})
+    End Sub
+
+    ' A message box is closed; another modal window gets the next answer after this tick, so that the windows it
+    ' opens in turn are answered too.
+    Private Sub Responder() Handles _timer.Tick
+        Dim janela = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Modal AndAlso f.Visible)
+        If janela Is Nothing OrElse janela Is _respondida Then Return
+        _respondida = janela
+        RemoveHandler janela.VisibleChanged, AddressOf Fechada
+        AddHandler janela.VisibleChanged, AddressOf Fechada
+        Dim texto = janela.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+        If texto IsNot Nothing Then
+            Mensagens.Add(CStr(texto.GetValue(janela)))
+            janela.Close()
+        ElseIf Respostas.Count > 0 Then
+            Dim resposta = Respostas.Dequeue()
+            janela.BeginInvoke(Sub() resposta(janela))
+        Else
+            janela.Close()
+        End If
+    End Sub
+
+    Private Sub Fechada(sender As Object, e As EventArgs)
+        If sender Is _respondida AndAlso Not _respondida.Visible Then _respondida = Nothing
+    End Sub
+
+    ''' <summary>Sair: FormClosing and FormClosed run (navigation closed, CBancoDados.Finalizar, MyApp.Terminate).</summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If Not Mdi.IsDisposed Then
+            Mdi.Show()
+            Mdi.Close()
+        End If
+        _timer.Dispose()
+        Environment.SetEnvironmentVariable("XDG_DATA_HOME", _xdg)
+        Directory.Delete(Pasta, True)
+    End Sub
+End Class

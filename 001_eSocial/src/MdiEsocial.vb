@@ -41,7 +41,7 @@ Partial Friend Class MdiEsocial
     End Sub
 
     Private Sub FecharMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FecharMenuItem.Click
-        gclsBancoDados.CarregaBancoDados(EOperacoesCarregaBD.cbdFechaBD, "", "")
+        gclsBancoDados.CarregaBancoDados(EOperacoesCarregaBD.cbdFechaBD, "", "", EOpcoesCarregaBD.cbdFecharDefinitivamente)
     End Sub
 
     Private Sub RecentesMenuItem_DropDownItemClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ToolStripItemClickedEventArgs) Handles RecentesMenuItem.DropDownItemClicked

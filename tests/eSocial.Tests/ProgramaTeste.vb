@@ -98,6 +98,21 @@ Friend Class ProgramaTeste
         Clicar(controle)
     End Sub
 
+    ''' <summary>Picks a file in the open/save dialog (Mono's FileDialog: its name box and Open button).</summary>
+    Public Shared Function EscolherArquivo(caminho As String) As Action(Of Form)
+        Return Sub(f)
+                   Dim campo = Function(nome As String) GetType(FileDialog).GetField(nome, BindingFlags.NonPublic Or BindingFlags.Instance)
+                   Dim dialogo = f.GetType().GetFields(BindingFlags.NonPublic Or BindingFlags.Instance).First(Function(c) GetType(CommonDialog).IsAssignableFrom(c.FieldType)).GetValue(f)
+                   CType(campo("fileNameComboBox").GetValue(dialogo), ComboBox).Text = caminho
+                   CType(campo("openSaveButton").GetValue(dialogo), Button).PerformClick()
+               End Sub
+    End Function
+
+    ''' <summary>A section of the program's INI (MyApp.ArquivoIni), also before Iniciar.</summary>
+    Public Function Ini(secao As String) As CAdmINI
+        Return New CAdmINI With {.NomeArquivo = Path.Combine(Pasta, "Welralix", "Welralix.ini"), .NomeSecao = secao}
+    End Function
+
     Public Shared Sub Clicar(controle As Control)
         GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(controle, {EventArgs.Empty})
     End Sub

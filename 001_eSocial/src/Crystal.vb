@@ -8,6 +8,14 @@ Class CrystalHelper
     Private _sqlConnectionInfo As ConnectionInfo
 
     Public Shared Sub ShowReportDialog(reportForm As Form, Optional owner As Form = Nothing)
+        ' Mono closes a modal form (FormClosed, where the dialogs dispose themselves) as soon as a
+        ' button sets its DialogResult, before the button's Click handler runs; the handler then read
+        ' closed recordsets, and a message box it showed kept ShowDialog from returning. OK sets the
+        ' result after its handler instead, as on Windows.
+        For Each ok In reportForm.Controls.OfType(Of Button)().Where(Function(b) b.DialogResult = DialogResult.OK).ToList()
+            ok.DialogResult = DialogResult.None
+            AddHandler ok.Click, Sub() reportForm.DialogResult = DialogResult.OK
+        Next
         reportForm.ShowDialog(owner)
 
         ' After the modal form closes, the last open form is brought to the front only if it is a

@@ -24,8 +24,8 @@ Class RelConferirCP
     ''' </summary>
     Private mTemDiferenca As Boolean
     ''' <summary>
-    ''' Parallel per-employee buffers indexed 1 to 30 (slot 0 is never written), so one employee can
-    ''' hold at most 30 return rows; they are refilled for every employee.
+    ''' Parallel per-employee buffers indexed from 1 (slot 0 is never written), sized anew for each
+    ''' employee to its count of return rows.
     ''' </summary>
     Private mtipoValor(30) As Long
     Private mTomador(30) As String
@@ -133,6 +133,7 @@ Class RelConferirCP
                                     String.Format(" AND DtCompetencia = {0}", DbHelper.DateToDBString(MyApp.Competencia.Data)), _
                                     " AND TipoEvento=5001")
         Dim rsEvt As AdoNetRecordset = MyApp.db.ExecuteDataSet(Filtro, True, Nothing)
+        ReDim mtipoValor(rsEvt.RecordCount), mTomador(rsEvt.RecordCount), mDescricao(rsEvt.RecordCount), mVlreSocial(rsEvt.RecordCount), mVlrFolha(rsEvt.RecordCount)
 
         Dim j As Integer
         j = 0

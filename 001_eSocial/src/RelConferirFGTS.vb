@@ -26,7 +26,7 @@ Class RelConferirFGTS
 
     ''' <summary>
     ''' Parallel arrays filled per employee by Verificar5003, from index 1 up to that employee's row
-    ''' count; slots past that count are left over from earlier employees and are not read.
+    ''' count, to which they are sized anew for each employee.
     ''' </summary>
     Dim mTomadorEmpresa As String
     Dim mtipoValor(20) As Long
@@ -136,6 +136,7 @@ Class RelConferirFGTS
                     String.Format(" WHERE FuncionarioID = {0}", mFuncId) &
                     String.Format(" AND DtCompetencia = {0}", DbHelper.DateToDBString(MyApp.Competencia.Data)) &
                     " AND TipoEvento=5003", True)
+        ReDim mtipoValor(R.RecordCount), mTomador(R.RecordCount), mDescricao(R.RecordCount), mVlreSocial(R.RecordCount), mVlrFolha(R.RecordCount)
 
         Dim cont As Integer
         Dim tpValor As Integer
@@ -149,7 +150,7 @@ Class RelConferirFGTS
             tpValor = CLng(R("TipoValor"))
             mtipoValor(cont) = tpValor
             mDescricao(cont) = ObterDescricaoTipoValorFGTS(tpValor)
-            mTomador(cont) = mTemTomadorEmpresa ' salva se tem tomador empresa
+            mTomador(cont) = mTomadorEmpresa ' salva o tomador empresa
             Dim VlrEsocial = CDec(R("Valor"))
             Dim VlrDesconto As Decimal
             VlrDesconto = CDec(R("ValorDesconto"))

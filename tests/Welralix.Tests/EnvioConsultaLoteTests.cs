@@ -4,6 +4,7 @@ using System.IO;
 using System.Linq;
 using System.Reflection;
 using System.Threading;
+using Welralix.DAL;
 using Welralix.DAL.Models;
 using Welralix.Sped;
 using Welralix.Sped.Esocial;
@@ -31,12 +32,22 @@ namespace Welralix.Tests
         static RetornoEvento.eSocial Retorno(RetornoProcessamentoLote.eSocial ret, string id) =>
             Xml.DeserializeFromXmlNode<RetornoEvento.eSocial>(ret.retornoProcessamentoLoteEventos.retornoEventos.evento.Single(e => e.Id == id).retornoEvento);
 
+        // Both events are S-1200s of the employee 5 (registration 12, category 101), stored in a database made from
+        // Schema.sql: the batch, the receipt, the occurrence and the S-5001/S-5003 totals.
         [Fact]
         public void LoteEventosEnviaEConsultaReciboOcorrenciasETotais()
         {
             _ = Servidor.Value;
+            string arquivo = Path.GetTempFileName();
+            var db = JetSqlite.JetSqliteFactory.Instance.CreateConnection();
+            db.ConnectionString = $"Provider=Microsoft.Jet.OLEDB.4.0;Data Source={arquivo};";
+            db.Open();
+            object Sql(string sql) { using (var cmd = db.CreateCommand()) { cmd.CommandText = sql; return cmd.ExecuteScalar(); } }
+            Sql(File.ReadAllText(Path.Combine(Path.GetDirectoryName(GetType().Assembly.Location), "Schema.sql")) +
+                "INSERT INTO Funcionarios (FuncionarioID, Empresa, Matricula, CategTrabalhadorEsocial) VALUES (5, 1, 12, 101)");
+            DbConnector.SetConnection(db, JetSqlite.JetSqliteFactory.Instance);
             var ger = new GerenciadorLote(GrupoEnvio.Periodicos, Empregador, new IdePessoa(1, GerenciadorCertificados.Transmissor.NrInscricao));
-            foreach (var id in new[] { IdAssinado, IdAlterado }) ger.AdicionarEvento(Evento(id), new EsocialMsgEvento { IdEvento = id });
+            foreach (var id in new[] { IdAssinado, IdAlterado }) ger.AdicionarEvento(Evento(id), new EsocialMsgEvento { IdEvento = id, TipoEvento = 1200, IdRegistroWelralix = 5, DescrRegistroWelralix = "12-JOSE" });
             var lote = ger.Lotes.Single();
             var eventos = ((EnvioLoteEventos.eSocial)typeof(LoteEventos).GetField("_lote", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(lote)).envioLoteEventos.eventos.evento;
             eventos[1].Any.GetElementsByTagName("vrRubr")[0].InnerText = "9000.50";
@@ -55,6 +66,20 @@ namespace Welralix.Tests
             var recusado = Retorno(lote.RetornoProcessamento, IdAlterado).retornoEvento;
             Assert.Null(recusado.recibo);
             Assert.Equal(142, recusado.processamento.ocorrencias.Single().codigo);
+
+            Assert.Equal($"2 {lote.ProtocoloEnvio}", Sql("SELECT Status & ' ' & ProtocoloEnvio FROM EsocialMsgLotes"));
+            Assert.Equal(Retorno(lote.RetornoProcessamento, IdAssinado).retornoEvento.recibo.nrRecibo, Sql($"SELECT NrRecibo FROM EsocialMsgEventos WHERE IdEvento = '{IdAssinado}'"));
+            Assert.Equal(142, Convert.ToInt32(Sql($"SELECT o.Codigo FROM EsocialMsgEventosOcorrencias AS o INNER JOIN EsocialMsgEventos AS e ON e.Id = o.IdEsocialMsgEvento WHERE e.IdEvento = '{IdAlterado}' AND e.NrRecibo IS NULL")));
+            using (var cmd = db.CreateCommand())
+            {
+                cmd.CommandText = "SELECT TipoEvento, TipoValor, CodDepto, FuncionarioID, DtCompetencia, Valor FROM EsocialMsgEventoRetorno ORDER BY TipoEvento";
+                var totais = new System.Data.DataTable();
+                totais.Load(cmd.ExecuteReader());
+                Assert.Equal(new[] { "5001 110 1 5 01/01/2024 00:00:00 1200.5", "5003 1 1 5 01/01/2024 00:00:00 1200.5" },
+                    totais.Rows.Cast<System.Data.DataRow>().Select(r => string.Join(" ", r.ItemArray.Select(v => Convert.ToString(v, System.Globalization.CultureInfo.InvariantCulture)))));
+            }
+            db.Dispose();
+            File.Delete(arquivo);
         }
 
         [Fact]

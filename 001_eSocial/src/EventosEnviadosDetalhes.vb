@@ -68,6 +68,8 @@ Public Class EventosEnviadosDetalhes
 
         Else
             webXml.Navigate(caminhoArquivo)
+            ' Mono's browser control has no engine and shows nothing: there the desktop's viewer opens the file (xdg-open).
+            If Environment.OSVersion.Platform = PlatformID.Unix Then Diagnostics.Process.Start("xdg-open", $"""{caminhoArquivo.Replace("\", "/")}""")
 
         End If
     End Sub
@@ -81,7 +83,12 @@ Public Class EventosEnviadosDetalhes
 
     Private Sub AbrirLocalArquivo(ByVal caminhoArquivo As String)
         ' The /select switch opens the folder with the file highlighted. The quotes keep a path
-        ' with spaces as one argument.
+        ' with spaces as one argument. Explorer is Windows's: elsewhere the desktop's file manager
+        ' opens the folder (xdg-open).
+        If Environment.OSVersion.Platform = PlatformID.Unix Then
+            Diagnostics.Process.Start("xdg-open", $"""{Path.GetDirectoryName(caminhoArquivo).Replace("\", "/")}""")
+            Return
+        End If
         Diagnostics.Process.Start("explorer.exe", String.Format("/select,""{0}""", caminhoArquivo))
     End Sub
 

@@ -10,6 +10,7 @@
 set -euo pipefail
 dir=${1:-$HOME/.esocialws}; cnpj=${2:-12345678000195}; pw=esocial
 mkdir -p "$dir"; cd "$dir"
+exec 9>.lock; flock 9   # the C# and VB test runs may call this at once
 leaf() { # name subject extensions
   openssl req -newkey rsa:2048 -nodes -keyout "$1.key" -out "$1.csr" -subj "$2" 2>/dev/null
   printf '%b\n' "$3" > "$1.ext"

@@ -21,6 +21,15 @@ Friend Class ProgramaTeste
     Private WithEvents _timer As New Timer With {.Interval = 50}
     Private _respondida As Form
 
+    ' xunit's test AppDomain has no entry assembly, which 004's IdeEvento reads: running an exe's Main in the domain
+    ' sets one (the web-service stand-in's, which stops at once without arguments).
+    Shared Sub New()
+        Try
+            AppDomain.CurrentDomain.ExecuteAssembly(GetType(EsocialWs.Servidor).Assembly.Location)
+        Catch ex As IndexOutOfRangeException
+        End Try
+    End Sub
+
     ''' <summary>
     ''' Makes the database (Monitor.DataCorrente = competencia) and, with iniciar, starts the program (an INI or rows
     ''' the start should see go in before Iniciar).

@@ -174,7 +174,8 @@ Public Class ChdMensageria
     ''' <summary>
     ''' Both fields are cleared first and the version is set last. Every TextChanged before that
     ''' exits in FiltrarEventos on an empty field, so the list is rebuilt once, with both values in
-    ''' place.
+    ''' place. Mono's drop-down lists raise no TextChanged for these assignments, so the list is
+    ''' rebuilt at the end as well.
     ''' </summary>
     Public Sub FiltroDeEventosPadrao()
 
@@ -186,6 +187,7 @@ Public Class ChdMensageria
         'Um filtro padrão é aplicado
         Me.cboFiltro.Text = mcFiltroPersonalizado
         Me.cboVersao.Text = mcVersaoS1
+        FiltrarEventos()
 
         Me.Focus()
         Me.optEnviar.Focus()

@@ -758,8 +758,8 @@ TimeToSeconds_Err:
     End Function
 
     Public Function TemData(valor As Date) As Boolean
-        ' Date.MinValue, the default of an unset Date, also counts as no date.
-        Return valor <> gcdtmZero AndAlso valor > Date.MinValue
+        ' Date.MinValue (an unset Date), gcdtmZero and #1/1/1900#, the "no date" of the messaging code, count as no date.
+        Return valor > #1/1/1900#
     End Function
 
     ' Função auxiliar para converter string para DateTime

@@ -197,7 +197,7 @@ namespace JetSqlite
         private const RegexOptions I = RegexOptions.IgnoreCase;
         private static readonly Regex Top = new Regex(@"^\s*SELECT\s+TOP\s+(\d+)\s+", I);
         private static readonly Regex Literal = new Regex("('(?:[^']|'')*')");
-        private static readonly Regex Date = new Regex(@"#(\d{1,2})/(\d{1,2})/(\d{4})(?:\s+(\d{1,2}):(\d{1,2}):(\d{1,2}))?#");
+        private static readonly Regex Date = new Regex(@"#(\d{1,2})/(\d{1,2})/(\d{1,4})(?:\s+(\d{1,2}):(\d{1,2}):(\d{1,2}))?#");
         private static readonly (Regex, string)[] Rules =
         {
             (new Regex(@"\bDELETE\s+\*\s+FROM\b", I), "DELETE FROM"),
@@ -215,12 +215,14 @@ namespace JetSqlite
             string[] parts = Literal.Split(sql);
             for (int i = 0; i < parts.Length; i += 2)
             {
-                parts[i] = Date.Replace(parts[i], m => new DateTime(int.Parse(m.Groups[3].Value), int.Parse(m.Groups[1].Value), int.Parse(m.Groups[2].Value),
+                parts[i] = Date.Replace(parts[i], m => new DateTime(Y(m.Groups[3]), int.Parse(m.Groups[1].Value), int.Parse(m.Groups[2].Value),
                     N(m.Groups[4]), N(m.Groups[5]), N(m.Groups[6])).ToString("\\'yyyy-MM-dd HH:mm:ss\\'"));
                 foreach (var (regex, replacement) in Rules) parts[i] = regex.Replace(parts[i], replacement);
             }
             return string.Concat(parts);
         }
         private static int N(Group g) => g.Success ? int.Parse(g.Value) : 0;
+        // A one- or two-digit year is Jet's 1930-2029 window (#1/1/1# is 1 January 2001).
+        private static int Y(Group g) => int.Parse(g.Value) + (g.Length > 2 ? 0 : int.Parse(g.Value) < 30 ? 2000 : 1900);
     }
 }

@@ -3,7 +3,7 @@ Imports Welralix.Sped.Esocial.VersaoSimplificada
 Namespace VersaoSimplificada
 ''' <summary>
 ''' Builds one work-accident (S-2210) event per filter item and adds them all to a single
-''' periodic-events batch.
+''' non-periodic-events batch.
 ''' </summary>
 Friend Class Xml2210
     Inherits XmlEventoBase
@@ -15,7 +15,7 @@ Friend Class Xml2210
             mGuia.MsgRotinaCriacaoXml = "Nenhuma Comunicação de Acidente de Trabalho (CAT) para enviar."
             Return False
         End If
-        mGuia.CriarGerenciadorLote(Welralix.Sped.Esocial.GrupoEnvio.EventosPeriodicos)
+        mGuia.CriarGerenciadorLote(Welralix.Sped.Esocial.GrupoEnvio.EventosNaoPeriodicos)
         For Each item As ItemFiltro In mGuia.Filtro
             ' Stops at the first record that fails, so later items in the filter are not
             ' processed.

@@ -3,7 +3,7 @@ Imports Welralix.Sped.Esocial.VersaoSimplificada
 Namespace VersaoSimplificada
 ''' <summary>
 ''' Builds one reinstatement (S-2298) event per filter item and adds them all to a single
-''' periodic-events batch.
+''' non-periodic-events batch.
 ''' </summary>
 Friend Class Xml2298
     Inherits XmlEventoBase
@@ -13,7 +13,7 @@ Friend Class Xml2298
             mGuia.MsgRotinaCriacaoXml = "Nenhuma reintegração para enviar."
             Return False
         End If
-        mGuia.CriarGerenciadorLote(Welralix.Sped.Esocial.GrupoEnvio.EventosPeriodicos)
+        mGuia.CriarGerenciadorLote(Welralix.Sped.Esocial.GrupoEnvio.EventosNaoPeriodicos)
         For Each item As ItemFiltro In mGuia.Filtro
             ' Stops at the first worker that fails, so later items are not processed.
             If Not GerarRegistro(item) Then Return False

@@ -682,11 +682,11 @@ Public Class ChdMensageria
     Private Sub optRotinaMensal_CheckedChanged(sender As Object, e As EventArgs)
 
     End Sub
-    Private Sub cboFiltro_TextChanged(sender As Object, e As EventArgs) Handles cboFiltro.TextChanged
+    Private Sub cboFiltro_TextChanged(sender As Object, e As EventArgs) Handles cboFiltro.TextChanged, cboFiltro.SelectedIndexChanged
         FiltrarEventos()
     End Sub
 
-    Private Sub cboVersao_TextChanged(sender As Object, e As EventArgs) Handles cboVersao.TextChanged
+    Private Sub cboVersao_TextChanged(sender As Object, e As EventArgs) Handles cboVersao.TextChanged, cboVersao.SelectedIndexChanged
         FiltrarEventos()
     End Sub
 

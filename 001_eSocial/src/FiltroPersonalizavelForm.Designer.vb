@@ -131,7 +131,6 @@ Partial Class FiltroPersonalizavelForm
         Me.dgvFiltro.RowHeadersDefaultCellStyle = DataGridViewCellStyle8
         Me.dgvFiltro.RowHeadersVisible = False
         Me.dgvFiltro.RowTemplate.Height = 24
-        Me.dgvFiltro.SelectionMode = System.Windows.Forms.DataGridViewSelectionMode.ColumnHeaderSelect
         Me.dgvFiltro.Size = New System.Drawing.Size(912, 397)
         Me.dgvFiltro.TabIndex = 1
         '
@@ -151,6 +150,7 @@ Partial Class FiltroPersonalizavelForm
         Me.Selecionado.DataPropertyName = "Selecionado"
         Me.Selecionado.HeaderText = ""
         Me.Selecionado.Name = "Selecionado"
+        Me.Selecionado.SortMode = System.Windows.Forms.DataGridViewColumnSortMode.NotSortable
         Me.Selecionado.Width = 50
         '
         'NomeTabela
@@ -169,6 +169,8 @@ Partial Class FiltroPersonalizavelForm
         Me.DescricaoRegistro.ReadOnly = True
         Me.DescricaoRegistro.SortMode = System.Windows.Forms.DataGridViewColumnSortMode.NotSortable
         Me.DescricaoRegistro.Width = 300
+        ' Set once no column sorts automatically: Mono checks that here, not at EndInit.
+        Me.dgvFiltro.SelectionMode = System.Windows.Forms.DataGridViewSelectionMode.ColumnHeaderSelect
         '
         'FiltroPersonalizavelForm
         '

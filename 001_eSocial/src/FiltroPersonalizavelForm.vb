@@ -497,6 +497,11 @@ Friend Class FiltroPersonalizavelForm
     End Sub
 
     Private Sub dgvFiltro_CellFormatting(sender As Object, e As DataGridViewCellFormattingEventArgs) Handles dgvFiltro.CellFormatting
+        ' The Recibo combo shows the event's name, as its DisplayMember does (Mono otherwise formats the cell through the
+        ' enum's converter, which refuses 0, no event).
+        If dgvFiltro.Columns(e.ColumnIndex).Name <> "OrigemRecibo" Then Return
+        e.Value = Eventos.ObterNome(CType(e.Value, EsocialTipoEvento))
+        e.FormattingApplied = True
     End Sub
 
     Private Sub dgvFiltro_KeyUp(sender As Object, e As KeyEventArgs) Handles dgvFiltro.KeyUp

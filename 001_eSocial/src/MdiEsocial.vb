@@ -362,7 +362,7 @@ Partial Friend Class MdiEsocial
     End Sub
 
     Private Sub AjudaGalsaViaToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles AjudaGalsaViaToolStripMenuItem.Click
-        Process.Start("http://ajuda.velquim.example/")
+        AbrirNoNavegador("http://ajuda.velquim.example/")
     End Sub
 
     Private Sub TabelasDoESocial2402ToolStripMenuItem_Click(sender As Object, e As EventArgs)
@@ -400,24 +400,24 @@ Partial Friend Class MdiEsocial
     End Sub
 
     Private Sub AjudaDocManualEsocial_Click(sender As Object, e As EventArgs) Handles AjudaDocManualEsocial.Click
-        Process.Start("https://www.gov.br/esocial/pt-br/documentacao-tecnica/documentacao-tecnica")
+        AbrirNoNavegador("https://www.gov.br/esocial/pt-br/documentacao-tecnica/documentacao-tecnica")
     End Sub
 
     Private Sub AjudaDCTFWeb_Click(sender As Object, e As EventArgs) Handles AjudaDCTFWeb.Click
-        Process.Start("https://cav.receita.fazenda.gov.br/")
+        AbrirNoNavegador("https://cav.receita.fazenda.gov.br/")
     End Sub
 
 
     Private Sub AjudaGRFGTS_Click(sender As Object, e As EventArgs) Handles AjudaGRFGTS.Click
-        Process.Start("https://fgtsdigital.sistema.gov.br/portal/login")
+        AbrirNoNavegador("https://fgtsdigital.sistema.gov.br/portal/login")
     End Sub
 
     Private Sub AjudaEsocialWeb_Click(sender As Object, e As EventArgs) Handles AjudaEsocialWeb.Click
-        Process.Start("https://login.esocial.gov.br/")
+        AbrirNoNavegador("https://login.esocial.gov.br/")
     End Sub
 
     Private Sub AjudaDocManualDCTFWeb_Click(sender As Object, e As EventArgs) Handles AjudaDocManualDCTFWeb.Click
-        Process.Start("https://www.gov.br/receitafederal/pt-br/centrais-de-conteudo/publicacoes/manuais/manual-dctfweb/manual-dctfweb-fevereiro-2023.pdf/view")
+        AbrirNoNavegador("https://www.gov.br/receitafederal/pt-br/centrais-de-conteudo/publicacoes/manuais/manual-dctfweb/manual-dctfweb-fevereiro-2023.pdf/view")
     End Sub
 
 
@@ -427,32 +427,44 @@ Partial Friend Class MdiEsocial
 
 
     Private Sub AjudaDocProcuraçãoEletrônica_Click(sender As Object, e As EventArgs) Handles AjudaDocProcuraçãoEletrônica.Click
-        Process.Start("https://www.gov.br/esocial/pt-br/acesso-ao-sistema/orientacoes-assinatura-digital-e-procuracao-eletronica")
+        AbrirNoNavegador("https://www.gov.br/esocial/pt-br/acesso-ao-sistema/orientacoes-assinatura-digital-e-procuracao-eletronica")
     End Sub
 
     Private Sub AjudaDocManualEFDReinf_Click(sender As Object, e As EventArgs) Handles AjudaDocManualEFDReinf.Click
-        Process.Start("https://suporte.velquim.example/LayOuts/EFD-Reinf/Manual%20da%20EFD-Reinf%20vers%c3%a3o%202.1.1.1.pdf")
+        AbrirNoNavegador("https://suporte.velquim.example/LayOuts/EFD-Reinf/Manual%20da%20EFD-Reinf%20vers%c3%a3o%202.1.1.1.pdf")
     End Sub
 
     Private Sub AjudaDocSuporteGalsaVia_Click(sender As Object, e As EventArgs) Handles AjudaDocSuporteGalsaVia.Click
-        Process.Start("http://suporte.velquim.example/")
+        AbrirNoNavegador("http://suporte.velquim.example/")
     End Sub
 
 
     Private Sub CAEPFToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles CAEPFToolStripMenuItem.Click
-        Process.Start("https://www.gov.br/pt-br/servicos/consultar-atividade-economica-pessoa-fisica")
+        AbrirNoNavegador("https://www.gov.br/pt-br/servicos/consultar-atividade-economica-pessoa-fisica")
     End Sub
 
     Private Sub CNOToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles CNOToolStripMenuItem.Click
-        Process.Start("https://www.gov.br/pt-br/servicos/migrar-cadastro-especifico-do-inss-cei-para-cadastro-nacional-de-obras")
+        AbrirNoNavegador("https://www.gov.br/pt-br/servicos/migrar-cadastro-especifico-do-inss-cei-para-cadastro-nacional-de-obras")
     End Sub
 
     Private Sub SuporteDaDCTFWebToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles SuporteDaDCTFWebToolStripMenuItem.Click
-        Process.Start("https://www.gov.br/receitafederal/pt-br/assuntos/orientacao-tributaria/declaracoes-e-demonstrativos/DCTFWeb")
+        AbrirNoNavegador("https://www.gov.br/receitafederal/pt-br/assuntos/orientacao-tributaria/declaracoes-e-demonstrativos/DCTFWeb")
     End Sub
 
     Private Sub SuporteDaEFDReinfToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles SuporteDaEFDReinfToolStripMenuItem.Click
-        Process.Start("http://sped.rfb.gov.br/projeto/show/1196")
+        AbrirNoNavegador("http://sped.rfb.gov.br/projeto/show/1196")
+    End Sub
+
+    ''' <summary>
+    ''' Hands the address to the system's browser. Mono 6.6 to 6.12 refuses an address in Process.Start (it no
+    ''' longer passes it on to xdg-open), so there xdg-open gets it directly.
+    ''' </summary>
+    Private Shared Sub AbrirNoNavegador(url As String)
+        Try
+            Process.Start(url)
+        Catch ex As System.ComponentModel.Win32Exception When Type.GetType("Mono.Runtime") IsNot Nothing
+            Process.Start("xdg-open", url)
+        End Try
     End Sub
 
     Private Sub VerificarAtualizacoesToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles VerificarAtualizacoesToolStripMenuItem.Click
@@ -609,7 +621,7 @@ Partial Friend Class MdiEsocial
 
 
     Private Sub LayoutsToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles LayoutsToolStripMenuItem.Click
-        Process.Start("https://www.gov.br/esocial/pt-br/documentacao-tecnica/leiautes-esocial-v-1-2-nt-02-2024/index.html")
+        AbrirNoNavegador("https://www.gov.br/esocial/pt-br/documentacao-tecnica/leiautes-esocial-v-1-2-nt-02-2024/index.html")
 
     End Sub
 
@@ -618,7 +630,7 @@ Partial Friend Class MdiEsocial
 
         Clipboard.Clear()
         Clipboard.SetText(gclsBancoDados.CaminhoCompletoBD)
-        Process.Start("https://transfer.velquim.example/")
+        AbrirNoNavegador("https://transfer.velquim.example/")
 
     End Sub
 
@@ -633,7 +645,7 @@ Partial Friend Class MdiEsocial
     End Sub
 
     Private Sub HistóricoDeVersõesToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles HistóricoDeVersõesToolStripMenuItem.Click
-        Process.Start("https://suporte.velquim.example/Versoes/Default.html")
+        AbrirNoNavegador("https://suporte.velquim.example/Versoes/Default.html")
 
     End Sub
 

@@ -1,0 +1,68 @@
+Imports System.IO
+Imports System.Windows.Forms
+
+''' <summary>
+''' The Ajuda menu behind the licence check (ProgramaTeste): sending the database asks the user's password first
+''' (frmSenhaLgpd), then puts the path on the clipboard and hands the transfer page to the browser, as the help
+''' items hand theirs; the update check, with the maker's server out of reach, ends in its own message.
+''' </summary>
+Public Class ProgramaAjudaTests
+
+    Private Shared Function Senha(texto As String) As Action(Of Form)
+        Return Sub(f)
+                   DirectCast(f, frmSenhaLgpd).txtSenhaUsuario.Text = texto
+                   DirectCast(f, frmSenhaLgpd).cmdOK.PerformClick()
+               End Sub
+    End Function
+
+    <Fact>
+    Public Sub EnviarBanco_SenhaErradaOuVaziaRecusa_ACertaCopiaOCaminhoEAbreATransferencia()
+        Dim caminhos = Environment.GetEnvironmentVariable("PATH")
+        Using p As New ProgramaTeste
+            ' The system's browser: an xdg-open that writes down the addresses it gets.
+            Dim enderecos = Path.Combine(p.Pasta, "enderecos")
+            File.WriteAllText(Path.Combine(p.Pasta, "xdg-open"), $"#!/bin/sh{vbLf}echo ""$1"" >> '{enderecos}'{vbLf}")
+            Process.Start("chmod", "+x " & Path.Combine(p.Pasta, "xdg-open")).WaitForExit()
+            Environment.SetEnvironmentVariable("PATH", p.Pasta & ":" & caminhos)
+            Dim abertos = Function(n As Integer)
+                              Dim espera = Stopwatch.StartNew()
+                              While espera.ElapsedMilliseconds < 10000 AndAlso Not (File.Exists(enderecos) AndAlso File.ReadAllLines(enderecos).Length >= n)
+                                  Threading.Thread.Sleep(50)
+                              End While
+                              Return If(File.Exists(enderecos), File.ReadAllLines(enderecos), {})
+                          End Function
+            Try
+                p.Executar("UPDATE Monitor SET SenhaOper = 'oper'")
+                p.Abrir("Operador", "oper")
+                Clipboard.SetText("nada")
+
+                p.Respostas.Enqueue(Senha("errada"))
+                p.Respostas.Enqueue(Senha(""))
+                p.Mdi.EnviarBdToolStripMenuItem.PerformClick()
+                Assert.Equal({"Senha inválida.", "Senha inválida."}, p.Mensagens)
+                Assert.Equal("nada", Clipboard.GetText())
+
+                p.Respostas.Enqueue(Senha("OPER"))
+                p.Mdi.EnviarBdToolStripMenuItem.PerformClick()
+                Assert.Equal(p.ArquivoBd, Clipboard.GetText())
+                Assert.Equal({"https://transfer.velquim.example/"}, abertos(1))
+                p.Mdi.AjudaDocManualEsocial.PerformClick()
+                Assert.Equal("https://www.gov.br/esocial/pt-br/documentacao-tecnica/documentacao-tecnica", abertos(2).Last())
+                Assert.Equal(2, p.Mensagens.Count)
+            Finally
+                Environment.SetEnvironmentVariable("PATH", caminhos)
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub VerificarAtualizacoes_SemServidor_TerminaNaMensagemDeQueNaoBaixouOInstalador()
+        Using p As New ProgramaTeste
+            p.Mdi.VerificarAtualizacoesToolStripMenuItem.PerformClick()
+            Assert.StartsWith("Não foi possível baixar o instalador da internet.", p.Mensagens.Single())
+            Assert.False(File.Exists(MyApp.CombinarPastaApp("InstaladorGalsaVia.exe")))
+            Assert.Empty(Application.OpenForms.OfType(Of frmStatusProgresso))
+            Assert.False(p.Mdi.IsDisposed)
+        End Using
+    End Sub
+End Class

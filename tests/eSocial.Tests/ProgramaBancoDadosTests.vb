@@ -6,7 +6,7 @@ Imports System.Windows.Forms
 ''' </summary>
 Public Class ProgramaBancoDadosTests
 
-    Private Shared Sub Empresas(p As ProgramaTeste)
+    Friend Shared Sub Empresas(p As ProgramaTeste)
         For Each e In {New With {.Empresa = 1, .Nome = "MATRIZ", .NrInscEmpr = "12345678000195", .Matriz = 1},
                        New With {.Empresa = 2, .Nome = "FILIAL", .NrInscEmpr = "12345678000276", .Matriz = 0},
                        New With {.Empresa = 3, .Nome = "OUTRA", .NrInscEmpr = "11222333000181", .Matriz = 1}}

@@ -118,7 +118,8 @@ Friend Class ProgramaTeste
     End Sub
 
     ' A message box is closed; another modal window gets the next answer after this tick, so that the windows it
-    ' opens in turn are answered too.
+    ' opens in turn are answered too; a window the answer leaves open (or an answer that throws, kept in
+    ' Mensagens) gets the next one, or is closed.
     Private Sub Responder() Handles _timer.Tick
         Dim janela = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Modal AndAlso f.Visible)
         If janela Is Nothing OrElse janela Is _respondida Then Return
@@ -131,7 +132,14 @@ Friend Class ProgramaTeste
             janela.Close()
         ElseIf Respostas.Count > 0 Then
             Dim resposta = Respostas.Dequeue()
-            janela.BeginInvoke(Sub() resposta(janela))
+            janela.BeginInvoke(Sub()
+                                   Try
+                                       resposta(janela)
+                                   Catch ex As Exception
+                                       Mensagens.Add(ex.ToString())
+                                   End Try
+                                   If _respondida Is janela Then _respondida = Nothing
+                               End Sub)
         Else
             janela.Close()
         End If

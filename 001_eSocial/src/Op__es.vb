@@ -106,8 +106,8 @@ Friend Class Opções
 
     Private Sub btnOK_Click(sender As Object, e As EventArgs) Handles btnOK.Click
 
-        ' Cleared first so every Exit Sub below keeps the dialog open; btnOK's designer
-        ' DialogResult of OK would otherwise close it even when a check fails.
+        ' Cleared first so every Exit Sub below keeps the dialog open; OK is set at the end, once the
+        ' checks pass (Mono closes a modal form as soon as DialogResult is set).
         Me.DialogResult = Windows.Forms.DialogResult.None
 
         ' Datas

@@ -22,6 +22,15 @@ Friend Class ProgramaTeste
     Private WithEvents _timer As New Timer With {.Interval = 50}
     Private _respondida As Form
 
+    ' xunit's test AppDomain has no entry assembly, which 004's IdeEvento reads: running an exe's Main in the domain
+    ' sets one (the web-service stand-in's, which stops at once without arguments).
+    Shared Sub New()
+        Try
+            AppDomain.CurrentDomain.ExecuteAssembly(GetType(EsocialWs.Servidor).Assembly.Location)
+        Catch ex As IndexOutOfRangeException
+        End Try
+    End Sub
+
     ''' <summary>
     ''' Makes the database (Monitor.DataCorrente = competencia) and, with iniciar, starts the program (an INI or rows
     ''' the start should see go in before Iniciar).
@@ -135,7 +144,8 @@ Friend Class ProgramaTeste
     End Sub
 
     ' A message box is closed; another modal window gets the next answer after this tick, so that the windows it
-    ' opens in turn are answered too.
+    ' opens in turn are answered too; a window the answer leaves open (or an answer that throws, kept in
+    ' Mensagens) gets the next one, or is closed.
     Private Sub Responder() Handles _timer.Tick
         Dim janela = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Modal AndAlso f.Visible)
         If janela Is Nothing OrElse janela Is _respondida Then Return
@@ -148,7 +158,14 @@ Friend Class ProgramaTeste
             janela.Close()
         ElseIf Respostas.Count > 0 Then
             Dim resposta = Respostas.Dequeue()
-            janela.BeginInvoke(Sub() resposta(janela))
+            janela.BeginInvoke(Sub()
+                                   Try
+                                       resposta(janela)
+                                   Catch ex As Exception
+                                       Mensagens.Add(ex.ToString())
+                                   End Try
+                                   If _respondida Is janela Then _respondida = Nothing
+                               End Sub)
         Else
             janela.Close()
         End If

@@ -1,6 +1,5 @@
 Imports System.IO
 Imports System.Reflection
-Imports System.Reflection.Emit
 Imports System.Windows.Forms
 
 ''' <summary>
@@ -37,7 +36,6 @@ Friend Class ProgramaTeste
     ''' </summary>
     Public Sub New(Optional iniciar As Boolean = True, Optional competencia As Date = #3/1/2024#)
         Directory.CreateDirectory(Path.Combine(Pasta, "Welralix"))
-        If Assembly.GetEntryAssembly() Is Nothing Then Entrada()
         Environment.SetEnvironmentVariable("XDG_DATA_HOME", Pasta)
         File.WriteAllBytes(ArquivoBd, {})
         Executar(File.ReadAllText(Path.Combine(Path.GetDirectoryName(GetType(ProgramaTeste).Assembly.Location), "Schema.sql")))
@@ -45,21 +43,6 @@ Friend Class ProgramaTeste
         RemoveHandler Mdi.Load, DirectCast([Delegate].CreateDelegate(GetType(EventHandler), Mdi, "MdiEsocial_Load"), EventHandler)
         _timer.Start()
         If iniciar Then Me.Iniciar()
-    End Sub
-
-    ''' <summary>
-    ''' IdeEvento (004) names the sending program after the entry assembly, which the test domain lacks: an empty
-    ''' program run once in the domain becomes it.
-    ''' </summary>
-    Private Sub Entrada()
-        Dim montagem = AppDomain.CurrentDomain.DefineDynamicAssembly(New AssemblyName("Entrada"), AssemblyBuilderAccess.Save, Pasta)
-        Dim tipo = montagem.DefineDynamicModule("Entrada", "Entrada.exe").DefineType("Entrada")
-        Dim main = tipo.DefineMethod("Main", MethodAttributes.Public Or MethodAttributes.Static)
-        main.GetILGenerator().Emit(OpCodes.Ret)
-        tipo.CreateType()
-        montagem.SetEntryPoint(main)
-        montagem.Save("Entrada.exe")
-        AppDomain.CurrentDomain.ExecuteAssembly(Path.Combine(Pasta, "Entrada.exe"))
     End Sub
 
     Public Sub Iniciar()

@@ -174,8 +174,8 @@ Public Class ChdMensageria
     ''' <summary>
     ''' Both fields are cleared first and the version is set last. Every TextChanged before that
     ''' exits in FiltrarEventos on an empty field, so the list is rebuilt once, with both values in
-    ''' place. Mono's drop-down lists raise no TextChanged for these assignments, so the list is
-    ''' rebuilt at the end as well.
+    ''' place. Mono's drop-down lists raise no TextChanged for these assignments; their
+    ''' SelectedIndexChanged, handled beside TextChanged, rebuilds the list there.
     ''' </summary>
     Public Sub FiltroDeEventosPadrao()
 
@@ -187,7 +187,6 @@ Public Class ChdMensageria
         'Um filtro padrão é aplicado
         Me.cboFiltro.Text = mcFiltroPersonalizado
         Me.cboVersao.Text = mcVersaoS1
-        FiltrarEventos()
 
         Me.Focus()
         Me.optEnviar.Focus()

@@ -1,4 +1,3 @@
-Imports System.Data.Common
 Imports Welralix.Sped.Esocial
 Imports Welralix.Sped.Esocial.VersaoSimplificada
 
@@ -48,19 +47,13 @@ Namespace VersaoSimplificada
     ''' </summary>
     Friend Shared Function LerLotacao(guia As GuiaMensageriaEvento, item As ItemFiltro) As IRecordset
       Dim empresa As Boolean = item.SubTabelaWelralix = 1
-      Dim da As DbDataAdapter = MyApp.db.ProviderFactory.CreateDataAdapter()
-      da.SelectCommand = MyApp.db.Connection.CreateCommand()
-      da.SelectCommand.CommandText = If(empresa,
+      Dim dt As DataTable = RelatoriosHelper.Consultar(If(empresa,
         "SELECT Empresa AS Codigo, Nome, TipoIdent, Identificacao AS NrInscricao, TipoLotacaoTrib, FPAS AS Fpas, CodTerc AS CodTercs FROM Empresas WHERE Empresa = ?",
-        "SELECT CodDepto AS Codigo, Nome, TipoIdent, Ident AS NrInscricao, TipoLotacaoTrib, Fpas, CodTercs FROM Departamentos WHERE CodDepto = ?")
-      Dim p As DbParameter = da.SelectCommand.CreateParameter()
-      p.Value = item.IdRegistroWelralix
-      da.SelectCommand.Parameters.Add(p)
-      Dim dt As New DataTable
-      da.Fill(dt)
+        "SELECT CodDepto AS Codigo, Nome, TipoIdent, Ident AS NrInscricao, TipoLotacaoTrib, Fpas, CodTercs FROM Departamentos WHERE CodDepto = ?"),
+        item.IdRegistroWelralix)
       If dt.Rows.Count = 0 Then Return Nothing
 
-      Dim rs As IRecordset = MyApp.db.CreateIRecordset(dt, da)
+      Dim rs As IRecordset = MyApp.db.CreateIRecordset(dt)
       Dim codigo As String = If(empresa, String.Format("{0:000}", rs("Codigo")), FormatarDepto(CInt(rs("Codigo")), False))
       guia.CriarDbEvento(CInt(rs("Codigo")), TabHelper.DescRegistro(If(empresa, "Empresa", "Departamento"), codigo, CStr(rs("Nome")), item),
                          item.TabIniValid, FolhaHelper.IndApuracao.Nenhum, item.SubTabelaWelralix)

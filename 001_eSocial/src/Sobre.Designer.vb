@@ -35,7 +35,7 @@ Partial Class Sobre
         Me.lblNome.Name = "lblNome"
         Me.lblNome.Size = New System.Drawing.Size(146, 20)
         Me.lblNome.TabIndex = 0
-        Me.lblNome.Text = "GalsaVia eSocial"
+        Me.lblNome.Text = Application.ProductName
         '
         'lblVersao
         '

@@ -8,10 +8,8 @@ Class CrystalHelper
     Private _sqlConnectionInfo As ConnectionInfo
 
     Public Shared Sub ShowReportDialog(reportForm As Form, Optional owner As Form = Nothing)
-        ' Mono closes a modal form (FormClosed, where the dialogs dispose themselves) as soon as a
-        ' button sets its DialogResult, before the button's Click handler runs; the handler then read
-        ' closed recordsets, and a message box it showed kept ShowDialog from returning. OK sets the
-        ' result after its handler instead, as on Windows.
+        ' OK sets the dialog's result after its Click handler has run: Mono closes a modal form as soon
+        ' as a button's DialogResult is set, before the handler.
         For Each ok In reportForm.Controls.OfType(Of Button)().Where(Function(b) b.DialogResult = DialogResult.OK).ToList()
             ok.DialogResult = DialogResult.None
             AddHandler ok.Click, Sub() reportForm.DialogResult = DialogResult.OK
@@ -139,8 +137,7 @@ Class CrystalHelper
     Public Sub PreviewReport(windowTitle As String, Optional owner As Form = Nothing)
         Dim viewer = New frmCrystalRdcViewer()
         viewer.PreviewReport(moCrReport, windowTitle, owner)
-        ' Paints the viewer before activating it. Application.DoEvents here, inside the report
-        ' dialog's OK handler, kept that dialog's ShowDialog from returning under Mono.
+        ' Paints the viewer before activating it.
         viewer.Refresh()
         viewer.Activate()
     End Sub

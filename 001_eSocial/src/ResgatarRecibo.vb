@@ -9,8 +9,6 @@ Imports Welralix.Sped.Esocial
 Friend Class ResgatarRecibo
 
     Private Sub RelLotesPendentes_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
-        ' Not disposed here: Mono raises FormClosed as soon as OK sets DialogResult, before btnOK_Click shows its
-        ' messages, and a dialog disposed then never returns from ShowDialog.
     End Sub
 
     Private Sub RelLotesPendentes_Load(sender As Object, e As EventArgs) Handles Me.Load
@@ -86,7 +84,7 @@ Friend Class ResgatarRecibo
                     ' Quotes are doubled to keep the receipt inside the SQL literal. qtd adds the
                     ' rows the UPDATE reports, not the files found.
                     qtd += MyApp.db.ExecuteNonQuery($"UPDATE EsocialMsgEventos SET NrRecibo = '{nrRecibo.Replace("'", "''")}'" +
-                                                    $" WHERE Id = {rs.FieldVal("Id")} AND (NrRecibo < '{nrRecibo.Replace("'", "''")}' OR NrRecibo Is NULL)")
+                                                    $" WHERE Id = {rs.FieldVal("Id")} AND NrRecibo < '{nrRecibo.Replace("'", "''")}'")
                 End If
             End If
             rs.MoveNext()

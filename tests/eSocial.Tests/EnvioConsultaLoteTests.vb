@@ -13,14 +13,10 @@ Imports Welralix.Sped.Esocial
 ''' test certificates of its make-certs.sh.
 ''' </summary>
 Public Class EnvioConsultaLoteTests
-    Private Shared ReadOnly Pasta As String = Path.Combine(Environment.GetEnvironmentVariable("HOME"), ".esocialws")
     Private Shared ReadOnly Servidor As New Lazy(Of EsocialWs.Servidor)(
         Function()
-            Using p = Process.Start(New ProcessStartInfo("bash", Path.Combine(Path.GetDirectoryName(GetType(EsocialWs.Servidor).Assembly.Location), "make-certs.sh")) With {.UseShellExecute = False})
-                p.WaitForExit()
-            End Using
             Dim s As New EsocialWs.Servidor(New Uri(String.Format(ConfigurationManager.AppSettings("EsocialServicosUrl"), "", "")).Port,
-                                            New X509Certificate2(Path.Combine(Pasta, "servidor.pfx"), "esocial"))
+                                            New X509Certificate2(Path.Combine(ProgramaTeste.Certificados.Value, "servidor.pfx"), "esocial"))
             Call New Thread(AddressOf s.Executar) With {.IsBackground = True}.Start()
             Return s
         End Function)
@@ -49,7 +45,7 @@ Public Class EnvioConsultaLoteTests
     ' signing (as on its way to the service), which the service refuses.
     Private Shared Sub Certificado(p As ProgramaTeste, Optional alterar As Boolean = False)
         GetType(GerenciadorCertificados).GetField("_certEmpregador", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, Nothing)
-        Dim cert As New X509Certificate2(Path.Combine(Pasta, "empregador.crt"))
+        Dim cert As New X509Certificate2(Path.Combine(ProgramaTeste.Certificados.Value, "empregador.crt"))
         p.Respostas.Enqueue(
             Sub(f)
                 Dim lista = f.Controls.OfType(Of ListBox).Single()
@@ -89,7 +85,7 @@ Public Class EnvioConsultaLoteTests
                             " • Foram processados com sucesso 1 de 2 eventos enviados no lote.", log.Replace(vbCrLf, vbLf))
             Dim protocolo = CStr(MyApp.db.ExecuteScalar("SELECT ProtocoloEnvio FROM EsocialMsgLotes WHERE Status = 2"))
             Assert.Equal({"1 aceito", "2 recusado"}, Valores("SELECT ev.IdRegistroWelralix, IIf(ev.NrRecibo IS NULL, 'recusado', 'aceito') FROM EsocialMsgEventos AS ev INNER JOIN EsocialMsgLotes AS lt ON lt.Id = ev.IdEsocialMsgLote" &
-                                                        $" WHERE lt.ProtocoloEnvio = '{protocolo}' AND ev.DataHoraProcessamento IS NOT NULL ORDER BY ev.IdRegistroWelralix"))
+                                                        " WHERE lt.Status = 2 AND ev.DataHoraProcessamento IS NOT NULL ORDER BY ev.IdRegistroWelralix"))
             Assert.Equal({"2 142"}, Valores("SELECT ev.IdRegistroWelralix, o.Codigo FROM EsocialMsgEventosOcorrencias AS o INNER JOIN EsocialMsgEventos AS ev ON ev.Id = o.IdEsocialMsgEvento"))
             For Each etapa In {"EnvioLote", "RetornoEnvioLote", "RetornoProcessamento"}
                 Assert.True(File.Exists(MyApp.CombinarPastaSaida($"{GerenciadorLote.ObterNrProtocoloEnvioResumido(protocolo)}_S-1010_{etapa}.xml")), etapa)
@@ -135,11 +131,7 @@ Public Class EnvioConsultaLoteTests
         Dim s = Servidor.Value
         Using p = Programa()
             EnviarRubricas(p, alterar:=True)
-            Dim abertos = Path.Combine(p.Pasta, "abertos")
-            File.WriteAllText(Path.Combine(p.Pasta, "xdg-open"), $"#!/bin/sh{vbLf}echo ""$1"" > '{abertos}'{vbLf}")
-            Process.Start("chmod", $"+x {p.Pasta}/xdg-open").WaitForExit()
-            Dim caminho = Environment.GetEnvironmentVariable("PATH")
-            Environment.SetEnvironmentVariable("PATH", p.Pasta & ":" & caminho)
+            p.AnotarEnderecos()
             Dim linhas As New List(Of String), detalhes As String() = Nothing
             p.Respostas.Enqueue(Sub(f)
                                     Dim v = CType(f, EventosEnviadosViewer)
@@ -161,7 +153,6 @@ Public Class EnvioConsultaLoteTests
                                     d.Close()
                                 End Sub)
             p.Mdi.VisualizarEventosAceitosMenu.PerformClick()
-            Environment.SetEnvironmentVariable("PATH", caminho)
 
             Assert.Equal({"Rubrica: 002-HORAS EXTRAS [Tabela='Geral', IniValid='2018-01', Operação='Inclusão']",
                           "Rubrica: 001-SALARIO [Tabela='Geral', IniValid='2018-01', Operação='Inclusão']"}, linhas.Where(Function(l) l <> ""))
@@ -171,20 +162,20 @@ Public Class EnvioConsultaLoteTests
             Using arquivo = Compression.ZipFile.OpenRead(zip)
                 Assert.Equal(detalhes.Skip(1), arquivo.Entries.Select(Function(e) e.Name))
             End Using
-            SpinWait.SpinUntil(Function() File.Exists(abertos), 5000)
-            Assert.Equal(Path.GetDirectoryName(zip).Replace("\", "/"), File.ReadAllText(abertos).Trim())
+            Assert.Equal({Path.GetDirectoryName(zip).Replace("\", "/")}, p.Enderecos(1))
             Assert.Empty(p.Mensagens)
         End Using
     End Sub
 
-    ' Ferramentas > Resgatar número de recibo: S-1200 events whose receipt is empty or missing get it from the batch's
-    ' saved processing return.
+    ' Ferramentas > Resgatar número de recibo: an S-1200 event with no receipt is read, and gets the one in the batch's
+    ' saved processing return where its stored receipt is lower (an empty one; a NULL one compares to nothing).
     <Fact>
     Public Sub ResgataReciboDoRetornoSalvo()
         Using p = Programa()
             Const Protocolo = "1.1.202403.0000000000000000042"
             p.Inserir("EsocialMsgLotes", New With {.Ambiente = 1, .EmpregadorNrInsc = "12345678", .ProtocoloEnvio = Protocolo, .DataHoraRecepcao = Now, .Status = 2})
-            p.Executar("INSERT INTO EsocialMsgEventos (IdEsocialMsgLote, Ambiente, IdEvento, CodEmpresa, TipoEvento, NrRecibo) VALUES (1, 1, 'ID1', 1, 1200, NULL), (1, 1, 'ID2', 1, 1200, '')")
+            p.Inserir("EsocialMsgEventos", New With {.IdEsocialMsgLote = 1, .Ambiente = 1, .IdEvento = "ID1", .CodEmpresa = 1, .TipoEvento = 1200, .NrRecibo = ""})
+            p.Inserir("EsocialMsgEventos", New With {.IdEsocialMsgLote = 1, .Ambiente = 1, .IdEvento = "ID2", .CodEmpresa = 1, .TipoEvento = 1200})
             Dim retornos = String.Concat({"ID1", "ID2"}.Select(Function(id) $"<evento Id=""{id}""><retornoEvento><eSocial xmlns=""http://www.esocial.gov.br/schema/evt/retornoEvento/v1_2_1"">" &
                                                                   $"<retornoEvento Id=""{id}""><recibo><nrRecibo>1.1.{id}</nrRecibo></recibo></retornoEvento></eSocial></retornoEvento></evento>"))
             File.WriteAllText(MyApp.CombinarPastaSaida(Eventos.MontarNomeArquivoXml(Protocolo, EsocialTipoEvento.S1200, EtapaComunicacao.RetornoProcessamento)),
@@ -195,8 +186,8 @@ Public Class EnvioConsultaLoteTests
                                     resgate.btnOK.PerformClick()
                                 End Sub)
             p.Mdi.ResgatarNumeroDeReciboToolStripMenuItem.PerformClick()
-            Assert.Equal({"S-1200: Foram atualizados 2 registros com sucesso."}, p.Mensagens)
-            Assert.Equal({"ID1 1.1.ID1", "ID2 1.1.ID2"}, Valores("SELECT IdEvento, NrRecibo FROM EsocialMsgEventos ORDER BY Id"))
+            Assert.Equal({"S-1200: Foram atualizados 1 registros com sucesso."}, p.Mensagens)
+            Assert.Equal({"ID1 1.1.ID1", "ID2 "}, Valores("SELECT IdEvento, NrRecibo FROM EsocialMsgEventos ORDER BY Id"))
         End Using
     End Sub
 

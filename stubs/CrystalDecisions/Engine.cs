@@ -25,7 +25,7 @@ namespace CrystalDecisions.Shared
         public ConnectionInfo ConnectionInfo { get; set; } = new ConnectionInfo();
     }
 
-    public enum ReportObjectKind { FieldObject, TextObject, SubreportObject }
+    public enum ReportObjectKind { SubreportObject }
 
     /// <summary>Parameter values by name, in the order they were set.</summary>
     public class ParameterFields : List<KeyValuePair<string, object>>
@@ -43,14 +43,13 @@ namespace CrystalDecisions.CrystalReports.Engine
 {
     public class ReportDocument : IDisposable
     {
-        public string FileName { get; private set; }
         public Database Database { get; } = new Database();
         public ReportDefinition ReportDefinition { get; } = new ReportDefinition();
         public DataDefinition DataDefinition { get; } = new DataDefinition();
         public ParameterFields ParameterFields { get; } = new ParameterFields();
 
-        public void Load(string fileName) { FileName = fileName; }
-        public ReportDocument OpenSubreport(string name) => new ReportDocument { FileName = name };
+        public void Load(string fileName) { }
+        public ReportDocument OpenSubreport(string name) => new ReportDocument();
         public void SetParameterValue(string name, object value) => ParameterFields.Set(name, value);
         public void SetParameterValue(int index, object value) => ParameterFields.Set(ParameterFields[index].Key, value);
         public void Dispose() { }
@@ -74,7 +73,6 @@ namespace CrystalDecisions.CrystalReports.Engine
                 return t;
             }
         }
-        public int Count => _tables.Count;
         public IEnumerator<Table> GetEnumerator() => _tables.GetEnumerator();
         IEnumerator IEnumerable.GetEnumerator() => GetEnumerator();
     }

@@ -12,7 +12,6 @@ namespace CrystalDecisions.Windows.Forms
 
     public class ViewerEventArgs : EventArgs
     {
-        public bool Handled { get; set; }
     }
 
     public class CrystalReportViewer : UserControl

@@ -1,7 +1,7 @@
 /* Stand-in for Windows' kernel32.dll, built as libkernel32.so for Mono on Linux. It holds only the
- * kernel32 functions that eSocial's Declare lines call, each doing the Windows work on the Linux
- * file system: INI values read and written (Get/WritePrivateProfileStringA), file attributes,
- * temp path, free disk space and the volume serial number. Paths as MONO_IOMAP takes them: a drive
+ * kernel32 functions that the program calls through its Declare lines, each doing the Windows work on the Linux
+ * file system: INI values read and written (Get/WritePrivateProfileStringA), file attributes
+ * and the volume serial number. Paths as MONO_IOMAP takes them: a drive
  * letter is dropped and '\' becomes '/'. Strings arrive as UTF-8 (Mono's ANSI marshalling), so
  * lengths handed back to the program count characters, as the one-byte ANSI code pages do.
  * Mono copies every string argument of a VB Declare back after the call, decoding as many bytes as
@@ -218,19 +218,6 @@ unsigned int GetFileAttributesA(char *name)
 }
 
 /* The temp folder with its trailing '/'; when the buffer is too small, the size it needs. */
-unsigned int GetTempPathA(unsigned int n, char *buf)
-{
-    const char *t = getenv("TMPDIR");
-    size_t len;
-    int slash;
-    if (!t || !*t) t = "/tmp";
-    len = strlen(t);
-    slash = t[len - 1] != '/';
-    if (len + slash + 1 > n) return (unsigned int)(len + slash + 1);
-    sprintf(buf, "%s%s", t, slash ? "/" : "");
-    return (unsigned int)(len + slash);
-}
-
 static int volume(char *root, struct statvfs *v, struct stat *st)
 {
     char *p = unixpath(root);
@@ -238,20 +225,6 @@ static int volume(char *root, struct statvfs *v, struct stat *st)
     free(p);
     settle(root);
     return r;
-}
-
-/* Free space as clusters (the file system's fragment size) of 512-byte sectors. */
-int GetDiskFreeSpaceA(char *root, unsigned int *spc, unsigned int *bps,
-                      unsigned int *freec, unsigned int *totalc)
-{
-    struct statvfs v;
-    struct stat st;
-    if (!volume(root, &v, &st)) return 0;
-    if (spc) *spc = (unsigned int)(v.f_frsize / 512 ? v.f_frsize / 512 : 1);
-    if (bps) *bps = 512;
-    if (freec) *freec = v.f_bavail > 0xFFFFFFFFu ? 0xFFFFFFFFu : (unsigned int)v.f_bavail;
-    if (totalc) *totalc = v.f_blocks > 0xFFFFFFFFu ? 0xFFFFFFFFu : (unsigned int)v.f_blocks;
-    return 1;
 }
 
 /* The serial number is the file system id (the device number where that is 0); Linux keeps no

@@ -3,7 +3,9 @@ using System.Configuration;
 using System.IO;
 using System.Linq;
 using System.Reflection;
+using System.Security.Cryptography.X509Certificates;
 using System.Threading;
+using System.Xml.Serialization;
 using Welralix.DAL;
 using Welralix.DAL.Models;
 using Welralix.Sped;
@@ -15,13 +17,44 @@ using EnvioLoteEventos = Welralix.Sped.Esocial.EnvioLoteEventos;
 
 namespace Welralix.Tests
 {
+    [XmlType(AnonymousType = true, Namespace = EnvioConsultaLoteTests.NsRemun), XmlRoot("eSocial", Namespace = EnvioConsultaLoteTests.NsRemun)]
+    public class EventoRemun { public EvtRemun evtRemun; }
+
+    [XmlType(Namespace = EnvioConsultaLoteTests.NsRemun)]
+    public class EvtRemun
+    {
+        [XmlAttribute] public string Id;
+        public string perApur, matricula, codCateg, codLotacao;
+        [XmlElement] public decimal[] vrRubr;
+    }
+
     // Sends and queries batches through 004's own clients at the address of the setting EsocialServicosUrl (App.config),
     // where the test starts the web-service stand-in.
-    [Collection("EsocialWs")]
     public class EnvioConsultaLoteTests
     {
-        static readonly Lazy<EsocialWs.Servidor> Servidor = new Lazy<EsocialWs.Servidor>(() =>
-            EsocialWsTests.IniciarServidor(new Uri(string.Format(ConfigurationManager.AppSettings["EsocialServicosUrl"], "", "")).Port));
+        public const string NsRemun = "http://www.esocial.gov.br/schema/evt/evtRemun/v_S_01_03_00";
+        static readonly Lazy<EsocialWs.Servidor> Servidor = new Lazy<EsocialWs.Servidor>(IniciarServidor);
+
+        // Makes and installs the test certificates, takes the employer's as employer and transmitter, and starts the
+        // stand-in on the port of the setting.
+        static EsocialWs.Servidor IniciarServidor()
+        {
+            string dir = Path.Combine(Environment.GetEnvironmentVariable("HOME"), ".esocialws");
+            using (var p = System.Diagnostics.Process.Start(new System.Diagnostics.ProcessStartInfo("bash", Path.Combine(Path.GetDirectoryName(typeof(EnvioConsultaLoteTests).Assembly.Location), "make-certs.sh")) { UseShellExecute = false }))
+            {
+                p.WaitForExit();
+                Assert.Equal(0, p.ExitCode);
+            }
+            string thumbprint = new X509Certificate2(Path.Combine(dir, "empregador.crt")).Thumbprint;
+            GerenciadorCertificados.IniciarPorThumbprints(thumbprint, thumbprint);
+            Assert.Equal(TipoPessoa.Juridica, GerenciadorCertificados.Empregador.TipoPessoa);
+            Assert.Equal("12345678000195", GerenciadorCertificados.Empregador.NrInscricao);
+
+            var servidor = new EsocialWs.Servidor(new Uri(string.Format(ConfigurationManager.AppSettings["EsocialServicosUrl"], "", "")).Port,
+                                                  new X509Certificate2(Path.Combine(dir, "servidor.pfx"), "esocial"));
+            new Thread(servidor.Executar) { IsBackground = true }.Start();
+            return servidor;
+        }
         const string IdAssinado = "ID1123456780000002024020110000000011", IdAlterado = "ID1123456780000002024020110000000012";
 
         static EventoRemun Evento(string id) =>
@@ -42,7 +75,15 @@ namespace Welralix.Tests
             var db = JetSqlite.JetSqliteFactory.Instance.CreateConnection();
             db.ConnectionString = $"Provider=Microsoft.Jet.OLEDB.4.0;Data Source={arquivo};";
             db.Open();
-            object Sql(string sql) { using (var cmd = db.CreateCommand()) { cmd.CommandText = sql; return cmd.ExecuteScalar(); } }
+            object Sql(string sql, string valor = null)
+            {
+                using (var cmd = db.CreateCommand())
+                {
+                    cmd.CommandText = sql;
+                    if (valor != null) { var p = cmd.CreateParameter(); p.Value = valor; cmd.Parameters.Add(p); }
+                    return cmd.ExecuteScalar();
+                }
+            }
             Sql(File.ReadAllText(Path.Combine(Path.GetDirectoryName(GetType().Assembly.Location), "Schema.sql")) +
                 "INSERT INTO Funcionarios (FuncionarioID, Empresa, Matricula, CategTrabalhadorEsocial) VALUES (5, 1, 12, 101)");
             DbConnector.SetConnection(db, JetSqlite.JetSqliteFactory.Instance);
@@ -68,8 +109,8 @@ namespace Welralix.Tests
             Assert.Equal(142, recusado.processamento.ocorrencias.Single().codigo);
 
             Assert.Equal($"2 {lote.ProtocoloEnvio}", Sql("SELECT Status & ' ' & ProtocoloEnvio FROM EsocialMsgLotes"));
-            Assert.Equal(Retorno(lote.RetornoProcessamento, IdAssinado).retornoEvento.recibo.nrRecibo, Sql($"SELECT NrRecibo FROM EsocialMsgEventos WHERE IdEvento = '{IdAssinado}'"));
-            Assert.Equal(142, Convert.ToInt32(Sql($"SELECT o.Codigo FROM EsocialMsgEventosOcorrencias AS o INNER JOIN EsocialMsgEventos AS e ON e.Id = o.IdEsocialMsgEvento WHERE e.IdEvento = '{IdAlterado}' AND e.NrRecibo IS NULL")));
+            Assert.Equal(Retorno(lote.RetornoProcessamento, IdAssinado).retornoEvento.recibo.nrRecibo, Sql("SELECT NrRecibo FROM EsocialMsgEventos WHERE IdEvento = ?", IdAssinado));
+            Assert.Equal(142, Convert.ToInt32(Sql("SELECT o.Codigo FROM EsocialMsgEventosOcorrencias AS o INNER JOIN EsocialMsgEventos AS e ON e.Id = o.IdEsocialMsgEvento WHERE e.IdEvento = ? AND e.NrRecibo IS NULL", IdAlterado)));
             using (var cmd = db.CreateCommand())
             {
                 cmd.CommandText = "SELECT TipoEvento, TipoValor, CodDepto, FuncionarioID, DtCompetencia, Valor FROM EsocialMsgEventoRetorno ORDER BY TipoEvento";

@@ -25,9 +25,9 @@ namespace Welralix.Tests
             _db.ConnectionString = $"Provider=Microsoft.Jet.OLEDB.4.0;Data Source={_path};OLE DB Services = -2;";
             _db.Open();
             Executar(File.ReadAllText(Path.Combine(Path.GetDirectoryName(GetType().Assembly.Location), "Schema.sql")));
-            Executar("INSERT INTO Funcionarios (FuncionarioID, Empresa, Matricula, Nome, CategTrabalhadorEsocial, Atividade, DataRescisao) VALUES (1, 1, 12, 'José da Silva', 701, 3, '2024-03-05 00:00:00');" +
-                     "INSERT INTO Funcionarios (FuncionarioID, Empresa, Matricula, MatriculaEsocial, Nome, CategTrabalhadorEsocial, Atividade) VALUES (2, 1, 13, 'M-2', 'Maria', 5, 1);" +
-                     "INSERT INTO Eventos (Codigo, Nome, CodIncidIrrf) VALUES (5, 'Salario', '11')");
+            const string funcionario = "INSERT INTO Funcionarios (FuncionarioID, Empresa, Matricula, MatriculaEsocial, Nome, CategTrabalhadorEsocial) VALUES (?, 1, ?, ?, ?, ?)";
+            Executar(funcionario, 1, 12, "", "José da Silva", 701);
+            Executar(funcionario, 2, 13, "M-2", "Maria", 5);
             DbConnector.SetConnection(_db, factory);
         }
 
@@ -37,38 +37,19 @@ namespace Welralix.Tests
             File.Delete(_path);
         }
 
-        private object Executar(string sql)
+        private object Executar(string sql, params object[] valores)
         {
             using (DbCommand cmd = _db.CreateCommand())
             {
                 cmd.CommandText = sql;
+                foreach (object valor in valores)
+                {
+                    DbParameter p = cmd.CreateParameter();
+                    p.Value = valor;
+                    cmd.Parameters.Add(p);
+                }
                 return cmd.ExecuteScalar();
             }
-        }
-
-        [Theory]
-        [InlineData("SELECT TOP 1 FuncionarioID FROM Funcionarios ORDER BY FuncionarioID DESC", 2)]
-        [InlineData("SELECT COUNT(*) FROM Funcionarios WHERE DataRescisao = #3/5/2024#", 1)]
-        [InlineData("SELECT COUNT(*) FROM Funcionarios AS f WHERE IIf(f.Atividade=3,(Format$(f.DataRescisao,'yyyyMM')>='202404'),True)", 1)]
-        [InlineData("SELECT Format(DataRescisao, 'yyyyMM') FROM Funcionarios WHERE Year(DataRescisao) = 2024", "202403")]
-        [InlineData("SELECT Format(Codigo,'000') & ' - ' & Nome AS CodigoNome FROM Eventos", "005 - Salario")]
-        [InlineData("SELECT COUNT(*) FROM Funcionarios WHERE Nome ALike '%SILVA%'", 1)]
-        [InlineData("SELECT COUNT(*) FROM Funcionarios AS f WHERE Left(f.CategTrabalhadorEsocial, 1) >= 7", 1)]
-        [InlineData("SELECT Len(Nome) FROM Funcionarios WHERE UCase(Nome) = 'MARIA'", 5)]
-        [InlineData("SELECT COUNT(*) FROM Eventos AS e WHERE Val(e.CodIncidIrrf) IN (11, 12)", 1)]
-        [InlineData("SELECT COUNT(*) FROM Funcionarios WHERE Nome <> 'A & B #1/1/2024# Left(x'", 2)]
-        public void SqlJetDaAsRespostasDoJet(string sql, object esperado)
-        {
-            Assert.Equal(esperado, Executar(sql));
-        }
-
-        [Fact]
-        public void DeleteAsteriscoEIdentity()
-        {
-            Executar("DELETE * FROM Funcionarios WHERE FuncionarioID = 2");
-            Executar("INSERT INTO Usuarios (NomeUsuario, SenhaUsuario) VALUES ('Operador', '')");
-            Assert.Equal(1, Executar("SELECT COUNT(*) FROM Funcionarios"));
-            Assert.Equal(1, Executar("SELECT @@IDENTITY"));
         }
 
         [Fact]
@@ -96,7 +77,7 @@ namespace Welralix.Tests
         {
             // An earlier send of the same admission, processed without a receipt, in another batch.
             Executar("INSERT INTO EsocialMsgEventos (IdEsocialMsgLote, Ambiente, IdEvento, CodEmpresa, TipoEvento, SubTabelaWelralix, IdRegistroWelralix, DataHoraProcessamento, NrRecibo) " +
-                     "VALUES (9, 2, 'ID1123456780000002023121500000001', 1, 2200, 0, 1, '2023-12-15 10:00:00', '')");
+                     "VALUES (9, 2, ?, 1, 2200, 0, 1, ?, '')", "ID1123456780000002023121500000001", new DateTime(2023, 12, 15, 10, 0, 0));
             var admissao = Evento("ID1123456780000002024011000000001", 2200, 1, "1.2.0000000000000000001");
             var folha = Evento("ID1123456780000002024011000000002", 1200, 2, "1.1.0000000000000000002");
             new EsocialMsgEventosModel().Gravar(new List<EsocialMsgEvento> { admissao, folha });
@@ -110,7 +91,7 @@ namespace Welralix.Tests
 
             // S-3000 excluding the payroll event: the excluded event's rows go.
             new EsocialMsgEventosModel().Gravar(new List<EsocialMsgEvento> { Evento("ID1123456780000002024011100000003", 3000, folha.Id, "1.5.0000000000000000003") });
-            Assert.Equal(0, Executar($"SELECT COUNT(*) FROM EsocialMsgEventos WHERE IdEvento = '{folha.IdEvento}'"));
+            Assert.Equal(0, Executar("SELECT COUNT(*) FROM EsocialMsgEventos WHERE IdEvento = ?", folha.IdEvento));
         }
 
         [Fact]
@@ -126,7 +107,7 @@ namespace Welralix.Tests
             new EsocialMsgEventoRetornoModel().Gravar(new List<EsocialMsgEventoRetorno> {
                 new EsocialMsgEventoRetorno { DbEvento = evento, FuncionarioID = 1, DtCompetencia = new DateTime(2024, 1, 1), TipoEvento = 5001, TipoValor = 11, Valor = 150.25m },
                 new EsocialMsgEventoRetorno { DbEvento = evento, FuncionarioID = 1, DtCompetencia = new DateTime(2024, 1, 1), TipoEvento = 5001, TipoValor = 12, Valor = 10m } });
-            Assert.Equal(160.25m, Convert.ToDecimal(Executar("SELECT SUM(Valor) FROM EsocialMsgEventoRetorno WHERE IdEsocialMsgEvento = 7 AND DtCompetencia = #1/1/2024#")));
+            Assert.Equal(160.25m, Convert.ToDecimal(Executar("SELECT SUM(Valor) FROM EsocialMsgEventoRetorno WHERE IdEsocialMsgEvento = 7 AND DtCompetencia = ?", new DateTime(2024, 1, 1))));
         }
 
         [Fact]

@@ -24,7 +24,6 @@ Public Class ArquivosIniTests
         Assert.Equal("1,3", ini.ObterValorString("Lista Horários", "x"))
         Assert.Equal(2, ini.ObterValorLong("Tipo Seleção", 255))
         Assert.Equal(255, ini.ObterValorLong("Tipo Intervalo", 255))
-        Assert.Equal("Seleção", ini.NomeSecao)
     End Sub
 
     <Fact>

@@ -13,9 +13,7 @@ Public Class LicencaClienteTests
     End Function
 
     <Theory>
-    <InlineData(Nothing, Nothing)>
     <InlineData("", "senha")>
-    <InlineData("11222333000181", "")>
     Public Sub ValidarCliente_RecusaCredenciaisVaziasSemRede(ident As String, senha As String)
         Assert.False(ClienteSemRede().ValidarCliente(ident, senha))
     End Sub

@@ -51,7 +51,7 @@ Public Class MensageriaTests
         p.Inserir("FuncionarioFerias", New With {.FuncionarioID = id})
         If mais Is Nothing Then Return
         Dim campos = mais.GetType().GetProperties()
-        p.Executar($"UPDATE Funcionarios SET {String.Join(", ", campos.Select(Function(c) c.Name & " = ?"))} WHERE FuncionarioID = {id}", campos.Select(Function(c) c.GetValue(mais)).ToArray())
+        p.Executar($"UPDATE Funcionarios SET {String.Join(", ", campos.Select(Function(c) c.Name & " = ?"))} WHERE FuncionarioID = ?", campos.Select(Function(c) c.GetValue(mais)).Append(id).ToArray())
     End Sub
 
     ' An event of the employer sent before, in a processed batch: accepted with a receipt, refused without one.
@@ -66,10 +66,7 @@ Public Class MensageriaTests
     Private Shared Sub Abrir(p As ProgramaTeste)
         p.Abrir()
         p.SelecionarEmpregador("12345678")
-        Using certs = Process.Start(New ProcessStartInfo("bash", Path.Combine(Path.GetDirectoryName(GetType(MensageriaTests).Assembly.Location), "make-certs.sh")) With {.UseShellExecute = False})
-            certs.WaitForExit()
-        End Using
-        Dim thumbprint = New X509Certificate2(Path.Combine(Environment.GetEnvironmentVariable("HOME"), ".esocialws", "empregador.crt")).Thumbprint
+        Dim thumbprint = New X509Certificate2(Path.Combine(ProgramaTeste.Certificados.Value, "empregador.crt")).Thumbprint
         GerenciadorCertificados.IniciarPorThumbprints(thumbprint, thumbprint)
     End Sub
 

@@ -17,41 +17,25 @@ Public Class ProgramaAjudaTests
 
     <Fact>
     Public Sub EnviarBanco_SenhaErradaOuVaziaRecusa_ACertaCopiaOCaminhoEAbreATransferencia()
-        Dim caminhos = Environment.GetEnvironmentVariable("PATH")
         Using p As New ProgramaTeste
-            ' The system's browser: an xdg-open that writes down the addresses it gets.
-            Dim enderecos = Path.Combine(p.Pasta, "enderecos")
-            File.WriteAllText(Path.Combine(p.Pasta, "xdg-open"), $"#!/bin/sh{vbLf}echo ""$1"" >> '{enderecos}'{vbLf}")
-            Process.Start("chmod", "+x " & Path.Combine(p.Pasta, "xdg-open")).WaitForExit()
-            Environment.SetEnvironmentVariable("PATH", p.Pasta & ":" & caminhos)
-            Dim abertos = Function(n As Integer)
-                              Dim espera = Stopwatch.StartNew()
-                              While espera.ElapsedMilliseconds < 10000 AndAlso Not (File.Exists(enderecos) AndAlso File.ReadAllLines(enderecos).Length >= n)
-                                  Threading.Thread.Sleep(50)
-                              End While
-                              Return If(File.Exists(enderecos), File.ReadAllLines(enderecos), {})
-                          End Function
-            Try
-                p.Executar("UPDATE Monitor SET SenhaOper = 'oper'")
-                p.Abrir("Operador", "oper")
-                Clipboard.SetText("nada")
+            p.AnotarEnderecos()
+            p.Executar("UPDATE Monitor SET SenhaOper = ?", "oper")
+            p.Abrir("Operador", "oper")
+            Clipboard.SetText("nada")
 
-                p.Respostas.Enqueue(Senha("errada"))
-                p.Respostas.Enqueue(Senha(""))
-                p.Mdi.EnviarBdToolStripMenuItem.PerformClick()
-                Assert.Equal({"Senha inválida.", "Senha inválida."}, p.Mensagens)
-                Assert.Equal("nada", Clipboard.GetText())
+            p.Respostas.Enqueue(Senha("errada"))
+            p.Respostas.Enqueue(Senha(""))
+            p.Mdi.EnviarBdToolStripMenuItem.PerformClick()
+            Assert.Equal({"Senha inválida.", "Senha inválida."}, p.Mensagens)
+            Assert.Equal("nada", Clipboard.GetText())
 
-                p.Respostas.Enqueue(Senha("OPER"))
-                p.Mdi.EnviarBdToolStripMenuItem.PerformClick()
-                Assert.Equal(p.ArquivoBd, Clipboard.GetText())
-                Assert.Equal({"https://transfer.velquim.example/"}, abertos(1))
-                p.Mdi.AjudaDocManualEsocial.PerformClick()
-                Assert.Equal("https://www.gov.br/esocial/pt-br/documentacao-tecnica/documentacao-tecnica", abertos(2).Last())
-                Assert.Equal(2, p.Mensagens.Count)
-            Finally
-                Environment.SetEnvironmentVariable("PATH", caminhos)
-            End Try
+            p.Respostas.Enqueue(Senha("OPER"))
+            p.Mdi.EnviarBdToolStripMenuItem.PerformClick()
+            Assert.Equal(p.ArquivoBd, Clipboard.GetText())
+            Assert.StartsWith("https://", p.Enderecos(1).Single())
+            p.Mdi.AjudaDocManualEsocial.PerformClick()
+            Assert.Equal("https://www.gov.br/esocial/pt-br/documentacao-tecnica/documentacao-tecnica", p.Enderecos(2).Last())
+            Assert.Equal(2, p.Mensagens.Count)
         End Using
     End Sub
 

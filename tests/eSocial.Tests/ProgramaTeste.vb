@@ -18,6 +18,8 @@ Friend Class ProgramaTeste
     Public ReadOnly Respostas As New Queue(Of Action(Of Form))
     Public ReadOnly Mensagens As New List(Of String)
     Private ReadOnly _xdg As String = Environment.GetEnvironmentVariable("XDG_DATA_HOME")
+    Private ReadOnly _path As String = Environment.GetEnvironmentVariable("PATH")
+    Private ReadOnly _enderecos As String = Path.Combine(Pasta, "enderecos")
     Private WithEvents _timer As New Timer With {.Interval = 50}
     Private _respondida As Form
 
@@ -29,6 +31,15 @@ Friend Class ProgramaTeste
         Catch ex As IndexOutOfRangeException
         End Try
     End Sub
+
+    ''' <summary>The folder of the web-service stand-in's test certificates, made and installed once (stubs/EsocialWs/make-certs.sh).</summary>
+    Public Shared ReadOnly Certificados As New Lazy(Of String)(
+        Function()
+            Using certs = Process.Start(New ProcessStartInfo("bash", Path.Combine(Path.GetDirectoryName(GetType(ProgramaTeste).Assembly.Location), "make-certs.sh")) With {.UseShellExecute = False})
+                certs.WaitForExit()
+            End Using
+            Return Path.Combine(Environment.GetEnvironmentVariable("HOME"), ".esocialws")
+        End Function)
 
     ''' <summary>
     ''' Makes the database (Monitor.DataCorrente = competencia) and, with iniciar, starts the program (an INI or rows
@@ -122,6 +133,19 @@ Friend Class ProgramaTeste
         Return New CAdmINI With {.NomeArquivo = Path.Combine(Pasta, "Welralix", "Welralix.ini"), .NomeSecao = secao}
     End Function
 
+    ''' <summary>From now on the desktop's xdg-open is a script on PATH that writes down the addresses it gets (Enderecos).</summary>
+    Public Sub AnotarEnderecos()
+        File.WriteAllText(Path.Combine(Pasta, "xdg-open"), $"#!/bin/sh{vbLf}echo ""$1"" >> '{_enderecos}'{vbLf}")
+        Process.Start("chmod", $"+x {Pasta}/xdg-open").WaitForExit()
+        Environment.SetEnvironmentVariable("PATH", Pasta & ":" & _path)
+    End Sub
+
+    ''' <summary>The addresses handed to xdg-open so far, once there are n of them (waiting up to 10 s).</summary>
+    Public Function Enderecos(n As Integer) As String()
+        Threading.SpinWait.SpinUntil(Function() File.Exists(_enderecos) AndAlso File.ReadAllLines(_enderecos).Length >= n, 10000)
+        Return If(File.Exists(_enderecos), File.ReadAllLines(_enderecos), {})
+    End Function
+
     Public Shared Sub Clicar(controle As Control)
         GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(controle, {EventArgs.Empty})
     End Sub
@@ -166,6 +190,7 @@ Friend Class ProgramaTeste
         End If
         _timer.Dispose()
         Environment.SetEnvironmentVariable("XDG_DATA_HOME", _xdg)
+        Environment.SetEnvironmentVariable("PATH", _path)
         Directory.Delete(Pasta, True)
     End Sub
 End Class

@@ -478,6 +478,7 @@ Partial Friend Class MdiEsocial
         MyApp.SetWaitCursor()
 
         Dim strLocalFile = MyApp.CombinarPastaApp("InstaladorGalsaVia.exe")
+        Dim strPastaDownloads As String = If(System.Configuration.ConfigurationManager.AppSettings("AtualizacoesUrl"), "http://velquim.example/downloads/produtos/")
         Dim precisaAtualizar As Boolean
 
         If Not ArquivoExiste(strLocalFile) Then
@@ -486,7 +487,7 @@ Partial Friend Class MdiEsocial
             'Verificar existência de atualizações
             Dim strXmlAtualizarr As String
             Using client = New System.Net.WebClient()
-                strXmlAtualizarr = client.DownloadString("http://velquim.example/downloads/produtos/UltimaVersaoInstalador.xml")
+                strXmlAtualizarr = client.DownloadString(strPastaDownloads & "UltimaVersaoInstalador.xml")
             End Using
 
             If strXmlAtualizarr Is Nothing Then
@@ -507,7 +508,7 @@ Partial Friend Class MdiEsocial
             frmProgress.m_strStatusText = "Baixando Instalador GalsaVia..."
             Using client = New System.Net.WebClient()
                 Try
-                    client.DownloadFile("http://velquim.example/downloads/produtos/InstaladorGalsaVia.exe", strLocalFile)
+                    client.DownloadFile(strPastaDownloads & "InstaladorGalsaVia.exe", strLocalFile)
                     downloadSuccess = True
                 Catch ex As Exception
                     strEx = ex.Message

@@ -4,7 +4,7 @@ Imports System.Windows.Forms
 ''' <summary>
 ''' The Ajuda menu behind the licence check (ProgramaTeste): sending the database asks the user's password first
 ''' (frmSenhaLgpd), then puts the path on the clipboard and hands the transfer page to the browser, as the help
-''' items hand theirs; the update check, with the maker's server out of reach, ends in its own message.
+''' items hand theirs; the update check downloads and starts the installer from the download stand-in the test starts.
 ''' </summary>
 Public Class ProgramaAjudaTests
 
@@ -56,13 +56,49 @@ Public Class ProgramaAjudaTests
     End Sub
 
     <Fact>
-    Public Sub VerificarAtualizacoes_SemServidor_TerminaNaMensagemDeQueNaoBaixouOInstalador()
-        Using p As New ProgramaTeste
-            p.Mdi.VerificarAtualizacoesToolStripMenuItem.PerformClick()
-            Assert.StartsWith("Não foi possível baixar o instalador da internet.", p.Mensagens.Single())
-            Assert.False(File.Exists(MyApp.CombinarPastaApp("InstaladorGalsaVia.exe")))
-            Assert.Empty(Application.OpenForms.OfType(Of frmStatusProgresso))
-            Assert.False(p.Mdi.IsDisposed)
-        End Using
+    Public Sub VerificarAtualizacoes_SemServidorAvisa_BaixaEIniciaOInstalador_DaMesmaVersaoSoInicia()
+        ' The installer stand-in (stubs/Atualizacoes) adds a line to its registro beside itself each time it runs.
+        Dim registro = Path.Combine(Path.GetDirectoryName(GetType(ProgramaTeste).Assembly.Location), Instalador.Programa.Registro)
+        Dim executado = Function()
+                            Dim espera = Stopwatch.StartNew()
+                            While espera.ElapsedMilliseconds < 20000 AndAlso Not (File.Exists(registro) AndAlso File.ReadAllText(registro).EndsWith(vbLf))
+                                Threading.Thread.Sleep(50)
+                            End While
+                            Return File.ReadAllLines(registro).Single().TrimEnd()
+                        End Function
+        Dim local As String = Nothing
+        File.Delete(registro)
+        Try
+            Using p As New ProgramaTeste
+                p.Mdi.VerificarAtualizacoesToolStripMenuItem.PerformClick()
+                Assert.StartsWith("Não foi possível baixar o instalador da internet.", p.Mensagens.Single())
+                Assert.False(File.Exists(registro))
+                Assert.Empty(Application.OpenForms.OfType(Of frmStatusProgresso))
+                Assert.False(p.Mdi.IsDisposed)
+            End Using
+            Using New Atualizacoes.Servidor(New Uri(Configuration.ConfigurationManager.AppSettings("AtualizacoesUrl")).Port)
+                ' No installer in the program's folder: it is downloaded there and started, and the program closes.
+                Using p As New ProgramaTeste
+                    p.Mdi.VerificarAtualizacoesToolStripMenuItem.PerformClick()
+                    local = executado()
+                    Assert.Equal(MyApp.PastaApp, Path.GetDirectoryName(local))
+                    Assert.Equal(File.ReadAllBytes(GetType(Instalador.Programa).Assembly.Location), File.ReadAllBytes(local))
+                    Assert.True(p.Mdi.IsDisposed)
+                End Using
+                ' The same version as the server's: started without a download.
+                File.Delete(registro)
+                File.SetLastWriteTime(local, #1/1/2020#)
+                Using p As New ProgramaTeste
+                    p.Mdi.VerificarAtualizacoesToolStripMenuItem.PerformClick()
+                    Assert.Equal(local, executado())
+                    Assert.Equal(#1/1/2020#, File.GetLastWriteTime(local))
+                    Assert.Empty(p.Mensagens)
+                    Assert.True(p.Mdi.IsDisposed)
+                End Using
+            End Using
+        Finally
+            File.Delete(registro)
+            If local IsNot Nothing Then File.Delete(local)
+        End Try
     End Sub
 End Class

@@ -44,10 +44,7 @@ Public Class ProgramaAjudaTests
         ' The installer stand-in (stubs/Atualizacoes) adds a line to its registro beside itself each time it runs.
         Dim registro = Path.Combine(Path.GetDirectoryName(GetType(ProgramaTeste).Assembly.Location), Instalador.Programa.Registro)
         Dim executado = Function()
-                            Dim espera = Stopwatch.StartNew()
-                            While espera.ElapsedMilliseconds < 20000 AndAlso Not (File.Exists(registro) AndAlso File.ReadAllText(registro).EndsWith(vbLf))
-                                Threading.Thread.Sleep(50)
-                            End While
+                            Threading.SpinWait.SpinUntil(Function() File.Exists(registro) AndAlso File.ReadAllText(registro).EndsWith(vbLf), 20000)
                             Return File.ReadAllLines(registro).Single().TrimEnd()
                         End Function
         Dim local As String = Nothing

@@ -19,7 +19,7 @@ CREATE TABLE EsocialMsgEventoRetorno (Id INTEGER PRIMARY KEY AUTOINCREMENT, IdEs
 -- Control, monitor and security (a module is on when its monitor table has a row with its Versao)
 CREATE TABLE Monitor (Versao TEXT, SenhaGer TEXT, SenhaOper TEXT, DataDia DATETIME, DataCorrente DATETIME, TipoBd INT,
   TipoCalculoFeito TEXT, DedDepTab1 CURRENCY, DedDepTab2 CURRENCY);
-INSERT INTO Monitor (Versao, SenhaGer, SenhaOper, TipoBd) VALUES ('1139', '', '', 0);
+INSERT INTO Monitor (Versao, SenhaGer, SenhaOper, DataCorrente, TipoBd) VALUES ('1139', '', '', '2024-03-01 00:00:00', 0);
 CREATE TABLE PontoMonitor (Versao TEXT);
 CREATE TABLE BHMonitor (Versao TEXT);
 CREATE TABLE PPPMonitor (Versao TEXT);

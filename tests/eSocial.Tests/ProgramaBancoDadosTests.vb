@@ -16,7 +16,8 @@ Public Class ProgramaBancoDadosTests
 
     <Fact>
     Public Sub AbreNaInicializacaoPeloIni_CriaUsuariosDoMonitorEEntra()
-        Using p As New ProgramaTeste(iniciar:=False)
+        ' The Monitor row as Schema.sql ships it (its competence, March 2024, shown in the status bar).
+        Using p As New ProgramaTeste(iniciar:=False, competencia:=Nothing)
             Empresas(p)
             p.Executar("UPDATE Monitor SET SenhaGer = 'ger', SenhaOper = 'oper'")
             p.Ini("MRU").GravarValorString("1", p.ArquivoBd)

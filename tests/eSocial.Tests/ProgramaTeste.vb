@@ -31,15 +31,15 @@ Friend Class ProgramaTeste
     End Sub
 
     ''' <summary>
-    ''' Makes the database (Monitor.DataCorrente = competencia) and, with iniciar, starts the program (an INI or rows
-    ''' the start should see go in before Iniciar).
+    ''' Makes the database (Monitor.DataCorrente = competencia; Nothing keeps Schema.sql's) and, with iniciar, starts the
+    ''' program (an INI or rows the start should see go in before Iniciar).
     ''' </summary>
-    Public Sub New(Optional iniciar As Boolean = True, Optional competencia As Date = #3/1/2024#)
+    Public Sub New(Optional iniciar As Boolean = True, Optional competencia As Date? = #3/1/2024#)
         Directory.CreateDirectory(Path.Combine(Pasta, "Welralix"))
         Environment.SetEnvironmentVariable("XDG_DATA_HOME", Pasta)
         File.WriteAllBytes(ArquivoBd, {})
         Executar(File.ReadAllText(Path.Combine(Path.GetDirectoryName(GetType(ProgramaTeste).Assembly.Location), "Schema.sql")))
-        Executar("UPDATE Monitor SET DataCorrente = ?", competencia)
+        If competencia.HasValue Then Executar("UPDATE Monitor SET DataCorrente = ?", competencia.Value)
         RemoveHandler Mdi.Load, DirectCast([Delegate].CreateDelegate(GetType(EventHandler), Mdi, "MdiEsocial_Load"), EventHandler)
         _timer.Start()
         If iniciar Then Me.Iniciar()

@@ -75,7 +75,6 @@ Partial Class LoginCliente
         '
         'btnOK
         '
-        Me.btnOK.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.btnOK.Location = New System.Drawing.Point(249, 165)
         Me.btnOK.Margin = New System.Windows.Forms.Padding(4)
         Me.btnOK.Name = "btnOK"

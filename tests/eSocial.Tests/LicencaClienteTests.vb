@@ -31,4 +31,19 @@ Public Class LicencaClienteTests
         Assert.False(ClienteSemRede().ValidarCliente("11222333000182", "senha"))
         Assert.False(ClienteSemRede().ValidarCliente("52998224752", "senha"))
     End Sub
+
+    <Fact>
+    Public Sub LoginCliente_RecusaEntradaVaziaEFicaAbertoParaOutra()
+        Using p As New ProgramaTeste(iniciar:=False)
+            Dim outraTentativa As Boolean
+            p.Respostas.Enqueue(Sub(f) CType(f, LoginCliente).btnOK.PerformClick())
+            p.Respostas.Enqueue(Sub(f)
+                                    outraTentativa = True
+                                    CType(f, LoginCliente).btnCancelar.PerformClick()
+                                End Sub)
+            Assert.False(New LoginCliente().ExibirDialogo(ClienteSemRede()))
+            Assert.Equal({"Identificação ou senha do cliente incorretos."}, p.Mensagens)
+            Assert.True(outraTentativa)
+        End Using
+    End Sub
 End Class

@@ -66,6 +66,8 @@ Friend Class EmpregadorControl
         Else
             trvEmpregadores.SelectedNode = mEmpregadorSelecionadoNode
             trvEmpregadores.SelectedNode.Checked = True
+            ' Mono raises no AfterCheck for a node already checked: it is raised here, as Windows does.
+            If mEmpregadorSelecionado Is Nothing Then trvEmpregadores_AfterCheck(trvEmpregadores, New TreeViewEventArgs(trvEmpregadores.SelectedNode))
         End If
     End Sub
 
@@ -86,8 +88,10 @@ Friend Class EmpregadorControl
         Dim foiAlterado As Boolean = EmpregadorFoiAlterado()
         MyApp.EmpregadorSelecionado = mEmpregadorSelecionado
         SetText()
-        If trvEmpregadores.SelectedNode IsNot Nothing AndAlso trvEmpregadores.SelectedNode.Checked Then
-            mEmpregadorSelecionadoNode = trvEmpregadores.SelectedNode
+        ' The employer of the last node changed (a company's parent) is remembered.
+        Dim empregadorNode As TreeNode = If(trvEmpregadores.SelectedNode?.Parent, trvEmpregadores.SelectedNode)
+        If empregadorNode IsNot Nothing AndAlso empregadorNode.Checked Then
+            mEmpregadorSelecionadoNode = empregadorNode
         Else
             mEmpregadorSelecionadoNode = Nothing
         End If

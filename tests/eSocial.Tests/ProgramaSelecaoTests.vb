@@ -15,6 +15,9 @@ Public Class ProgramaSelecaoTests
             Assert.Equal("", mensageria.cboFiltro.Text)
 
             p.SelecionarEmpregador("12345678", 2)
+            ' Reopened and OK without a change, the drop-down keeps the employer and its company.
+            p.Respostas.Enqueue(Sub(f) p.Mdi.EmpregadorDropDown.btnOK.PerformClick())
+            ProgramaTeste.Clicar(p.Mdi.EmpregadorDropDown)
             Assert.Equal(1, MyApp.EmpregadorSelecionado.CodEmpresaRepresentante)
             Assert.Equal({2S}, MyApp.EmpregadorSelecionado.ListaEmpresasSelecionadas)
             Assert.EndsWith("(parcial)", p.Mdi.EmpregadorDropDown.Text)

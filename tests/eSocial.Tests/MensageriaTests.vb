@@ -34,7 +34,7 @@ Public Class MensageriaTests
         p.Inserir("Horarios", New With {.CodHorario = 1, .DescHorario = "COMERCIAL", .TipoJornada = 2})
         p.Inserir("Enderecos", New With {.EnderecoID = 1, .TipoLogradouro = "R", .Logradouro = "DAS FLORES", .PosicaoDeterminante = "10", .Bairro = "CENTRO",
                   .CEP = "01001000", .CodMunicipio = "3550308", .UF = "SP"})
-        p.Executar("UPDATE Monitor SET TipoCalculoFeito = 'F'")
+        p.Executar("UPDATE Monitor SET TipoCalculoFeito = ?", "F")
         Return p
     End Function
 

@@ -19,7 +19,7 @@ Public Class ProgramaBancoDadosTests
         ' The Monitor row as Schema.sql ships it (its competence, March 2024, shown in the status bar).
         Using p As New ProgramaTeste(iniciar:=False, competencia:=Nothing)
             Empresas(p)
-            p.Executar("UPDATE Monitor SET SenhaGer = 'ger', SenhaOper = 'oper'")
+            p.Executar("UPDATE Monitor SET SenhaGer = ?, SenhaOper = ?", "ger", "oper")
             p.Ini("MRU").GravarValorString("1", p.ArquivoBd)
             p.Respostas.Enqueue(ProgramaTeste.Entrar("Operador", "OPER"))
             p.Iniciar()

@@ -37,7 +37,6 @@ Friend Class Opções
     End Class
 
     Private mRubricas As New List(Of RubricaGrid)
-    Private mMesesGrid As BindingList(Of OpçõesDissidioMes)
 #End Region
 
 #Region "Métodos de inicialização da tela"
@@ -62,6 +61,8 @@ Friend Class Opções
         ' Acordo Coletivo
         If TemData(Dissidio.DtAcordoColetivo) Then
             dtpAcordoColetivo.Value = Dissidio.DtAcordoColetivo
+            ' Setting Value ticks the box on Windows only; Mono leaves it as it was.
+            dtpAcordoColetivo.Checked = True
         Else
             dtpAcordoColetivo.Value = Date.Today
             dtpAcordoColetivo.Checked = False
@@ -79,8 +80,8 @@ Friend Class Opções
                                                         .CodNomeRubrica = CStr(row("CodigoNome")),
                                                         .NomeRubrica = CStr(row("Nome"))
                                                     }).ToList()
-        ' Index 0 with code 0 gives new grid rows, whose Short CodRubrica starts at 0, a matching
-        ' combo item instead of a value the list lacks.
+        ' Index 0 with code 0 gives a month kept without a rubric (CodRubrica 0) a matching combo
+        ' item instead of a value the list lacks.
         mRubricas.Insert(0, New RubricaGrid() With {.CodRubrica = 0, .CodNomeRubrica = "Nenhum evento selecionado", .NomeRubrica = ""})
 
         ColunaCodRubrica.DisplayMember = "CodNomeRubrica"
@@ -90,14 +91,15 @@ Friend Class Opções
         ColunaCodRubrica.ValueType = GetType(Short)
         ColunaCodRubrica.DataSource = mRubricas
 
-        ' Meses de dissídio
-        mMesesGrid = New BindingList(Of OpçõesDissidioMes)(Dissidio.Meses)
-
-        ' Configura as colunas do grid para usarem as propriedades criadas na classe OpçõesDissidioMes
-        ColunaMes.DataPropertyName = "Mes"
-        ColunaCodRubrica.DataPropertyName = "CodRubrica"
-
-        dgvDissidio.DataSource = New BindingSource(mMesesGrid, Nothing)
+        ' Meses de dissídio: the grid holds its own rows, read back into Dissidio.Meses on OK; the month
+        ' column keeps the Integer type of OpçõesDissidioMes.Mes. (Bound to a list, Mono's grid adds two
+        ' items for each new row and throws when a typed row is left. The form's BindingContext is made
+        ' here: made by the first rubric combo opened, it rebinds the grid under Mono, ending that edit.)
+        ColunaMes.ValueType = GetType(Integer)
+        dgvDissidio.BindingContext = BindingContext
+        For Each mes In Dissidio.Meses
+            dgvDissidio.Rows.Add(mes.Mes, mes.CodRubrica)
+        Next
     End Sub
 
 #End Region
@@ -120,8 +122,10 @@ Friend Class Opções
 
         ' Acordo coletivo
         Dim existeAcordo As Boolean = dtpAcordoColetivo.Checked
-        ' Dissidio.Meses is the list wrapped by the grid's BindingList, so this count already
-        ' reflects rows added or deleted in dgvDissidio.
+        ' The grid's rows (not the new row) become Dissidio.Meses; an empty cell counts as 0. A rubric
+        ' cell holds the code, or under Mono the chosen item's text, which begins with the code.
+        Dissidio.Meses = dgvDissidio.Rows.Cast(Of DataGridViewRow).Where(Function(r) Not r.IsNewRow).
+            Select(Function(r) New OpçõesDissidioMes With {.Mes = CInt(r.Cells(ColunaMes.Index).Value), .CodRubrica = CShort(Val(r.Cells(ColunaCodRubrica.Index).Value))}).ToList()
         Dim existeMeses As Boolean = Dissidio.Meses.Count > 0
 
         If existeAcordo Then

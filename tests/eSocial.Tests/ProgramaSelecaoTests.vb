@@ -82,15 +82,23 @@ Public Class ProgramaSelecaoTests
                 p.Inserir("Eventos", New With {.Codigo = 1, .Nome = "SALARIO"})
                 p.Inserir("Eventos", New With {.Codigo = 20, .Nome = "DISSIDIO"})
                 p.Abrir()
-                ' A month kept from before (Mono's DataGridView throws when a row is typed into a bound grid).
                 Opções.Dissidio = New Opções.OpçõesDissidio
-                Opções.Dissidio.Meses.Add(New Opções.OpçõesDissidioMes With {.Mes = 1, .CodRubrica = 20})
-                Dim opcoes As Opções = Nothing, rubricas As Integer
+                Dim opcoes As Opções = Nothing, rubricas As Integer, marcado As Boolean
+                ' A month added as a user does: a click on the new row's month, 5 typed, Tab to its rubric, a click
+                ' opens the combo, 020 is picked, Tab leaves the row.
                 p.Respostas.Enqueue(Sub(f)
                                         opcoes = CType(f, Opções)
                                         rubricas = CType(opcoes.ColunaCodRubrica.DataSource, IList).Count
-                                        opcoes.btnOK.PerformClick()
+                                        ProgramaTeste.ClicarCelula(opcoes.dgvDissidio, 0, 0)
+                                        ProgramaTeste.Teclar(opcoes.dgvDissidio, "5")
                                     End Sub)
+                p.Respostas.Enqueue(Sub(f) ProgramaTeste.Teclar(opcoes.dgvDissidio, "{TAB}"))
+                p.Respostas.Enqueue(Sub(f)
+                                        ProgramaTeste.ClicarCelula(opcoes.dgvDissidio, 1, 0)
+                                        CType(opcoes.dgvDissidio.EditingControl, ComboBox).SelectedIndex = 2
+                                        ProgramaTeste.Teclar(opcoes.dgvDissidio, "{TAB}")
+                                    End Sub)
+                p.Respostas.Enqueue(Sub(f) opcoes.btnOK.PerformClick())
                 p.Respostas.Enqueue(Sub(f)
                                         opcoes.dtpAcordoColetivo.Checked = True
                                         opcoes.dtpAcordoColetivo.Value = #4/10/2024#
@@ -101,10 +109,18 @@ Public Class ProgramaSelecaoTests
                                         opcoes.btnOK.PerformClick()
                                     End Sub)
                 p.Mdi.OptionsToolStripMenuItem.PerformClick()
+                ' Opened again, the saved agreement date comes back ticked and OK keeps it.
+                p.Respostas.Enqueue(Sub(f)
+                                        marcado = CType(f, Opções).dtpAcordoColetivo.Checked
+                                        CType(f, Opções).btnOK.PerformClick()
+                                    End Sub)
+                p.Mdi.OptionsToolStripMenuItem.PerformClick()
 
                 Assert.Equal(3, rubricas)
                 Assert.Equal({"É necessário informar a data do acordo coletivo.", "A data do acordo não pode ser maior do que a competência atual."}, p.Mensagens)
+                Assert.True(marcado)
                 Assert.True(opcoes.IsDisposed)
+                Assert.Equal({"5 20"}, Opções.Dissidio.Meses.Select(Function(m) $"{m.Mes} {m.CodRubrica}"))
                 Assert.True(Opções.Dissidio.TemDissidio)
                 Assert.Equal(#2/10/2024#, Opções.Dissidio.DtAcordoColetivo.Date)
             End Using

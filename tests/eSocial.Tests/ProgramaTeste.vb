@@ -126,6 +126,27 @@ Friend Class ProgramaTeste
         GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(controle, {EventArgs.Empty})
     End Sub
 
+    ''' <summary>A left click in the middle of a grid's cell, as the mouse's button-down and button-up messages.</summary>
+    Public Shared Sub ClicarCelula(grade As DataGridView, coluna As Integer, linha As Integer)
+        Dim r = grade.GetCellDisplayRectangle(coluna, linha, False)
+        For Each msg In {&H201, &H202}
+            GetType(Control).GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(grade,
+                {Message.Create(grade.Handle, msg, New IntPtr(If(msg = &H201, 1, 0)), New IntPtr((r.Y + r.Height \ 2) << 16 Or (r.X + r.Width \ 2)))})
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Keys in SendKeys' notation, queued as the keyboard's own (they reach the focused control) for the dialog's loop
+    ''' to handle once the answer returns. SendKeys itself needs an active window, which Xvfb has not without a window manager.
+    ''' </summary>
+    Public Shared Sub Teclar(controle As Control, teclas As String)
+        Const Interno = BindingFlags.NonPublic Or BindingFlags.Static
+        GetType(SendKeys).GetMethod("Parse", Interno).Invoke(Nothing, {teclas})
+        Dim fila = CType(GetType(SendKeys).GetField("keys", Interno).GetValue(Nothing), Collections.Queue)
+        GetType(Control).Assembly.GetType("System.Windows.Forms.XplatUI").GetMethod("SendInput", Interno).Invoke(Nothing, {controle.Handle, fila})
+        fila.Clear()
+    End Sub
+
     ' A message box is closed; another modal window gets the next answer after this tick, so that the windows it
     ' opens in turn are answered too; a window the answer leaves open (or an answer that throws, kept in
     ' Mensagens) gets the next one, or is closed.

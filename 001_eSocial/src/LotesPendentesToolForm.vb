@@ -115,10 +115,11 @@ Public Class LotesPendentesToolForm
     ''' <summary>
     ''' Commits checkbox and combo edits at once so CellValueChanged fires on the click, not when
     ''' the cell is left. A change to Descartar is undone if the batch was received under 6 hours
-    ''' ago.
+    ''' ago. Mono raises no CurrentCellDirtyStateChanged (nor sets IsCurrentCellDirty): there the
+    ''' tick box's click and the combo's pick run it, and a cell is dirty while its edit differs.
     ''' </summary>
-    Private Sub dgvFiltro_CurrentCellDirtyStateChanged(sender As Object, e As EventArgs) Handles dgvFiltro.CurrentCellDirtyStateChanged
-        If Not dgvFiltro.IsCurrentCellDirty Then Exit Sub
+    Private Sub dgvFiltro_CurrentCellDirtyStateChanged(sender As Object, e As EventArgs) Handles dgvFiltro.CurrentCellDirtyStateChanged, dgvFiltro.CellContentClick
+        If Equals(dgvFiltro.CurrentCell.EditedFormattedValue, dgvFiltro.CurrentCell.FormattedValue) Then Exit Sub
 
         Dim colIndex As Integer = dgvFiltro.CurrentCell.ColumnIndex
         If colIndex = Me.Selecionado.Index Then
@@ -139,6 +140,12 @@ Public Class LotesPendentesToolForm
             End If
             dgvFiltro.CommitEdit(DataGridViewDataErrorContexts.Commit)
         End If
+    End Sub
+
+    ' The Ação combo's pick runs the rule above (Mono's grid is not told of it).
+    Private Sub dgvFiltro_EditingControlShowing(sender As Object, e As DataGridViewEditingControlShowingEventArgs) Handles dgvFiltro.EditingControlShowing
+        RemoveHandler CType(e.Control, ComboBox).SelectionChangeCommitted, AddressOf dgvFiltro_CurrentCellDirtyStateChanged
+        AddHandler CType(e.Control, ComboBox).SelectionChangeCommitted, AddressOf dgvFiltro_CurrentCellDirtyStateChanged
     End Sub
 
     Private Sub dgvFiltro_CellValueChanged(sender As Object, e As DataGridViewCellEventArgs) Handles dgvFiltro.CellValueChanged

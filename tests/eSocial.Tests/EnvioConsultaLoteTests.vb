@@ -111,16 +111,25 @@ Public Class EnvioConsultaLoteTests
             p.Executar("UPDATE EsocialMsgLotes SET Status = 1")
             p.Executar("UPDATE EsocialMsgEventos SET NrRecibo = NULL, DataHoraProcessamento = NULL")
             p.Inserir("EsocialMsgLotes", New With {.Ambiente = 1, .EmpregadorNrInsc = "12345678", .ProtocoloEnvio = "1.1.202401.0000000000000000001", .DataHoraRecepcao = Now.AddDays(-40), .Status = 1})
-            Dim marcados As Object() = Nothing
+            Dim marcados As Object() = Nothing, total As String = Nothing
+            ' As a user: a click ticks the old batch; clicks open the recent one's Ação and Descartar is picked (refused).
             p.Respostas.Enqueue(Sub(f)
                                     Dim ferramenta = CType(f, LotesPendentesToolForm)
                                     marcados = ferramenta.dgvFiltro.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells(0).Value).ToArray()
-                                    ferramenta.dgvFiltro.Rows(0).Cells(0).Value = True
+                                    ProgramaTeste.ClicarCelula(ferramenta.dgvFiltro, 0, 0)
+                                    total = ferramenta.lblTotal.Text
+                                    ProgramaTeste.ClicarCelula(ferramenta.dgvFiltro, 5, 1)
+                                    ProgramaTeste.ClicarCelula(ferramenta.dgvFiltro, 5, 1)
+                                    Dim acao = CType(ferramenta.dgvFiltro.EditingControl, ComboBox)
+                                    acao.SelectedIndex = 1
+                                    GetType(ComboBox).GetMethod("OnSelectionChangeCommitted", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(acao, {EventArgs.Empty})
                                     ferramenta.btnOK.PerformClick()
                                 End Sub)
             Certificado(p)
             Janela.tsbVerificarLotesPendentes.PerformClick()
             Assert.Equal({False, True}, marcados)
+            Assert.Equal("Total de registros selecionados: 2 (de 2)", total)
+            Assert.Equal({"Não é permitido descartar um lote que tenha sido enviado há menos de 6 horas."}, p.Mensagens)
             Assert.Equal({"3", "2"}, Valores("SELECT Status FROM EsocialMsgLotes ORDER BY DataHoraRecepcao"))
             Assert.Contains("Processo de consulta aos lotes PENDENTES finalizado.", Janela.rtbLog.Text)
             Assert.Equal(2, MyApp.db.ExecuteScalar("SELECT COUNT(*) FROM EsocialMsgEventos WHERE Len(NrRecibo) > 0"))

@@ -19,9 +19,9 @@ namespace Atualizacoes
 
         public static void Main(string[] args)
         {
-            using (new Servidor(int.Parse(args[0])))
+            using (var servidor = new Servidor(int.Parse(args[0])))
             {
-                Console.WriteLine("Update download stand-in on http://localhost:" + args[0] + "/ serving " + Path.GetDirectoryName(typeof(Servidor).Assembly.Location));
+                Console.WriteLine("Update download stand-in on http://localhost:" + args[0] + "/ serving " + servidor._pasta);
                 Thread.Sleep(Timeout.Infinite);
             }
         }

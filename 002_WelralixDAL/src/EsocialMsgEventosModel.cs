@@ -32,6 +32,7 @@ namespace Welralix.DAL
             {
                 _adapter.SelectCommand = cmd;
 
+                _table.Clear();
                 _adapter.Fill(_table);
             }
         }
@@ -72,6 +73,7 @@ namespace Welralix.DAL
 
                 // SkipCurrentRow stops the adapter from overwriting the row with its own refresh,
                 // keeping the Id just assigned.
+                e.Row.AcceptChanges();
                 e.Status = UpdateStatus.SkipCurrentRow;
             }
         }

@@ -25,12 +25,13 @@ namespace Welralix.DAL
         }
 
         /// <summary>
-        /// Fill appends to _table, so later reads can leave earlier rows in the table, and Rows[0]
-        /// is the first row loaded, not necessarily the one for this id; an unknown id with an
-        /// empty table throws.
+        /// Each read replaces the contents of _table, so Rows[0] is the row for this id; an
+        /// unknown id throws.
         /// </summary>
         private DataRow GetRow(int id)
         {
+            _table.Clear();
+
             using (DbCommand cmd = CreateCommandSelectById(id))
             {
                 _adapter.SelectCommand = cmd;

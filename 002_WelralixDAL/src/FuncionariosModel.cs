@@ -41,7 +41,7 @@ namespace Welralix.DAL
 
             var rowFunc = tblFunc.Rows[0];
 
-            var mat = (string)rowFunc["MatriculaEsocial"];
+            var mat = rowFunc["MatriculaEsocial"] as string;
             var matRH = (int)rowFunc["Matricula"];
             var cat = (short)rowFunc["CategTrabalhadorEsocial"];
 

@@ -35,11 +35,11 @@ namespace Welralix.Sped.Esocial
 
         /// <summary>
         /// Runs once per process; GetEntryAssembly can return null when hosted without a managed
-        /// entry point, which would throw here.
+        /// entry point, in which case this library's own assembly is used instead.
         /// </summary>
         static IdeEvento()
         {
-            var an = Assembly.GetEntryAssembly().GetName();
+            var an = (Assembly.GetEntryAssembly() ?? typeof(IdeEvento).Assembly).GetName();
 			_versaoAppEmissor = $"WelralixRH {an.Version}";
 		}
     }

@@ -269,7 +269,7 @@ namespace Welralix.Sped.Esocial
 
         private void ExtrairRetornoTot(EsocialMsgEvento dbEvento, RetornoProcessamentoLote.eSocialRetornoProcessamentoLoteEventosRetornoEventosEvento evento, List<EsocialMsgEventoRetorno> tots)
         {
-            if (evento == null) return;
+            if (evento?.tot == null) return;
 
             // Only events 1200, 1210, 2299 and 2399 carry totals that are stored; other types
             // return nothing.

@@ -2,7 +2,8 @@
 // a local HTTPS (client certificate required) SOAP 1.1 server. EnviarLoteEventos checks the batch,
 // assigns a protocol and keeps the batch; ConsultarLoteEventos answers "in processing" (101) first,
 // then per event a receipt number for a valid signed event or occurrences for an invalid one, and for
-// S-1200/S-1210/S-2299/S-2399 the S-5001/S-5003 (or S-5002) totals summed from the event's values.
+// S-1200/S-1210/S-2299/S-2399 the S-5001/S-5003 (or S-5002) totals summed from the event's values (none for a
+// termination without severance pay, verbasResc).
 // Usage: mono EsocialWs.exe <port> <server.pfx> [pfx password, default "esocial"]   (make-certs.sh makes the pfx)
 using System;
 using System.Collections.Generic;
@@ -206,6 +207,7 @@ namespace EsocialWs
                         new XElement(n + "dmDev", E(n + "codCateg", V("codCateg")), new XElement(n + "infoIR", new XElement(n + "tpInfoIR", 11), new XElement(n + "valor", Soma("vrLiq"))))));
                     break;
                 case "evtRemun": case "evtDeslig": case "evtTSVTermino":
+                    if (evt.Name.LocalName != "evtRemun" && V("verbasResc") == null) break;
                     decimal soma = Soma("vrRubr");
                     yield return Tot("S5001", "evtBasesTrab", n => new XElement(n + "infoCp", new XElement(n + "ideEstabLot", E(n + "codLotacao", V("codLotacao")),
                         new XElement(n + "infoCategIncid", E(n + "matricula", V("matricula")), E(n + "codCateg", V("codCateg")),

@@ -55,7 +55,8 @@ namespace Welralix.Tests
             new Thread(servidor.Executar) { IsBackground = true }.Start();
             return servidor;
         }
-        const string IdAssinado = "ID1123456780000002024020110000000011", IdAlterado = "ID1123456780000002024020110000000012";
+        const string IdAssinado = "ID1123456780000002024020110000000011", IdAlterado = "ID1123456780000002024020110000000012",
+                     IdDeslig = "ID1123456780000002024020110000000013";
 
         static EventoRemun Evento(string id) =>
             new EventoRemun { evtRemun = new EvtRemun { Id = id, perApur = "2024-01", matricula = "12", codCateg = "101", codLotacao = "D1", vrRubr = new[] { 1000.50m, 200m } } };
@@ -65,8 +66,9 @@ namespace Welralix.Tests
         static RetornoEvento.eSocial Retorno(RetornoProcessamentoLote.eSocial ret, string id) =>
             Xml.DeserializeFromXmlNode<RetornoEvento.eSocial>(ret.retornoProcessamentoLoteEventos.retornoEventos.evento.Single(e => e.Id == id).retornoEvento);
 
-        // Both events are S-1200s of the employee 5 (registration 12, category 101), stored in a database made from
-        // Schema.sql: the batch, the receipt, the occurrence and the S-5001/S-5003 totals.
+        // Two S-1200s and an S-2299 without severance pay (so without totals) of the employee 5 (registration 12,
+        // category 101), stored in a database made from Schema.sql: the batch, the receipts, the occurrence and the
+        // S-5001/S-5003 totals.
         [Fact]
         public void LoteEventosEnviaEConsultaReciboOcorrenciasETotais()
         {
@@ -89,6 +91,9 @@ namespace Welralix.Tests
             DbConnector.SetConnection(db, JetSqlite.JetSqliteFactory.Instance);
             var ger = new GerenciadorLote(GrupoEnvio.Periodicos, Empregador, new IdePessoa(1, GerenciadorCertificados.Transmissor.NrInscricao));
             foreach (var id in new[] { IdAssinado, IdAlterado }) ger.AdicionarEvento(Evento(id), new EsocialMsgEvento { IdEvento = id, TipoEvento = 1200, IdRegistroWelralix = 5, DescrRegistroWelralix = "12-JOSE" });
+            ger.AdicionarEvento(new Sped.Esocial.VersaoSimplificada.S2299.eSocial { evtDeslig = new Sped.Esocial.VersaoSimplificada.S2299.eSocialEvtDeslig { Id = IdDeslig,
+                infoDeslig = new Sped.Esocial.VersaoSimplificada.S2299.eSocialEvtDesligInfoDeslig { mtvDeslig = "02", dtDeslig = new DateTime(2024, 1, 31) } } },
+                new EsocialMsgEvento { IdEvento = IdDeslig, TipoEvento = 2299, IdRegistroWelralix = 5, DescrRegistroWelralix = "12-JOSE" });
             var lote = ger.Lotes.Single();
             var eventos = ((EnvioLoteEventos.eSocial)typeof(LoteEventos).GetField("_lote", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(lote)).envioLoteEventos.eventos.evento;
             eventos[1].Any.GetElementsByTagName("vrRubr")[0].InnerText = "9000.50";
@@ -109,7 +114,8 @@ namespace Welralix.Tests
             Assert.Equal(142, recusado.processamento.ocorrencias.Single().codigo);
 
             Assert.Equal($"2 {lote.ProtocoloEnvio}", Sql("SELECT Status & ' ' & ProtocoloEnvio FROM EsocialMsgLotes"));
-            Assert.Equal(Retorno(lote.RetornoProcessamento, IdAssinado).retornoEvento.recibo.nrRecibo, Sql("SELECT NrRecibo FROM EsocialMsgEventos WHERE IdEvento = ?", IdAssinado));
+            foreach (var id in new[] { IdAssinado, IdDeslig })
+                Assert.Equal(Retorno(lote.RetornoProcessamento, id).retornoEvento.recibo.nrRecibo, Sql("SELECT NrRecibo FROM EsocialMsgEventos WHERE IdEvento = ?", id));
             Assert.Equal(142, Convert.ToInt32(Sql("SELECT o.Codigo FROM EsocialMsgEventosOcorrencias AS o INNER JOIN EsocialMsgEventos AS e ON e.Id = o.IdEsocialMsgEvento WHERE e.IdEvento = ? AND e.NrRecibo IS NULL", IdAlterado)));
             using (var cmd = db.CreateCommand())
             {

@@ -89,7 +89,7 @@ namespace Welralix.Tests
             Sql(File.ReadAllText(Path.Combine(Path.GetDirectoryName(GetType().Assembly.Location), "Schema.sql")) +
                 "INSERT INTO Funcionarios (FuncionarioID, Empresa, Matricula, CategTrabalhadorEsocial) VALUES (5, 1, 12, 101)");
             DbConnector.SetConnection(db, JetSqlite.JetSqliteFactory.Instance);
-            var ger = new GerenciadorLote(GrupoEnvio.Periodicos, Empregador, new IdePessoa(1, GerenciadorCertificados.Transmissor.NrInscricao));
+            var ger = new GerenciadorLote(GrupoEnvio.EventosPeriodicos, Empregador, new IdePessoa(1, GerenciadorCertificados.Transmissor.NrInscricao));
             foreach (var id in new[] { IdAssinado, IdAlterado }) ger.AdicionarEvento(Evento(id), new EsocialMsgEvento { IdEvento = id, TipoEvento = 1200, IdRegistroWelralix = 5, DescrRegistroWelralix = "12-JOSE" });
             ger.AdicionarEvento(new Sped.Esocial.VersaoSimplificada.S2299.eSocial { evtDeslig = new Sped.Esocial.VersaoSimplificada.S2299.eSocialEvtDeslig { Id = IdDeslig,
                 infoDeslig = new Sped.Esocial.VersaoSimplificada.S2299.eSocialEvtDesligInfoDeslig { mtvDeslig = "02", dtDeslig = new DateTime(2024, 1, 31) } } },
@@ -134,7 +134,7 @@ namespace Welralix.Tests
         {
             _ = Servidor.Value;
             string arquivo = Path.GetTempFileName();
-            var envio = new GerenciadorLoteEnvio(GrupoEnvio.Periodicos, Empregador, new IdePessoa(1, GerenciadorCertificados.Transmissor.NrInscricao));
+            var envio = new GerenciadorLoteEnvio(GrupoEnvio.EventosPeriodicos, Empregador, new IdePessoa(1, GerenciadorCertificados.Transmissor.NrInscricao));
             envio.AdicionarEvento(IdAssinado, Evento(IdAssinado));
             envio.SalvarArquivo(arquivo);
 

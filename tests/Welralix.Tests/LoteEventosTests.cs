@@ -19,7 +19,7 @@ namespace Welralix.Tests
             // The employer's signing certificate, as the selection dialog would leave it.
             typeof(Certificado).GetField("_certificate", BindingFlags.NonPublic | BindingFlags.Instance)
                 .SetValue(GerenciadorCertificados.Empregador, XmlSignTests.CertificadoTeste());
-            var ger = new GerenciadorLote(GrupoEnvio.Periodicos, new IdeEmpregador(1, "12.345.678/0001-95", "206-2"), new IdePessoa(1, "12345678000195"));
+            var ger = new GerenciadorLote(GrupoEnvio.EventosPeriodicos, new IdeEmpregador(1, "12.345.678/0001-95", "206-2"), new IdePessoa(1, "12345678000195"));
             foreach (var id in new[] { "ID1123456780000002024010112000000001", "ID1123456780000002024010112000000002" })
             {
                 var evt = new S1280.eSocial { evtInfoComplPer = new S1280.eSocialEvtInfoComplPer { Id = id, ideEvento = new S1280.TIdeEveFopag { indRetif = S1280.TIdeEventoIndRetificacao.Original, perApur = "2024-01" } } };

@@ -20,7 +20,7 @@ Friend Class Xml1000
 
         ' The batch manager must exist before GerarRegistro runs, because the record is added to
         ' mGuia.GerenciadorLote at the end.
-        mGuia.CriarGerenciadorLote(GrupoEnvio.PrimeiroGrupo)
+        mGuia.CriarGerenciadorLote(GrupoEnvio.EventosTabela)
         Return GerarRegistro(mGuia.Filtro(0))
     End Function
     Private Function GerarRegistro(item As ItemFiltro) As Boolean

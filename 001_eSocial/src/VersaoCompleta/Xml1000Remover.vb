@@ -12,7 +12,7 @@ Friend Class Xml1000Remover : Inherits XmlEventoBase
 
         ' The batch manager is created before the lookup, so it exists even when this method
         ' returns False.
-        mGuia.CriarGerenciadorLote(Welralix.Sped.Esocial.GrupoEnvio.TabelasAssociativas)
+        mGuia.CriarGerenciadorLote(Welralix.Sped.Esocial.GrupoEnvio.EventosTabela)
 
         Return GerarRegistro()
 

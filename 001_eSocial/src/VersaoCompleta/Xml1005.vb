@@ -13,7 +13,7 @@ Class Xml1005
         End If
 
         ' Cria o gerenciador de Lotes
-        mGuia.CriarGerenciadorLote(GrupoEnvio.GrupoEvtTabelas)
+        mGuia.CriarGerenciadorLote(GrupoEnvio.EventosTabela)
 
         ' Percorre itens selecionados no filtro
         Dim Item As ItemFiltro

@@ -15,7 +15,7 @@ Class Xml1010
         End If
 
         ' Cria o gerenciador de Lotes
-        mGuia.CriarGerenciadorLote(GrupoEnvio.GrupoEvtTabelas)
+        mGuia.CriarGerenciadorLote(GrupoEnvio.EventosTabela)
 
         ' Percorre itens selecionados no filtro
         Dim Item As ItemFiltro

@@ -15,7 +15,7 @@ Partial Friend Class Xml1020 : Inherits XmlEventoBase
             Return False
         End If
 
-        mGuia.CriarGerenciadorLote(Welralix.Sped.Esocial.GrupoEnvio.TabelasAssociativas)
+        mGuia.CriarGerenciadorLote(Welralix.Sped.Esocial.GrupoEnvio.EventosTabela)
 
         For Each itemFiltro In mGuia.Filtro
             If (Not GerarRegistro(itemFiltro)) Then Return False

@@ -16,7 +16,7 @@ Friend Class Xml1030
             Return False
         End If
 
-        mGuia.CriarGerenciadorLote(Welralix.Sped.Esocial.GrupoEnvio.TabelasAssociativas)
+        mGuia.CriarGerenciadorLote(Welralix.Sped.Esocial.GrupoEnvio.EventosTabela)
 
         For Each itemFiltro In mGuia.Filtro
             ' Stops at the first item whose position is not found; later items are not processed.

@@ -24,7 +24,7 @@ Friend Class Xml1050 : Inherits XmlEventoBase
             Return False
         End If
 
-        mGuia.CriarGerenciadorLote(Welralix.Sped.Esocial.GrupoEnvio.TabelasAssociativas)
+        mGuia.CriarGerenciadorLote(Welralix.Sped.Esocial.GrupoEnvio.EventosTabela)
 
         For Each itemFiltro In mGuia.Filtro
             If (Not GerarRegistro(itemFiltro)) Then Return False

@@ -56,7 +56,7 @@ Namespace VersaoCompleta
             mEvtos = db.ExecuteDataSet("SELECT * FROM Eventos ORDER BY Codigo", True, Nothing)
             mMonC = db.ExecuteDataSet("SELECT * FROM MonitorCodigos", True, Nothing)
 
-            Dim indRetificacao = IndiceRetificacao.Normal
+            Dim indRetificacao = IndiceRetificacao.Original
             Dim nrReciboRetificado As String = Nothing
             If item.Retificacao Then
                 indRetificacao = IndiceRetificacao.Retificacao

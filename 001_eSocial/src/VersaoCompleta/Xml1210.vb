@@ -43,7 +43,7 @@ Namespace VersaoCompleta
                 Return False
             End If
 
-            mGuia.CriarGerenciadorLote(GrupoEnvio.Periodico)
+            mGuia.CriarGerenciadorLote(GrupoEnvio.EventosPeriodicos)
 
             For Each item As ItemFiltro In mGuia.Filtro
                 If GerarRegistro(item) = False Then

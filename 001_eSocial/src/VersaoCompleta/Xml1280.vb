@@ -18,7 +18,7 @@ Friend Class Xml1280
             Return False
         End If
 
-        mGuia.CriarGerenciadorLote(GrupoEnvio.Periodicos)
+        mGuia.CriarGerenciadorLote(GrupoEnvio.EventosPeriodicos)
 
         ' Only the first filter item is used.
         Return GerarRegistro(mGuia.Filtro(0))

@@ -18,7 +18,7 @@ Friend Class Xml1295
             Return False
         End If
 
-        mGuia.CriarGerenciadorLote(GrupoEnvio.Periodico)
+        mGuia.CriarGerenciadorLote(GrupoEnvio.EventosPeriodicos)
 
         ' Only the first filter item is used, and GerarRegistro always returns True.
         Return GerarRegistro(mGuia.Filtro(0))

@@ -17,7 +17,7 @@ Friend Class Xml1298
             Return False
         End If
 
-        mGuia.CriarGerenciadorLote(GrupoEnvio.Periodico)
+        mGuia.CriarGerenciadorLote(GrupoEnvio.EventosPeriodicos)
 
         ' GerarRegistro always returns True, so an empty filter is the only way this fails.
         Return GerarRegistro(mGuia.Filtro(0))

@@ -18,7 +18,7 @@ Friend Class Xml1299
             Return False
         End If
 
-        mGuia.CriarGerenciadorLote(GrupoEnvio.Periodico)
+        mGuia.CriarGerenciadorLote(GrupoEnvio.EventosPeriodicos)
 
         Return GerarRegistro(mGuia.Filtro(0))
     End Function

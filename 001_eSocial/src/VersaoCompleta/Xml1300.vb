@@ -18,7 +18,7 @@ Friend Class Xml1300
             Return False
         End If
 
-        mGuia.CriarGerenciadorLote(GrupoEnvio.Periodico)
+        mGuia.CriarGerenciadorLote(GrupoEnvio.EventosPeriodicos)
 
         ' An empty filter and a record that fails its checks both end with the same message. The
         ' caller cannot tell the two cases apart.

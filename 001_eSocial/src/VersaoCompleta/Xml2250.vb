@@ -18,7 +18,7 @@ Friend Class Xml2250
 			Return False
 		End If
 
-		Me.mGuia.CriarGerenciadorLote(Welralix.Sped.Esocial.GrupoEnvio.Eventos)
+		Me.mGuia.CriarGerenciadorLote(Welralix.Sped.Esocial.GrupoEnvio.EventosNaoPeriodicos)
 		For Each item As ItemFiltro In Me.mGuia.Filtro
 			' The first employee that cannot be built stops the run and returns False. Events
 			' added before it stay in the batch.

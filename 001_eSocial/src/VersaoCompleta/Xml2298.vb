@@ -17,7 +17,7 @@ Friend Class Xml2298
             Return False
         End If
 
-        mGuia.CriarGerenciadorLote(GrupoEnvio.NaoPeriodico)
+        mGuia.CriarGerenciadorLote(GrupoEnvio.EventosNaoPeriodicos)
 
         For Each item As ItemFiltro In mGuia.Filtro
             ' The first failure stops the loop and returns False. Events for earlier items have

@@ -31,7 +31,7 @@ Friend Class Xml2299
             Return False
         End If
 
-        mGuia.CriarGerenciadorLote(GrupoEnvio.Eventos)
+        mGuia.CriarGerenciadorLote(GrupoEnvio.EventosNaoPeriodicos)
         For Each item As ItemFiltro In mGuia.Filtro
             If Not GerarRegistro(item) Then Return False
         Next

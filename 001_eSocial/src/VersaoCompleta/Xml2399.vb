@@ -28,7 +28,7 @@ Friend Class Xml2399
 			Return False
 		End If
 
-        Me.mGuia.CriarGerenciadorLote(Welralix.Sped.Esocial.GrupoEnvio.Eventos)
+        Me.mGuia.CriarGerenciadorLote(Welralix.Sped.Esocial.GrupoEnvio.EventosNaoPeriodicos)
 		For Each item As ItemFiltro In Me.mGuia.Filtro
 			' Stops at the first worker not found in Funcionarios. Events already added stay in
 			' the batch.

@@ -62,7 +62,7 @@ Namespace VersaoCompleta
             End Using
 
             ' One batch manager is created per run, and every event below is added to it.
-            mGuia.CriarGerenciadorLote(GrupoEnvio.Eventos)
+            mGuia.CriarGerenciadorLote(GrupoEnvio.EventosNaoPeriodicos)
 
             For Each item In mGuia.Filtro
 
@@ -163,7 +163,7 @@ Namespace VersaoCompleta
             Dim funcId = CInt(func("FuncionarioID"))
             Dim nrReciboEvtMV As String = Nothing
             Dim nrReciboEvento As String = Nothing
-            Dim tipoRetif = IndiceRetificacao.Novo
+            Dim tipoRetif = IndiceRetificacao.Original
 
             ' The origin check comes first. A receipt that came from the preliminary admission
             ' (S-2190) is sent as nrRecInfPrelim, and the event stays new. Only otherwise does a

@@ -21,7 +21,7 @@ Friend Class Xml3000
         Dim tipoEventoParaExcluir As EsocialTipoEvento
         tipoEventoParaExcluir = mGuia.TipoEvento
 
-        mGuia.CriarGerenciadorLote(GrupoEnvio.NaoPeriodico)
+        mGuia.CriarGerenciadorLote(GrupoEnvio.EventosNaoPeriodicos)
 
         mGuia.TipoEvento = EsocialTipoEvento.S3000
         For Each item As ItemFiltro In mGuia.Filtro

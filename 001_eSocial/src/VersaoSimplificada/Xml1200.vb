@@ -34,7 +34,7 @@ Friend Class Xml1200
             Return False
         End If
 
-        mGuia.CriarGerenciadorLote(Welralix.Sped.Esocial.GrupoEnvio.S100)
+        mGuia.CriarGerenciadorLote(Welralix.Sped.Esocial.GrupoEnvio.EventosPeriodicos)
 
         For Each itemFiltro In mGuia.Filtro
 
@@ -74,7 +74,7 @@ Friend Class Xml1200
         indRetif = Welralix.Sped.Esocial.IndiceRetificacao.Original
         nrReciboEvento = Nothing
         If item.Retificacao Then
-            indRetif = Welralix.Sped.Esocial.IndiceRetificacao.Retificador
+            indRetif = Welralix.Sped.Esocial.IndiceRetificacao.Retificacao
             nrReciboEvento = item.NrReciboEvento
         End If
 

@@ -51,7 +51,7 @@ Namespace VersaoSimplificada
                 Return False
             End If
 
-            mGuia.CriarGerenciadorLote(GrupoEnvio.S1200)
+            mGuia.CriarGerenciadorLote(GrupoEnvio.EventosPeriodicos)
             For Each item In mGuia.Filtro
                 oK = GerarRegistro(item)
                 If Not oK Then

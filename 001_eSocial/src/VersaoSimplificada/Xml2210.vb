@@ -48,10 +48,10 @@ Friend Class Xml2210
 
         ' A rectification is sent as an included event carrying the receipt number of the earlier
         ' event. Otherwise it is an original event with no receipt.
-        Dim iIndRetificacao As Welralix.Sped.Esocial.IndiceRetificacao = Welralix.Sped.Esocial.IndiceRetificacao.MovimentacaoOriginal
+        Dim iIndRetificacao As Welralix.Sped.Esocial.IndiceRetificacao = Welralix.Sped.Esocial.IndiceRetificacao.Original
         Dim sNrRecibo As String = Nothing
         If item.Retificacao Then
-            iIndRetificacao = Welralix.Sped.Esocial.IndiceRetificacao.EventoIncluido
+            iIndRetificacao = Welralix.Sped.Esocial.IndiceRetificacao.Retificacao
             sNrRecibo = item.NrReciboEvento
         End If
         ' The database event must exist before the event is filled in, because the event Id is

@@ -15,7 +15,7 @@ Friend Class Xml2220
             Return False
         End If
 
-        mGuia.CriarGerenciadorLote(GrupoEnvio.SegundoGrupo)
+        mGuia.CriarGerenciadorLote(GrupoEnvio.EventosNaoPeriodicos)
 
         ' Generation stops at the first item that fails. Events from earlier items have already
         ' been added to the batch by then.

@@ -25,7 +25,7 @@ Namespace VersaoSimplificada
             Else
                 ' One lot manager is created for the whole run, and every item's event is added to
                 ' it.
-                mGuia.CriarGerenciadorLote(GrupoEnvio.RetornoBasico)
+                mGuia.CriarGerenciadorLote(GrupoEnvio.EventosNaoPeriodicos)
 
                 ' Aqui é uma exceção: o ID do registro indica o FuncionarioID
                 ' E as datas do filtro identificam qual registro de afastamento será enviado 
@@ -58,7 +58,7 @@ Namespace VersaoSimplificada
             Dim nrRecibo As String = Nothing
 
             If item.Retificacao Then
-                indRetif = IndiceRetificacao.Substituicao
+                indRetif = IndiceRetificacao.Retificacao
                 nrRecibo = item.NrReciboEvento
             End If
 

@@ -23,7 +23,7 @@ Namespace VersaoSimplificada
                 Return False
             Else
                 ' One lot manager serves every item in this run.
-                mGuia.CriarGerenciadorLote(GrupoEnvio.RetornoBasico)
+                mGuia.CriarGerenciadorLote(GrupoEnvio.EventosNaoPeriodicos)
 
                 ' Aqui é uma exceção: o ID do registro indica o FuncionarioID
                 ' E no filtro foi incluido outro identificador para identificar qual registro de SST será enviado 
@@ -81,7 +81,7 @@ Namespace VersaoSimplificada
             Dim nrRecibo As String = Nothing
 
             If item.Retificacao Then
-                indRetif = IndiceRetificacao.Substituicao
+                indRetif = IndiceRetificacao.Retificacao
                 nrRecibo = item.NrReciboEvento
             End If
 

@@ -29,7 +29,7 @@ Namespace VersaoSimplificada
 				Return False
 			End If
 
-			mGuia.CriarGerenciadorLote(GrupoEnvio.NaoPeriodicos)
+			mGuia.CriarGerenciadorLote(GrupoEnvio.EventosNaoPeriodicos)
 
 			For Each i In mGuia.Filtro
 				' A False from any item stops the loop, so later items in the filter are not

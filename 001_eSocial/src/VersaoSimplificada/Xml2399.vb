@@ -35,7 +35,7 @@ Friend Class Xml2399
             Return False
         End If
         '
-        mGuia.CriarGerenciadorLote(GrupoEnvio.Desligamento)
+        mGuia.CriarGerenciadorLote(GrupoEnvio.EventosNaoPeriodicos)
         '
         For Each item As ItemFiltro In mGuia.Filtro
             ' The first failing worker stops the run, but events already added to the batch for

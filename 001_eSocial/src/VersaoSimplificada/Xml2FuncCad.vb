@@ -142,7 +142,7 @@ Namespace VersaoSimplificada
 
             ' The batch manager must exist before any builder calls AdicionarEvento on
             ' mGuia.GerenciadorLote.
-            mGuia.CriarGerenciadorLote(Welralix.Sped.Esocial.GrupoEnvio.Eventos)
+            mGuia.CriarGerenciadorLote(Welralix.Sped.Esocial.GrupoEnvio.EventosNaoPeriodicos)
 
             For Each rItem In mGuia.Filtro
                 If Not GerarRegistroAdequado(rItem) Then Return False

@@ -17,7 +17,7 @@ Namespace VersaoSimplificada
 
             ' One periodic batch is created before the loop, and every generated event is added to
             ' it.
-            mGuia.CriarGerenciadorLote(GrupoEnvio.Periodicos)
+            mGuia.CriarGerenciadorLote(GrupoEnvio.EventosPeriodicos)
             mGuia.TipoEvento = EsocialTipoEvento.S3000
 
             For Each item As ItemFiltro In mGuia.Filtro

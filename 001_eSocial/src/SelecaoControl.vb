@@ -113,7 +113,7 @@ Friend Class SelecaoControl
 End Class
 Friend Class SelecaoDropDownForm
     Inherits DropDownForm
-    Private Sub SelecaoDropDownContainer_ControlAdded(ByVal sender As Object, ByVal e As System.Windows.Forms.ControlEventArgs) Handles Me.ControlAdded
+    Private Sub SelecaoDropDownForm_ControlAdded(ByVal sender As Object, ByVal e As System.Windows.Forms.ControlEventArgs) Handles Me.ControlAdded
         ' The buttons are found by name in the added panel, so renaming btnOK or btnCancelar
         ' breaks Enter and Esc.
         AcceptButton = DirectCast(e.Control.Controls("btnOK"), Button)

@@ -344,23 +344,22 @@ Public Class ChdMensageria
     Private Function VerificarCamposSelecionados(ByVal verificarEventos As Boolean, Optional ByVal armazenarEventos As Boolean = True) As Boolean
         Dim aInicioNaoPeriodicos As Boolean = False
         Dim aS2200 As Boolean = False
-        Dim DataBase As MdiEsocial
-        Dim DataBase1 As MdiEsocial
+        Dim mdi As MdiEsocial
 
         'Verifica se um empregador foi selecionado
         If MyApp.EmpregadorSelecionado Is Nothing Then
             MsgBox("É necessário escolher um empregador antes de iniciar.", MsgBoxStyle.Exclamation)
-            DataBase = MyApp.MainForm
-            DataBase.EmpregadorSetFocus()
+            mdi = MyApp.MainForm
+            mdi.EmpregadorSetFocus()
 
             'Cancela o início do processamento
             Return False
         End If
 
-        If Not CType(MyApp.EmpregadorSelecionado.Empregador, IdePessoa).NumeroInscricaoValido Then
+        If Not MyApp.EmpregadorSelecionado.Empregador.NumeroInscricaoValido Then
             MsgBox("É necessário escolher um empregador com um número de inscrição válido.", MsgBoxStyle.Exclamation)
-            DataBase1 = MyApp.MainForm
-            DataBase1.EmpregadorSetFocus()
+            mdi = MyApp.MainForm
+            mdi.EmpregadorSetFocus()
             Return False
         End If
 
@@ -411,11 +410,11 @@ Public Class ChdMensageria
             ' Exactly one event is left here, since an empty list was rejected above and more than
             ' one just now.
             Dim evt As EsocialTipoEvento = _checkedEventos(0)
-            Dim DataBase2 As MdiEsocial = MyApp.MainForm
+            mdi = MyApp.MainForm
             ' Events whose enum value is 2190 or more are treated here as non-periodic, and
             ' excluding one requires a single employee in the main form's selection.
             If CInt(evt) >= 2190 And
-                DataBase2.SelecaoDropDown.Selecao <> SelecaoControl.SelecaoFunc.ApenasUm Then
+                mdi.SelecaoDropDown.Selecao <> SelecaoControl.SelecaoFunc.ApenasUm Then
                 MsgBox("Para a opção de exclusão (S-3000) de eventos não periódicos é necessário selecionar apenas um funcionário.", MsgBoxStyle.Exclamation)
                 Return False
             End If
@@ -553,7 +552,7 @@ Public Class ChdMensageria
 
 #Region "Controle de visualização do formulário"
 
-    Private Sub GerenciarEventosEsocial_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub ChdMensageria_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         Me.tsbRemoverEmpregador.Enabled = False
         Me.tsbRemoverEmpregador.Visible = False

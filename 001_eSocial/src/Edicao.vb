@@ -31,12 +31,12 @@ Friend Class Edicao
     ''' and only the last one is restored as a dot, so "1.234,56" gives 1234.56; Val then skips the
     ''' spaces.
     ''' </summary>
-    Public Shared Function StringToDouble(ByVal InputString_Renamed As String) As Double
+    Public Shared Function StringToDouble(ByVal inputString As String) As Double
 
         Dim i, iSize, DecimalPosition As Integer
         Dim NumDec As Boolean
         Dim bytes() As Byte
-        bytes = System.Text.Encoding.Unicode.GetBytes(InputString_Renamed)
+        bytes = System.Text.Encoding.Unicode.GetBytes(inputString)
 
         iSize = UBound(bytes)
         DecimalPosition = - 1
@@ -73,8 +73,8 @@ Friend Class Edicao
 
     End Function
 
-    Public Shared Function EditarNumero(ByVal InputString_Renamed As String) As String
-        EditarNumero = Format(StringToDouble(InputString_Renamed), gcstrMask)
+    Public Shared Function EditarNumero(ByVal inputString As String) As String
+        EditarNumero = Format(StringToDouble(inputString), gcstrMask)
     End Function
 
     Public Shared Function GetVal(ByRef Valor As String) As Double

@@ -151,7 +151,7 @@ Friend Module EmpregadorHelper
 
   Public Sub MontarListaEmpregadores(trvEmpregadores As TreeView)
     Dim rs As AdoNetRecordset
-    Dim cnpjA As String
+    Dim cnpjAtual As String
     Dim cnpjAnterior As String = String.Empty
     Dim codEmpresaRaiz As Short = 0
     Dim codEmpresa As Short
@@ -169,22 +169,22 @@ Friend Module EmpregadorHelper
     Do Until rs.EOF
       codEmpresa = rs("Empresa")
       Dim empregador = ObterEmpregador(rs("TpInscEmpr"), rs("NrInscEmpr"), rs("NatJuridica"))
-      cnpjA = empregador.NrInscricaoArquivo
-      ' Every row with an empty number falls under one shared "vazio_raiz" group. Since cnpjA is
+      cnpjAtual = empregador.NrInscricaoArquivo
+      ' Every row with an empty number falls under one shared "vazio_raiz" group. Since cnpjAtual is
       ' never empty, the first row always opens a group and sets empregadorParametros.
-      If cnpjA.Length = 0 Then
-        cnpjA = "vazio_raiz"
+      If cnpjAtual.Length = 0 Then
+        cnpjAtual = "vazio_raiz"
         codEmpresaRaiz = codEmpresa
       End If
-      If cnpjA <> cnpjAnterior Then
-        cnpjAnterior = cnpjA
+      If cnpjAtual <> cnpjAnterior Then
+        cnpjAnterior = cnpjAtual
         codEmpresaRaiz = codEmpresa
         empregadorParametros = New EmpregadorEmpresas(rs("TpInscEmpr"), rs("NrInscEmpr"), rs("NatJuridica"), codEmpresaRaiz, 0, rs("Nome"), rs("InicioAtividade"), rs("GrupoEsocial"), rs("Simples"))
         ' CPF employers get no parent node, so their companies go straight to the top level.
         If empregadorParametros.Empregador.TipoInscricao = TiposInscricao.Cpf Then
           nodesAtual = trvEmpregadores.Nodes
         Else
-          node = trvEmpregadores.Nodes.Add(cnpjA, empregadorParametros.ToString())
+          node = trvEmpregadores.Nodes.Add(cnpjAtual, empregadorParametros.ToString())
           node.Tag = empregadorParametros
           nodesAtual = node.Nodes
         End If
@@ -227,26 +227,26 @@ Friend Module EmpregadorHelper
     caepf = Helpers.FiltrarNumeros(caepf)
     ' Input that does not have exactly 14 digits after filtering gives an empty string.
     If Len(caepf) <> 14 Then Return String.Empty
-    Dim dtw As String = caepf.Substring(0, 9)
+    Dim cpf As String = caepf.Substring(0, 9)
     s = 0
     For i = 1 To 9
-      d = Integer.Parse(dtw.Substring(i - 1, 1))
+      d = Integer.Parse(cpf.Substring(i - 1, 1))
       s += (d * (11 - i))
     Next
     s2 = ((s * 10) Mod 11)
     ' A remainder of 10 becomes check digit 0.
     If s2 = 10 Or s2 = 11 Then s2 = 0
-    dtw &= s2.ToString
+    cpf &= s2.ToString
 
     s = 0
     For i = 1 To 10
-      d = Integer.Parse(dtw.Substring(i - 1, 1))
+      d = Integer.Parse(cpf.Substring(i - 1, 1))
       s += (d * (12 - i))
     Next
     s2 = ((s * 10) Mod 11)
     If s2 = 10 Or s2 = 11 Then s2 = 0
-    dtw &= s2.ToString
-    Return dtw
+    cpf &= s2.ToString
+    Return cpf
   End Function
 
 End Module

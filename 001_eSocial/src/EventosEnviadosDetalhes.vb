@@ -96,7 +96,7 @@ Public Class EventosEnviadosDetalhes
 
 #Region " Eventos"
 
-    Private Sub EventoAceitoDetalhes_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub EventosEnviadosDetalhes_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         MyBase.Dispose()
     End Sub
 

@@ -26,11 +26,11 @@ Public Class EventosEnviadosViewer
         Return (DirectCast(row.DataBoundItem, DataRowView))
     End Function
 
-    Private Sub EventosAceitosViewer_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub EventosEnviadosViewer_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
         Me.Dispose()
     End Sub
 
-    Private Sub EventosAceitosViewer_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub EventosEnviadosViewer_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         If Not EmpregadorHelper.EmpregadorSelecionado() Then
             Me.Close()
             Exit Sub
@@ -101,7 +101,7 @@ Public Class EventosEnviadosViewer
         dRecordset = MyApp.db.ExecuteDataSet("SELECT ev.Id, ev.TipoEvento, ev.Competencia, ev.IdRegistroWelralix, ev.DescrRegistroWelralix, ev.DataHoraProcessamento, ev.NrRecibo, lt.ProtocoloEnvio FROM EsocialMsgEventos AS ev INNER JOIN EsocialMsgLotes AS lt ON ev.IdEsocialMsgLote = lt.Id" &
                                            $" WHERE lt.Ambiente = {nAmbiente}" &
                                            $" AND lt.Status = {2}" &
-                                           $" AND lt.EmpregadorNrInsc = '{CStr(MyApp.EmpregadorSelecionado.Empregador.NrInscricaoArquivo).Replace("'", "''")}'" &
+                                           $" AND lt.EmpregadorNrInsc = '{MyApp.EmpregadorSelecionado.Empregador.NrInscricaoArquivo.Replace("'", "''")}'" &
                                            $" AND ev.DataHoraProcessamento Between {DbHelper.DateTimeToDBString(dataIni)} And {DbHelper.DateTimeToDBString(dataFim)}" &
                                            sFilterEstadoEventos &
                                            sFilterEventos &

@@ -10,7 +10,7 @@ Friend Class FiltroXml
   '+--------------------------------------------------------------------------+
   Private Class TabelaCampos
     ''' <summary>
-    ''' Key used by CompararHistoria_new and CamposPorTabela.
+    ''' Key used by CompararHistoria and CamposPorTabela.
     ''' </summary>
     Public ReadOnly Property NomeTabela As String
     ''' <summary>
@@ -101,7 +101,7 @@ Friend Class FiltroXml
     tabCampos.Campos.Add("DDD")
     tabCampos.Campos.Add("Telefone")
     tabCampos.Campos.Add("Email")
-    ' Within one event a table name is a unique key; CompararHistoria_new looks tables up by it.
+    ' Within one event a table name is a unique key; CompararHistoria looks tables up by it.
     tabsCampos.Add(tabCampos.NomeTabela, tabCampos)
 
     ' Each event type may be registered only once. A second Add throws, which fails the type
@@ -1462,7 +1462,7 @@ Friend Class FiltroXml
     ' An id of 0 means there is no record to report.
     If id = 0 Then Return False
 
-    compHist = CompararHistoria_new(tipoEvento, nomeTabela, id, dtAlteracao)
+    compHist = CompararHistoria(tipoEvento, nomeTabela, id, dtAlteracao)
 
     statusEvento = StatusDoEvento(codEmpresa, tipoEvento, id, , , dtProcessamento, descRegistroWelralix, , item)
     ' A description without a readable [IniValid='yyyy-MM'] falls back to the processing date of
@@ -1520,7 +1520,7 @@ Friend Class FiltroXml
     End Select
 
     ' Every table added here must be registered for the same event in the shared constructor, or
-    ' CompararHistoria_new throws. Other event types leave the list empty, and the result is
+    ' CompararHistoria throws. Other event types leave the list empty, and the result is
     ' False.
     tabelas = New List(Of (NomeTabela As String, NomeIdRegistro As String, CodRegistro As Integer))
     Select Case tipoEvento
@@ -1566,7 +1566,7 @@ Friend Class FiltroXml
     End Select
 
     For Each tabela In tabelas
-      compHist = CompararHistoria_new(tipoEvento, tabela.NomeTabela, tabela.CodRegistro, dtAlteracao)
+      compHist = CompararHistoria(tipoEvento, tabela.NomeTabela, tabela.CodRegistro, dtAlteracao)
       ' Only Aceito reaches this loop, because the Select above returned for every other status.
       ' One changed table changed after processing is enough to resend.
       If statusEvento = StatusEventoEsocial.Aceito AndAlso compHist = CompararHistoriaResultado.AtualDiferenteDeHistoria AndAlso dtAlteracao > dtProcessamento Then
@@ -1585,7 +1585,7 @@ Friend Class FiltroXml
   '|              'id'          - Código da tabela em questão.                |
   '|              'dtAlteracao' - Data da última alteração da tabela desejada.|
   '+--------------------------------------------------------------------------+
-  Private Shared Function CompararHistoria_new(tipoEvento As EsocialTipoEvento, nomeTabela As String, id As Integer, ByRef dtAlteracao As Date) As CompararHistoriaResultado
+  Private Shared Function CompararHistoria(tipoEvento As EsocialTipoEvento, nomeTabela As String, id As Integer, ByRef dtAlteracao As Date) As CompararHistoriaResultado
     Dim tabCampos As TabelaCampos
     Dim rs As IRecordset,
       rsHist As IRecordset
@@ -1645,7 +1645,7 @@ Friend Class FiltroXml
     Dim descApur As String,
       likeDescApur As String,
       condIncl As String
-    Dim condAddFitro As String = Nothing
+    Dim condAddFiltro As String = Nothing
 
     ' Retorna se o registro foi enviado ao eSocial e já teve o retorno do processamento dos eventos:
     nrRecibo = Nothing   ' Deixa inicializando para passar por endereço
@@ -1660,7 +1660,7 @@ Friend Class FiltroXml
         descApur = FolhaHelper.IndicativoPeriodoApuracaoDescricao(FolhaHelper.IndApuracao.Anual)
         likeDescApur = DbHelper.LikeDbString(descApur, DbHelper.LikeDbStringPos.Anywhere)
         condIncl = IIf(rotinaAnual, "", "NOT ")
-        condAddFitro = $" AND evt.DescrRegistroWelralix {condIncl}{likeDescApur}"
+        condAddFiltro = $" AND evt.DescrRegistroWelralix {condIncl}{likeDescApur}"
       ' General and holiday ("Férias") rubric entries share the rubric code as IdRegistroWelralix,
       ' so the description text separates them. Without an item, only non-holiday entries are
       ' considered.
@@ -1671,7 +1671,7 @@ Friend Class FiltroXml
         Else
           condIncl = "NOT "
         End If
-        condAddFitro = $" AND evt.DescrRegistroWelralix {condIncl}{likeDescApur}"
+        condAddFiltro = $" AND evt.DescrRegistroWelralix {condIncl}{likeDescApur}"
     End Select
 
     Using rs = MyApp.db.ExecuteDataSet(
@@ -1682,7 +1682,7 @@ Friend Class FiltroXml
       $" AND evt.CodEmpresa = {codEmpresaRepresentante}" &
       $" AND evt.TipoEvento = {CInt(tipoEvento)}" &
       $" AND evt.IdRegistroWelralix = {id}" &
-      condAddFitro &
+      condAddFiltro &
       " ORDER BY evt.Id DESC", True, Nothing)
 
       If rs.EOF Then
@@ -1726,7 +1726,7 @@ Friend Class FiltroXml
   Private Shared Function GetEvento2230(codEmpresaRepresentante As Short, funcId As Integer,
                                         dtIni As Date, dtFim As Date,
                                         ByRef nrRecibo As String, ByRef descRegistroWelralix As String) As Boolean
-    Dim condAddFitro As String
+    Dim condAddFiltro As String
     Dim datas As New List(Of String)
 
     nrRecibo = Nothing
@@ -1738,7 +1738,7 @@ Friend Class FiltroXml
       End If
     Next
 
-    condAddFitro = String.Join(" OR ", datas)
+    condAddFiltro = String.Join(" OR ", datas)
 
     Using rs = MyApp.db.ExecuteDataSet(
       "SELECT Id, NrRecibo, DataHoraProcessamento, DescrRegistroWelralix FROM EsocialMsgEventos" &
@@ -1746,7 +1746,7 @@ Friend Class FiltroXml
       $" AND CodEmpresa = {codEmpresaRepresentante}" &
       $" AND TipoEvento = {CInt(EsocialTipoEvento.S2230)}" &
       $" AND IdRegistroWelralix = {funcId}" &
-      $" AND ({condAddFitro})" &
+      $" AND ({condAddFiltro})" &
       " ORDER BY Id DESC", True, Nothing)
 
       Do While Not rs.EOF
@@ -1767,12 +1767,12 @@ Friend Class FiltroXml
   Private Shared Function GetEventoSst(codEmpresaRepresentante As Short, tipoEvento As EsocialTipoEvento,
                                        funcId As Integer, dt As Date,
                                        ByRef nrRecibo As String, ByRef descRegistroWelralix As String) As Boolean
-    Dim condAddFitro As String
+    Dim condAddFiltro As String
 
     nrRecibo = Nothing
     descRegistroWelralix = Nothing
 
-    condAddFitro = $"DescrRegistroWelralix {DbHelper.LikeDbString($"{dt:dd/MM/yyyy}", DbHelper.LikeDbStringPos.Anywhere)}"
+    condAddFiltro = $"DescrRegistroWelralix {DbHelper.LikeDbString($"{dt:dd/MM/yyyy}", DbHelper.LikeDbStringPos.Anywhere)}"
 
     Using rs = MyApp.db.ExecuteDataSet(
       "SELECT Id, NrRecibo, DataHoraProcessamento, DescrRegistroWelralix FROM EsocialMsgEventos" &
@@ -1780,7 +1780,7 @@ Friend Class FiltroXml
       $" AND CodEmpresa = {codEmpresaRepresentante}" &
       $" AND TipoEvento = {CInt(tipoEvento)}" &
       $" AND IdRegistroWelralix = {funcId}" &
-      $" AND {condAddFitro}" &
+      $" AND {condAddFiltro}" &
       " ORDER BY Id DESC", True, Nothing)
 
       Do While Not rs.EOF

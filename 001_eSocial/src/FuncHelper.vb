@@ -467,8 +467,8 @@ Friend Class FuncHelper
     ''' </summary>
     Friend Shared Function TemMultiplosVinculos(ocorrencia As String) As Boolean
 
-        Dim vpit As Double = Val(ocorrencia)
-        If vpit >= 5 AndAlso vpit <= 8 Then Return True
+        Dim codOcorrencia As Double = Val(ocorrencia)
+        If codOcorrencia >= 5 AndAlso codOcorrencia <= 8 Then Return True
 
         Return False
 

@@ -215,7 +215,7 @@ Friend Class FuncOperadoraPlanoSaude
       $" AND plano.CodFornecedor IN (SELECT CodFornecedor FROM BenTabFornecedores WHERE CNPJ = '{If(cnpjSeguradora, "").Replace("'", "''")}')" &
       " AND hist.ValorDependente > 0 ORDER BY hist.BenHistAssMedID", True, Nothing)
 
-    Dim depsList As FuncDependentePlano
+    Dim dependente As FuncDependentePlano
 
     While Not rst1.EOF
       ' A positive NrDependentes means the row's amount covers several dependants; it is split
@@ -234,8 +234,8 @@ Friend Class FuncOperadoraPlanoSaude
         ' If fewer flagged dependants exist than NrDependentes, only those found get a share, so
         ' the amounts added can fall short of ValorDependente.
         While Not rstDeps.EOF
-          depsList = AdicionarDependente(lst, rstDeps)
-          depsList.Valor += Helpers.ConvDec(valorRateio, 2)
+          dependente = AdicionarDependente(lst, rstDeps)
+          dependente.Valor += Helpers.ConvDec(valorRateio, 2)
           rstDeps.MoveNext()
         End While
 
@@ -246,8 +246,8 @@ Friend Class FuncOperadoraPlanoSaude
           " FROM FuncionarioDependentes" &
           $" WHERE FuncionarioDependenteID = {rst1("FuncionarioDependenteID")}", True, Nothing)
         If Not rstDeps.EOF Then
-          depsList = AdicionarDependente(lst, rstDeps)
-          depsList.Valor += Helpers.ConvDec(rst1("ValorDependente"), 2)
+          dependente = AdicionarDependente(lst, rstDeps)
+          dependente.Valor += Helpers.ConvDec(rst1("ValorDependente"), 2)
         End If
       End If
 

@@ -112,7 +112,7 @@ Module MainShared
             ' fatal path below.
             Dim ex As Exception = CType(e.ExceptionObject, Exception)
             result = ShowExceptionDialog("Erro não tratado", ex)
-        Catch execption As Exception
+        Catch
             Try
                 MessageBox.Show("Erro fatal não tratado.", "Erro fatal não tratado", MessageBoxButtons.AbortRetryIgnore, MessageBoxIcon.Stop)
             Finally

@@ -6,22 +6,22 @@ Partial Friend Class MdiEsocial
     Public SelecaoDropDown As SelecaoControl
 
     Public Sub SetStatusBar(panel As EStatusBarPanels, text As String)
-        Dim StatusBarPanel As ToolStripStatusLabel
+        Dim painel As ToolStripStatusLabel
         Select Case panel
             Case EStatusBarPanels.LeftContentPanel
-                StatusBarPanel = ToolStripStatusLabel1
+                painel = ToolStripStatusLabel1
             Case EStatusBarPanels.DatabasePathPanel
-                StatusBarPanel = ToolStripStatusLabel2
+                painel = ToolStripStatusLabel2
             Case EStatusBarPanels.DatabaseTypePanel
-                StatusBarPanel = ToolStripStatusLabel3
+                painel = ToolStripStatusLabel3
             Case EStatusBarPanels.DatePanel
-                StatusBarPanel = ToolStripStatusLabel4
+                painel = ToolStripStatusLabel4
             Case EStatusBarPanels.UserNamePanel
-                StatusBarPanel = ToolStripStatusLabel5
+                painel = ToolStripStatusLabel5
             Case Else
                 Exit Sub
         End Select
-        StatusBarPanel.Text = text
+        painel.Text = text
     End Sub
 
     Public Sub EmpregadorSetFocus()
@@ -485,15 +485,15 @@ Partial Friend Class MdiEsocial
             precisaAtualizar = True
         Else
             'Verificar existência de atualizações
-            Dim strXmlAtualizarr As String
+            Dim strXmlUltimaVersao As String
             Using client = New System.Net.WebClient()
-                strXmlAtualizarr = client.DownloadString(strPastaDownloads & "UltimaVersaoInstalador.xml")
+                strXmlUltimaVersao = client.DownloadString(strPastaDownloads & "UltimaVersaoInstalador.xml")
             End Using
 
-            If strXmlAtualizarr Is Nothing Then
+            If strXmlUltimaVersao Is Nothing Then
                 precisaAtualizar = False
             Else
-                Dim strVersaoOnline As String = Edicao.ExtrairTexto(strXmlAtualizarr, "versao=""", """")
+                Dim strVersaoOnline As String = Edicao.ExtrairTexto(strXmlUltimaVersao, "versao=""", """")
                 Dim strVersaoLocal As String = FileVersionInfo.GetVersionInfo(strLocalFile).FileVersion
                 precisaAtualizar = strVersaoOnline > strVersaoLocal
             End If
@@ -538,9 +538,9 @@ Partial Friend Class MdiEsocial
         Dim dirCaminho = New System.IO.DirectoryInfo("C:\Velquim\Dados\Cliente 2020-09\xml")
         Dim arquivos = dirCaminho.GetFiles("*_RetornoProcessamento.xml")
 
-        Dim relpS1200 As Integer
+        Dim atualizadosS1200 As Integer
         Dim totS1200 As Integer
-        Dim relpS1210 As Integer
+        Dim atualizadosS1210 As Integer
         Dim totS1210 As Integer
 
         For Each arquivo In arquivos
@@ -583,9 +583,9 @@ Partial Friend Class MdiEsocial
 
                         Select Case tpEvento
                             Case 1200
-                                relpS1200 += 1
+                                atualizadosS1200 += 1
                             Case 1210
-                                relpS1210 += 1
+                                atualizadosS1210 += 1
                         End Select
 
                     End If
@@ -597,8 +597,8 @@ Partial Friend Class MdiEsocial
         MyApp.ReleaseWaitCursor(False)
 
         MsgBox(
-        $"S-1200: {relpS1200} de {totS1200}" & vbNewLine &
-        $"S-1210: {relpS1210} de {totS1210}")
+        $"S-1200: {atualizadosS1200} de {totS1200}" & vbNewLine &
+        $"S-1210: {atualizadosS1210} de {totS1210}")
 
     End Sub
 
@@ -638,8 +638,8 @@ Partial Friend Class MdiEsocial
     Private Sub ResgatarNumeroDeReciboToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ResgatarNumeroDeReciboToolStripMenuItem.Click
 
         If EmpregadorHelper.EmpregadorSelecionado() Then
-            Dim theReceipt = New ResgatarRecibo
-            theReceipt.ShowDialog(Me)
+            Dim frmResgatarRecibo = New ResgatarRecibo
+            frmResgatarRecibo.ShowDialog(Me)
 
         End If
 
@@ -650,7 +650,7 @@ Partial Friend Class MdiEsocial
 
     End Sub
 
-    Private Sub ConferênciaDeCPContricuiçãoPrevidenciáriaToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles MenuConferirCP.Click
+    Private Sub MenuConferirCP_Click(sender As Object, e As EventArgs) Handles MenuConferirCP.Click
 
         If EmpregadorHelper.EmpregadorSelecionado() Then
             CrystalHelper.ShowReportDialog(RelConferirCP, Me)

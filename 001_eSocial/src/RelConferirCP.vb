@@ -35,7 +35,7 @@ Class RelConferirCP
 
     Private mMonC As IRecordset
 
-    Private Sub RelRetornoFolha_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub RelConferirCP_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
 
         mMonC.CloseRecordset()
 
@@ -43,7 +43,7 @@ Class RelConferirCP
         Dispose()
     End Sub
 
-    Private Sub RelRetornoFolha_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub RelConferirCP_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         ' Read once per dialog; only its current (first) row is used, for the CodINSSFer code in
         ' BuscarNaFolhaCP.
@@ -255,14 +255,14 @@ Class RelConferirCP
 
             For i = 1 To j
 
-                Dim xt3 As New RelatorioTtx
-                xt3.FuncionarioId = mFuncId
-                xt3.Descricao = mDescricao(i)
-                xt3.Tomador = mTomador(i)
-                xt3.Vlr_eSocial = mVlreSocial(i)
-                xt3.Vlr_Folha = mVlrFolha(i)
+                Dim linha As New RelatorioTtx
+                linha.FuncionarioId = mFuncId
+                linha.Descricao = mDescricao(i)
+                linha.Tomador = mTomador(i)
+                linha.Vlr_eSocial = mVlreSocial(i)
+                linha.Vlr_Folha = mVlrFolha(i)
 
-                mFiltro.Add(xt3)
+                mFiltro.Add(linha)
             Next
         End If
 

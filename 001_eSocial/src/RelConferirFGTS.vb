@@ -40,12 +40,12 @@ Class RelConferirFGTS
     ''' <summary>
     ''' Closes the MonitorCodigos recordset opened on Load.
     ''' </summary>
-    Private Sub RelRetornoFolha_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub RelConferirFGTS_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
         mMonC.CloseRecordset()
         Dispose()
     End Sub
 
-    Private Sub RelRetornoFolha_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub RelConferirFGTS_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         mMonC = MyApp.db.ExecuteDataSet("SELECT * FROM MonitorCodigos", True)
         ' Overrides the designer default, so the dialog always opens on production.
         optAmbienteProducao.Checked = True ' marca chekBox ambiente de producao
@@ -188,7 +188,7 @@ Class RelConferirFGTS
     ''' CodDepto only when tomador entries were found.
     ''' </summary>
     Private Sub BuscarNaFolhaFGTS(ByVal tpValor As Integer, ByRef Tomador As String, ByVal VlreSocial As Decimal, ByRef VlrFolha As Decimal)
-        Dim MesTermClc As Boolean
+        Dim IsTomador As Boolean
         Dim Codigos As List(Of String) = New List(Of String)
         Dim CodigosINT As List(Of Integer) = New List(Of Integer)
         Dim R As IRecordset = Nothing
@@ -201,11 +201,11 @@ Class RelConferirFGTS
                          String.Format(" WHERE ff.FuncionarioID = {0}", mFuncId) &
                          String.Format(" AND DataCalculo = {0}",
                                        DbHelper.DateToDBString(MyApp.Competencia.Data)), True)
-            MesTermClc = R.RecordCount > 0
+            IsTomador = R.RecordCount > 0
         End If
-        ' MesTermClc stays False when the tomador system is off, so R is always assigned before
+        ' IsTomador stays False when the tomador system is off, so R is always assigned before
         ' the loop.
-        If Not MesTermClc Then
+        If Not IsTomador Then
             R = MyApp.db.ExecuteDataSet("SELECT ff.*, e.NatRubrica, e.CodIncidFgts" &
                                         " FROM FuncionarioFolha AS ff" &
                                         " INNER JOIN Eventos AS e ON ff.Codigo = e.Codigo" &
@@ -214,7 +214,7 @@ Class RelConferirFGTS
 
         While Not R.EOF
             Dim Codigo As Integer = R.FieldVal("Codigo")
-            If MesTermClc Then
+            If IsTomador Then
                 Tomador = R.FieldVal("CodDepto")
             End If
 

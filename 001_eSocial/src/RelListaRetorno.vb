@@ -57,12 +57,12 @@ Friend Class RelListaRetorno
     ''' <summary>
     ''' Closes the recordset opened in Load, then disposes the form.
     ''' </summary>
-    Private Sub RelRetornoFolha_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub RelListaRetorno_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
         mMonC.CloseRecordset()
         Dispose()
     End Sub
 
-    Private Sub RelRetornoFolha_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub RelListaRetorno_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         mMonC = MyApp.db.ExecuteDataSet("SELECT * FROM MonitorCodigos", True, Nothing)
         ' Overrides the designer default, which checks the test environment, so the dialog opens
         ' on the official one.
@@ -132,12 +132,12 @@ Friend Class RelListaRetorno
                 filtroMatricula
             )
 
-            Using mf1 As AdoNetRecordset = MyApp.db.ExecuteDataSet(sql1, True, Nothing)
+            Using rsFuncionario As AdoNetRecordset = MyApp.db.ExecuteDataSet(sql1, True, Nothing)
 
                 ' When no employee has this registration number, the filter becomes FuncionarioID
                 ' = 0.
                 Dim idFunc As Integer = 0
-                If Not mf1.EOF Then idFunc = mf1("FuncionarioID")
+                If Not rsFuncionario.EOF Then idFunc = rsFuncionario("FuncionarioID")
 
                 filtroFuncionario = String.Format(" AND {0}.FuncionarioID = {1}", prefixo, idFunc)
             End Using

@@ -8,10 +8,10 @@ Imports Welralix.Sped.Esocial
 ''' </summary>
 Friend Class ResgatarRecibo
 
-    Private Sub RelLotesPendentes_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub ResgatarRecibo_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
     End Sub
 
-    Private Sub RelLotesPendentes_Load(sender As Object, e As EventArgs) Handles Me.Load
+    Private Sub ResgatarRecibo_Load(sender As Object, e As EventArgs) Handles Me.Load
         If MyApp.EmpregadorSelecionado IsNot Nothing Then txtEmpregador.Text = MyApp.EmpregadorSelecionado.ToString()
         txtPasta.Text = MyApp.PastaSaida
     End Sub

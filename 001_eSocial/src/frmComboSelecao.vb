@@ -561,7 +561,7 @@ EventExitSub:
 	Public Sub AdmSelecao(ByVal LerINI As Boolean, Optional ByVal CarregarControles As Boolean = False)
 		Dim i As Integer
 		Dim blnIgnorar As Boolean
-		Dim CheckboxChecado As Boolean
+		Dim blnControlesCarregados As Boolean
 		Dim blnZero As Boolean
 		Dim intTemp As Integer
 		Dim intTemps(5) As Integer
@@ -569,7 +569,7 @@ EventExitSub:
 		Dim strItem() As String
 		Dim blnTemp(6) As Boolean
 		Dim strTemp(13) As String
-		Dim strLstEmp(5) As String
+		Dim strListas(5) As String
 		Dim strCampos(5) As String
 		Dim strSQLSalario As String = Nothing
 		Dim strSQLEmpresa As String = Nothing
@@ -658,12 +658,12 @@ EventExitSub:
 					blnIgnorar = True
 				End If
 				
-				strLstEmp(mcIdx_ListaEmp) = .ObterValorString("Lista Empresas")
-				strLstEmp(mcIdx_ListaDepto) = .ObterValorString("Lista Deptos")
-				strLstEmp(mcIdx_ListaCargo) = .ObterValorString("Lista Cargos")
-				strLstEmp(mcIdx_ListaSind) = .ObterValorString("Lista Sindicatos")
-				strLstEmp(mcIdx_ListaHor) = .ObterValorString("Lista Horários")
-				strLstEmp(mcIdx_ListaMat) = .ObterValorString("Lista Matrículas")
+				strListas(mcIdx_ListaEmp) = .ObterValorString("Lista Empresas")
+				strListas(mcIdx_ListaDepto) = .ObterValorString("Lista Deptos")
+				strListas(mcIdx_ListaCargo) = .ObterValorString("Lista Cargos")
+				strListas(mcIdx_ListaSind) = .ObterValorString("Lista Sindicatos")
+				strListas(mcIdx_ListaHor) = .ObterValorString("Lista Horários")
+				strListas(mcIdx_ListaMat) = .ObterValorString("Lista Matrículas")
 				
 			Else
 				For Each optBtn As RadioButton In optSelecao
@@ -688,7 +688,7 @@ EventExitSub:
 					Else
 						intTemp = 1
 						For i = 0 To 5
-							strLstEmp(i) = txtLista(i).Text
+							strListas(i) = txtLista(i).Text
 						Next
 						
 					End If
@@ -697,7 +697,7 @@ EventExitSub:
 			
 			If LerINI Then
 				If CarregarControles Then
-					CheckboxChecado = True
+					blnControlesCarregados = True
 					For i = LBound(blnTemp) To UBound(blnTemp)
 						chkSalario(i).Checked = blnTemp(i)
 					Next
@@ -721,7 +721,7 @@ EventExitSub:
 						txtIntervalo(13).Text = strTemp(13)
 					End If
 					For i = 0 To 5
-						txtLista(i).Text = strLstEmp(i)
+						txtLista(i).Text = strListas(i)
 					Next
 					If menmSelecao = ESelecao.slcSelecao Then
 						optIntervalo(intTemp).Checked = True
@@ -736,9 +736,9 @@ EventExitSub:
 				End If
 			End If
 			
-			' CheckboxChecado is set only when loading controls from the INI, so that call leaves
+			' blnControlesCarregados is set only when loading controls from the INI, so that call leaves
 			' the stored SQL as it was. Every other call rebuilds it.
-			If Not CheckboxChecado Then
+			If Not blnControlesCarregados Then
 				If menmSelecao = ESelecao.slcSelecao Then
 					For i = LBound(blnTemp) To UBound(blnTemp)
 						If Not blnTemp(i) Then Exit For
@@ -775,8 +775,8 @@ EventExitSub:
 						End If
 					Else
 						For intTemp2 = 0 To 5
-							If Len(strLstEmp(intTemp2)) > 0 Then
-								strItem2 = Split(strLstEmp(intTemp2), ",")
+							If Len(strListas(intTemp2)) > 0 Then
+								strItem2 = Split(strListas(intTemp2), ",")
 								strValor = Nothing
 								For j As Short = 0 To CShort(UBound(strItem2))
 									lngValor = CInt(Val(strItem2(j)))
@@ -874,12 +874,12 @@ EventExitSub:
 						strBuf = Join(strTemp, mcVirgula)
 						.GravarValorString("Intervalos", strBuf)
 					Else
-						.GravarValorString("Lista Empresas", strLstEmp(0))
-						.GravarValorString("Lista Deptos", strLstEmp(1))
-						.GravarValorString("Lista Cargos", strLstEmp(2))
-						.GravarValorString("Lista Sindicatos", strLstEmp(3))
-						.GravarValorString("Lista Horários", strLstEmp(4))
-						.GravarValorString("Lista Matrículas", strLstEmp(5))
+						.GravarValorString("Lista Empresas", strListas(0))
+						.GravarValorString("Lista Deptos", strListas(1))
+						.GravarValorString("Lista Cargos", strListas(2))
+						.GravarValorString("Lista Sindicatos", strListas(3))
+						.GravarValorString("Lista Horários", strListas(4))
+						.GravarValorString("Lista Matrículas", strListas(5))
 					End If
 				End If
 			End If

@@ -425,7 +425,7 @@ Module modFiles
     ''--------------------------------------------------------------------------------
     ''
     Public Function CriarNomeArquivoTemp(Optional ByRef Prefixo As String = "QRH") As String
-        Dim ArchiveName As String
+        Dim nomeArquivoTemp As String
         Dim lLen As Integer
         Dim lTempLen As Integer
         Dim TempFolder As String
@@ -438,26 +438,26 @@ Module modFiles
             Exit Function
         End If
 
-        ArchiveName = Space(lTempLen)
+        nomeArquivoTemp = Space(lTempLen)
 
         ' With wUnique 0 the API creates an empty file to make the name unique and returns
         ' nonzero. Only the first three characters of Prefixo are used.
-        lLen = GetTempFileName(TempFolder, Prefixo, 0, ArchiveName)
+        lLen = GetTempFileName(TempFolder, Prefixo, 0, nomeArquivoTemp)
 
         If lLen Then
             ' The fixed-size buffer is cut at the first NUL the API wrote.
-            lNull = InStr(1, ArchiveName, vbNullChar)
+            lNull = InStr(1, nomeArquivoTemp, vbNullChar)
             If lNull > 0 Then
-                ArchiveName = Left(ArchiveName, lNull - 1)
+                nomeArquivoTemp = Left(nomeArquivoTemp, lNull - 1)
             End If
         Else
             Exit Function
         End If
 
         'O arquivo foi criado pela API, vamos apagar
-        ExcluirArquivo(ArchiveName)
+        ExcluirArquivo(nomeArquivoTemp)
 
-        CriarNomeArquivoTemp = ArchiveName
+        CriarNomeArquivoTemp = nomeArquivoTemp
 
     End Function
 
@@ -585,9 +585,8 @@ Module modFiles
         End If
 
         Dim nomeArquivoRenomeado As String = String.Format(nome, num.ToString)
-        Dim caminho As String = Path.Combine(pasta, nomeArquivoRenomeado)
 
-        Return caminho
+        Return Path.Combine(pasta, nomeArquivoRenomeado)
     End Function
 
 End Module

@@ -95,7 +95,7 @@ Module modWelralix
             ' campos qualificados (fora dos qualificadores, posições pares do array).
 
             Dim strManip As String
-            Dim mcstrDelimNeutro As String
+            Dim strQualifDuplo As String
             Dim vetManip() As String
             Dim i As Integer
 
@@ -119,7 +119,7 @@ Module modWelralix
             ' Regra a: retirar qualificador apenas se ele estiver no início e no fim do campo;
             ' Regra b: dentro do campo, duas ocorrências de qualificador valem 1.
             ' Parte a: retirando qualificador externo ao campo 
-            mcstrDelimNeutro = Qualif & Qualif
+            strQualifDuplo = Qualif & Qualif
             ' Example: "x""y" first loses its outer qualifiers to become x""y, then the doubled
             ' pair becomes x"y.
             For i = LBound(vetManip) To UBound(vetManip)
@@ -131,7 +131,7 @@ Module modWelralix
                     End If
                 End If
                 ' Parte b: tratando o qualificador quando dentro do campo 
-                vetManip(i) = Replace(vetManip(i), mcstrDelimNeutro, Qualif)
+                vetManip(i) = Replace(vetManip(i), strQualifDuplo, Qualif)
             Next i
 
             ' The result holds exactly as many fields as the vbCr split produced.

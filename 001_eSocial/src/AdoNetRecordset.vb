@@ -225,9 +225,7 @@ Friend Class AdoNetRecordset
         End If
         _editMode = RecordsetEditMode.EditNone
 
-        Dim ret As Integer = _dataAdapter.Update(_dataTable)
-
-        Return ret
+        Return _dataAdapter.Update(_dataTable)
     End Function
 
     Public ReadOnly Property AbsolutePosition() As Integer Implements IRecordset.AbsolutePosition

@@ -201,9 +201,8 @@ Friend Class CDialogosComuns
         If (mTotalFiltros > 0) Then
 
             Dim intCounter As Integer
-            Dim i As Integer = mTotalFiltros - 1
 
-            For intCounter = 0 To i
+            For intCounter = 0 To mTotalFiltros - 1
                 filtroUnico = filtroUnico & _
                         "|" & mDescricao(intCounter) & "|" & mFiltros(intCounter)
             Next

@@ -107,8 +107,7 @@ Class CrystalHelper
     End Sub
 
     Public Sub SetSubreportTableDataSource(Subreport As Object, TableIndex As Object, DataSource As Object)
-        Dim oTable As Table = GetSubreportTable(Subreport, TableIndex)
-        SetTableDataSource(oTable, DataSource)
+        SetTableDataSource(GetSubreportTable(Subreport, TableIndex), DataSource)
     End Sub
 
     Public Function GetSubreportsNames(ByRef SubreportsNames() As String) As Boolean
@@ -164,7 +163,7 @@ Class CrystalHelper
                     ' Welralix.lst always points to the system folder, whatever dbLocation is
                     ' passed.
                     If tableServerName.EndsWith("Welralix.lst", StringComparison.CurrentCultureIgnoreCase) Then
-                        logOnInfo.ConnectionInfo.ServerName = MyApp.CombinarPastaSistema("Welralix.lst") 'SI-3787
+                        logOnInfo.ConnectionInfo.ServerName = MyApp.CombinarPastaSistema("Welralix.lst")
                     Else
                         logOnInfo.ConnectionInfo.ServerName = dbLocation
                     End If

@@ -204,8 +204,7 @@ Friend Class EmpregadorControl
 
     Private Sub btnPesquisar_Click(sender As Object, e As EventArgs) Handles btnPesquisar.Click
         If trvEmpregadores.Nodes.Count = 0 Then Exit Sub
-        Dim search As String = txtPesquisa.Text
-        If String.IsNullOrEmpty(search) Then Exit Sub
+        If String.IsNullOrEmpty(txtPesquisa.Text) Then Exit Sub
 
         trvEmpregadores.SearchNext()
     End Sub

@@ -25,8 +25,7 @@ Friend Class FiltroPersonalizavelForm
         ' Returns True only when the dialog closes with OK; Cancel, Esc or closing the window all
         ' give False. The guide and event type must be set before ShowDialog because the Load
         ' handler reads them.
-        Dim dr As DialogResult = Me.ShowDialog(MyApp.MainForm)
-        Return (dr = DialogResult.OK)
+        Return Me.ShowDialog(MyApp.MainForm) = DialogResult.OK
     End Function
 
     Private Sub PosicionarHeaderCheckBox()

@@ -52,9 +52,8 @@ Friend Class FolhaHelper
     Public Shared Function DescRegistro(ByVal guia As GuiaMensageriaEvento, ByVal rotinaAnual As Boolean) As String
 
         ' fecharDesc is False because the period text goes inside this record's own brackets.
-        Dim strDescRegistro = $"Empregador: {guia.Empregador.NrInscricaoArquivo}" &
+        Return $"Empregador: {guia.Empregador.NrInscricaoArquivo}" &
             $" [CódEmpresaRepresentante='{guia.CodEmpresaRepresentante}', {DescApur(rotinaAnual, False)}]"
-        Return strDescRegistro
 
     End Function
 

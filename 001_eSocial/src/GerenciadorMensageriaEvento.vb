@@ -469,8 +469,7 @@ Friend Class GerenciadorMensageriaEvento
     ''' Rows that already hold a receipt are not overwritten.
     ''' </summary>
     Private Sub AtualizarNrReciboFuncionarioJaCadastrado(funcId As Integer)
-        Dim qtd As Integer
-        qtd = MyApp.db.ExecuteNonQuery(
+        MyApp.db.ExecuteNonQuery(
             "UPDATE Funcionarios SET NrReciboEsocial = '(dado ausente)'" &
             $" WHERE FuncionarioID = {funcId}" &
             " AND Len(NrReciboEsocial) = 0")
@@ -497,8 +496,7 @@ Friend Class GerenciadorMensageriaEvento
             clausulaDataFim = $" AND DataRetorno = {DbHelper.DateToDBString(dataFim)}"
         End If
 
-        Dim qtd As Integer
-        qtd = MyApp.db.ExecuteNonQuery(
+        MyApp.db.ExecuteNonQuery(
             "UPDATE HistAfastamentos SET IdEsocialMsgEvento = -1" &
             $" WHERE FuncionarioID = {funcId}" &
             " AND IdEsocialMsgEvento = 0" &

@@ -88,13 +88,13 @@ namespace Welralix.DAL
             {
                 cmd.CommandType = CommandType.Text;
 
-                string eventoString = evento.IdEvento;
+                string prefixoIdEvento = evento.IdEvento;
 
                 // IDs shorter than 17 characters are compared whole; Left(IdEvento, 17) in SQL
                 // returns the full value for them too.
-                if (eventoString.Length >= 17)
+                if (prefixoIdEvento.Length >= 17)
                 {
-                    eventoString = eventoString.Substring(0, 17);
+                    prefixoIdEvento = prefixoIdEvento.Substring(0, 17);
                 }
 
                 // "IdEvento <> ?" keeps the row being saved now out of the delete.
@@ -110,7 +110,7 @@ namespace Welralix.DAL
                 // Order matters: the first "?" is the full IdEvento, the second is the
                 // 17-character prefix.
                 AddParameter(cmd, evento.IdEvento);
-                AddParameter(cmd, eventoString);
+                AddParameter(cmd, prefixoIdEvento);
 
                 cmd.ExecuteNonQuery();
             }

@@ -120,12 +120,12 @@ namespace Welralix.Sped.Esocial
 			// shorter than 4 characters throws. The prefix is kept even when the tail below stays
 			// empty.
 			var prefixoUF = protocoloEnvio.Substring(2, 2);
-			var inicio = string.Empty;
+			var sequencial = string.Empty;
 			// Only the last 19 characters are kept, with leading zeros stripped. A protocol of 19
 			// characters or fewer yields the prefix alone.
 			if (protocoloEnvio.Length > 19)
-				inicio = protocoloEnvio.Substring(protocoloEnvio.Length - 19, 19);
-			return prefixoUF + inicio.TrimStart(new[] {'0'});
+				sequencial = protocoloEnvio.Substring(protocoloEnvio.Length - 19, 19);
+			return prefixoUF + sequencial.TrimStart(new[] {'0'});
 		}
 	}
 }

@@ -36,8 +36,8 @@ namespace Welralix.Sped.Esocial
             _envio.envioLoteEventos.ideTransmissor.nrInsc = ideTransmissor.NrInscricao;
 
             _envio.envioLoteEventos.eventos = new eSocialEnvioLoteEventosEventos();
-            // The array is fixed at 50 slots, so at most 50 events fit; unused slots stay null.
-            _envio.envioLoteEventos.eventos.evento = new TArquivoEsocial[50];
+            // The array is fixed at EventoCountMax (50) slots; unused slots stay null.
+            _envio.envioLoteEventos.eventos.evento = new TArquivoEsocial[LoteEventos.EventoCountMax];
         }
 
         /// <summary>

@@ -37,7 +37,7 @@ namespace Welralix.Sped.Esocial
         public List<EsocialMsgEvento> DbEventos = new List<EsocialMsgEvento>();
         public List<RetornoEventoBundle> RetornoEventosFalhos = new List<RetornoEventoBundle>();
 
-        const int EventoCountMax = 50;
+        internal const int EventoCountMax = 50;
 
         private void SetProtocoloEnvio(string value)
         {
@@ -200,8 +200,7 @@ namespace Welralix.Sped.Esocial
 
                     if (String.IsNullOrEmpty(evtRetorno.NrRecibo))
                     {
-                        var retornoEventoBundle = new RetornoEventoBundle(retorno, evtRetorno);
-                        RetornoEventosFalhos.Add(retornoEventoBundle);
+                        RetornoEventosFalhos.Add(new RetornoEventoBundle(retorno, evtRetorno));
                     }
                     else
                     {
@@ -245,7 +244,7 @@ namespace Welralix.Sped.Esocial
 
                         var eventosOcorrencias = new List<EsocialMsgEventosOcorrencias>();
 
-                        foreach (var ocor in falho.RetornoEvento.retornoEvento?.processamento?.ocorrencias)
+                        foreach (var ocor in ocorrencias)
                         {
                             SimplificarDescricaoOcorrencia(ocor);
 

@@ -217,7 +217,7 @@ unsigned int GetFileAttributesA(char *name)
     return a;
 }
 
-/* The temp folder with its trailing '/'; when the buffer is too small, the size it needs. */
+/* Reads the file system data of the volume holding root; nonzero on success. */
 static int volume(char *root, struct statvfs *v, struct stat *st)
 {
     char *p = unixpath(root);

@@ -84,8 +84,8 @@ Public Class MensageriaTests
                 guia.Filtro = guia.FiltroPersonalizavel.Where(Function(item) item.Selecionado).Cast(Of ItemFiltro).ToList()
             End If
             eSocial.Eventos.ObterObjetoCriacaoXml(If(exclusao, EsocialTipoEvento.S3000, tipo), True).GerarXml(guia)
-            Dim lote = GetType(LoteEventos).GetField("_lote", BindingFlags.NonPublic Or BindingFlags.Instance)
-            lotes.AddRange(If(guia.GerenciadorLote?.Lotes, New List(Of LoteEventos)).Select(Function(l) Xml.SerializeToXDoc(lote.GetValue(l)).Root))
+            Dim campoLote = GetType(LoteEventos).GetField("_lote", BindingFlags.NonPublic Or BindingFlags.Instance)
+            lotes.AddRange(If(guia.GerenciadorLote?.Lotes, New List(Of LoteEventos)).Select(Function(l) Xml.SerializeToXDoc(campoLote.GetValue(l)).Root))
         Next
         Return lotes
     End Function

@@ -63,7 +63,7 @@ Friend Class AdoNetRecordset
                 If dataType Is GetType(String) Then
                     row(i) = String.Empty
                 ElseIf dataType Is GetType(Date) Then
-                    row(i) = New Date(1899, 12, 30)
+                    row(i) = gcdtmZero
                 Else
                     row(i) = 0
                 End If

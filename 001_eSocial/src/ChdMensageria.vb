@@ -413,7 +413,7 @@ Public Class ChdMensageria
             mdi = MyApp.MainForm
             ' Events whose enum value is 2190 or more are treated here as non-periodic, and
             ' excluding one requires a single employee in the main form's selection.
-            If CInt(evt) >= 2190 And
+            If evt >= EsocialTipoEvento.InicioNaoPeriodicos And
                 mdi.SelecaoDropDown.Selecao <> SelecaoControl.SelecaoFunc.ApenasUm Then
                 MsgBox("Para a opção de exclusão (S-3000) de eventos não periódicos é necessário selecionar apenas um funcionário.", MsgBoxStyle.Exclamation)
                 Return False

@@ -451,7 +451,7 @@ Friend Class FiltroXml
       Select Case tipoEvento
         ' Values 1200 to 1210 and 2190 up are handled per employee. Everything else is a single
         ' employer-level item keyed by codEmpresa.
-        Case 1200 To 1210, Is >= 2190
+        Case EsocialTipoEvento.InicioPeriodicos To EsocialTipoEvento.S1210, Is >= EsocialTipoEvento.InicioNaoPeriodicos
           rs = MyApp.db.ExecuteDataSet("SELECT f.FuncionarioID, f.Empresa, f.Matricula, f.Nome FROM Funcionarios AS f" &
                                        condEmpresas &
                                        condAtividade &
@@ -499,7 +499,7 @@ Friend Class FiltroXml
       ' Table events need a validity start: the employer's mandatory start on the first accepted
       ' send of that type, the current competence afterwards. tabIniValid stays Nothing for other
       ' events.
-      If guia.TipoEvento < 1200 Then
+      If guia.TipoEvento < EsocialTipoEvento.InicioPeriodicos Then
         If IsPrimeiroEnvioEvento(codEmpresa, guia.TipoEvento) Then
           dtTabIniValid = MyApp.EmpregadorSelecionado.DtInicioObrigatoriedadeEsocial
         Else
@@ -1457,7 +1457,7 @@ Friend Class FiltroXml
     descRegistroWelralix = Nothing
 
     ' Evento inicial não tem tabela inicial:
-    If tipoEvento >= 1200 Then Return False
+    If tipoEvento >= EsocialTipoEvento.InicioPeriodicos Then Return False
 
     ' An id of 0 means there is no record to report.
     If id = 0 Then Return False

@@ -23,9 +23,9 @@ Friend Class FolhaHelper
     ''' </summary>
     Public Shared Function IndicativoPeriodoApuracao(ByVal monitorTipoCalculoFeito As String) As IndApuracao
         Select Case monitorTipoCalculoFeito
-            Case "F", "A"
+            Case gcTpCalcFolha, gcTpCalcAdiant
                 Return IndApuracao.Mensal
-            Case "S"
+            Case gcTpCalc13Parc2
                 Return IndApuracao.Anual
         End Select
     End Function
@@ -298,12 +298,12 @@ Friend Class FolhaHelper
     ''' <param name="dtPagtoFerias">Ultima Data de Pagamento de Férias.</param>
     ''' <returns>Se o funcionário possui férias na competência</returns>
     Public Shared Function FuncTemDemonstrativoFeriasNoMes(ByVal funcId As Integer, ByRef dtFeriasNoHistorico As Date,
-                                                           Optional ByRef dtPagtoFerias As Date = #12/30/1899#) As Boolean
+                                                           Optional ByRef dtPagtoFerias As Date = gcdtmZero) As Boolean
 
         ' dtFeriasNoHistorico keeps the zero date unless True is returned. dtPagtoFerias keeps it
         ' only when no record exists. Omitting dtPagtoFerias discards its value.
-        dtFeriasNoHistorico = #12/30/1899#
-        dtPagtoFerias = #12/30/1899#
+        dtFeriasNoHistorico = gcdtmZero
+        dtPagtoFerias = gcdtmZero
 
         Using rs = MyApp.db.ExecuteDataSet("SELECT * FROM FuncionarioFerias" &
                                            $" WHERE FuncionarioID = {funcId}", True, Nothing)

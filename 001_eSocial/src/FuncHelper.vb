@@ -25,8 +25,8 @@ Friend Class FuncHelper
 
         Dim desc As String
         Select Case indRetif
-            Case 1 : desc = Nothing
-            Case 2 : desc = " [Retificação]"
+            Case IndiceRetificacao.Original : desc = Nothing
+            Case IndiceRetificacao.Retificacao : desc = " [Retificação]"
         End Select
         Return desc
 

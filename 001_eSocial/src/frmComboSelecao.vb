@@ -225,12 +225,12 @@ Friend Class frmComboSelecao
 		' Each list item may be as wide as the start box of the matching range: three digits for
 		' companies, six for matriculas. These limits must be set before any list KeyPress or
 		' Leave runs.
-		mintMaxLength(mcIdx_ListaEmp) = CShort(txtIntervalo(0).MaxLength)
-		mintMaxLength(mcIdx_ListaDepto) = CShort(txtIntervalo(2).MaxLength)
-		mintMaxLength(mcIdx_ListaCargo) = CShort(txtIntervalo(4).MaxLength)
-		mintMaxLength(mcIdx_ListaSind) = CShort(txtIntervalo(6).MaxLength)
-		mintMaxLength(mcIdx_ListaHor) = CShort(txtIntervalo(8).MaxLength)
-		mintMaxLength(mcIdx_ListaMat) = CShort(txtIntervalo(10).MaxLength)
+		mintMaxLength(mcIdx_ListaEmp) = CShort(txtIntervalo(mcIdx_Emp).MaxLength)
+		mintMaxLength(mcIdx_ListaDepto) = CShort(txtIntervalo(mcIdx_Depto).MaxLength)
+		mintMaxLength(mcIdx_ListaCargo) = CShort(txtIntervalo(mcIdx_Cargo).MaxLength)
+		mintMaxLength(mcIdx_ListaSind) = CShort(txtIntervalo(mcIdx_Sind).MaxLength)
+		mintMaxLength(mcIdx_ListaHor) = CShort(txtIntervalo(mcIdx_Hor).MaxLength)
+		mintMaxLength(mcIdx_ListaMat) = CShort(txtIntervalo(mcIdx_Mat).MaxLength)
 		
 	End Sub
 	
@@ -245,11 +245,11 @@ Friend Class frmComboSelecao
 		Dim i As Integer
 		
 		If Index = 0 Then
-			j = 10
-			i = 12
+			j = mcIdx_Mat
+			i = mcIdx_Nome
 		Else
-			j = 12
-			i = 10
+			j = mcIdx_Nome
+			i = mcIdx_Mat
 		End If
 		With txtIntervalo(j)
 			.Enabled = True
@@ -874,12 +874,12 @@ EventExitSub:
 						strBuf = Join(strTemp, mcVirgula)
 						.GravarValorString("Intervalos", strBuf)
 					Else
-						.GravarValorString("Lista Empresas", strListas(0))
-						.GravarValorString("Lista Deptos", strListas(1))
-						.GravarValorString("Lista Cargos", strListas(2))
-						.GravarValorString("Lista Sindicatos", strListas(3))
-						.GravarValorString("Lista Horários", strListas(4))
-						.GravarValorString("Lista Matrículas", strListas(5))
+						.GravarValorString("Lista Empresas", strListas(mcIdx_ListaEmp))
+						.GravarValorString("Lista Deptos", strListas(mcIdx_ListaDepto))
+						.GravarValorString("Lista Cargos", strListas(mcIdx_ListaCargo))
+						.GravarValorString("Lista Sindicatos", strListas(mcIdx_ListaSind))
+						.GravarValorString("Lista Horários", strListas(mcIdx_ListaHor))
+						.GravarValorString("Lista Matrículas", strListas(mcIdx_ListaMat))
 					End If
 				End If
 			End If

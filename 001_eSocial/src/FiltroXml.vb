@@ -932,7 +932,7 @@ Friend Class FiltroXml
             Else
               ' Employees with Atividade = 2 use DtInicioEsocialNaoPeriodicos; all others use the
               ' official date.
-              If CInt(rs.FieldVal("Atividade")) = 2 Then
+              If CInt(rs.FieldVal("Atividade")) = Atividade.Afastado Then
                 dtUltimoAfast = guia.Empregador.DtInicioEsocialNaoPeriodicos
               Else
                 dtUltimoAfast = guia.Empregador.DtInicioEsocialOficialNaoPeriodicos

@@ -13,8 +13,8 @@ Friend Class Xml1050 : Inherits XmlEventoBase
     ''' CalcularDuracaoComNoturno walks them in this order.
     ''' </summary>
     Private Const _cFimHorarioNoturnoMesmoDia As Date = #12/30/1899 5:00:00 AM#
-    Private Const _cIniHorarioNoturno As Date = #12/30/1899 10:00:00 PM# '1411 - Marcar tudo do fim de um dia até _cFimHorarioNoturnoMesmoDia como horário noturno
-    Private Const _cFimHorarioNoturno As Date = #12/31/1899 5:00:00 AM# '1411 - Marcar tudo de ontem _cIniHorarioNoturno até hoje _cFimHorarioNoturno
+    Private Const _cIniHorarioNoturno As Date = #12/30/1899 10:00:00 PM# 'Marcar tudo do fim de um dia até _cFimHorarioNoturnoMesmoDia como horário noturno
+    Private Const _cFimHorarioNoturno As Date = #12/31/1899 5:00:00 AM# 'Marcar tudo de ontem _cIniHorarioNoturno até hoje _cFimHorarioNoturno
 
 
     Protected Overrides Function GerarXml() As Boolean
@@ -88,7 +88,7 @@ Friend Class Xml1050 : Inherits XmlEventoBase
             interno.dadosHorContratual.hrEntr = Helpers.ConvHora(hrEntr)
             interno.dadosHorContratual.hrSaida = Helpers.ConvHora(hrSaida)
 
-            Dim jornada, duracao, segundosNoturnos As Integer
+            Dim jornada, duracao, duracaoIntervalo As Integer
             ' Schedule length counts night minutes at 8/7, and each interval below is subtracted
             ' with the same weighting.
             jornada = CalcularDuracaoComNoturno(hrEntr, hrSaida)
@@ -105,11 +105,11 @@ Friend Class Xml1050 : Inherits XmlEventoBase
                     inicioIntervalo = CDate(Rst2.FieldVal("Inicio"))
                     fimIntervalo = CDate(Rst2.FieldVal("Fim"))
 
-                    segundosNoturnos = CalcularDuracaoComNoturno(inicioIntervalo, fimIntervalo)
+                    duracaoIntervalo = CalcularDuracaoComNoturno(inicioIntervalo, fimIntervalo)
 
                     ' Example: 08:00–17:00 with a 12:00–13:00 break gives 540 − 60 = 480. A break
                     ' whose end is before its start subtracts 0.
-                    jornada -= segundosNoturnos
+                    jornada -= duracaoIntervalo
 
                     Dim item01 As New S1050.TDadosHorContratualHorarioIntervalo
                     item01.tpInterv = CSByte(Rst2.FieldVal("TipoIntervalo"))
@@ -149,7 +149,7 @@ Friend Class Xml1050 : Inherits XmlEventoBase
             interno.dadosHorContratual.hrEntr = Helpers.ConvHora(hrEntr)
             interno.dadosHorContratual.hrSaida = Helpers.ConvHora(hrSaida)
 
-            Dim jornada, duracao, segundosNoturnos As Integer
+            Dim jornada, duracao, duracaoIntervalo As Integer
             ' Same calculation as in the inclusion branch, so change both together.
             jornada = CalcularDuracaoComNoturno(hrEntr, hrSaida)
             interno.dadosHorContratual.perHorFlexivel = Helpers.ConvBool(CBool(rst.FieldVal("HorarioFlexivel")))
@@ -165,8 +165,8 @@ Friend Class Xml1050 : Inherits XmlEventoBase
                     inicioIntervalo = CDate(Rst2.FieldVal("Inicio"))
                     fimIntervalo = CDate(Rst2.FieldVal("Fim"))
 
-                    segundosNoturnos = CalcularDuracaoComNoturno(inicioIntervalo, fimIntervalo)
-                    jornada -= segundosNoturnos
+                    duracaoIntervalo = CalcularDuracaoComNoturno(inicioIntervalo, fimIntervalo)
+                    jornada -= duracaoIntervalo
 
                     Dim item01 As New S1050.TDadosHorContratualHorarioIntervalo
                     item01.tpInterv = CSByte(Rst2.FieldVal("TipoIntervalo"))
@@ -213,9 +213,7 @@ Friend Class Xml1050 : Inherits XmlEventoBase
     ''' start.
     ''' </summary>
     Private Function CalcularDuracao(dataHora1 As Date, dataHora2 As Date) As Integer
-        Dim t As System.TimeSpan
-        t = (dataHora2 - dataHora1)
-        Return CInt(t.TotalMinutes)
+        Return CInt((dataHora2 - dataHora1).TotalMinutes)
     End Function
 
     ''' <summary>

@@ -185,9 +185,9 @@ Namespace VersaoCompleta
                     ' Looks at the first infoPgto and drops it when its first detail has zero net
                     ' and no rubrics.
                     Dim vrLiq As Decimal? = mEvt.evtPgtos.ideBenef.infoPgto?.FirstOrDefault()?.detPgtoFl?.FirstOrDefault()?.vrLiq
-                    Dim qtrtPgtoTot As Integer? = mEvt.evtPgtos.ideBenef.infoPgto?.FirstOrDefault()?.detPgtoFl?.FirstOrDefault()?.retPgtoTot?.Count
+                    Dim qtdRetPgtoTot As Integer? = mEvt.evtPgtos.ideBenef.infoPgto?.FirstOrDefault()?.detPgtoFl?.FirstOrDefault()?.retPgtoTot?.Count
 
-                    If (vrLiq.HasValue AndAlso vrLiq.GetValueOrDefault() = 0) AndAlso (qtrtPgtoTot.HasValue AndAlso qtrtPgtoTot.GetValueOrDefault() = 0) Then
+                    If (vrLiq.HasValue AndAlso vrLiq.GetValueOrDefault() = 0) AndAlso (qtdRetPgtoTot.HasValue AndAlso qtdRetPgtoTot.GetValueOrDefault() = 0) Then
                         mEvt.evtPgtos.ideBenef.infoPgto.RemoveAt(0)
                     End If
                 End If
@@ -243,9 +243,9 @@ Namespace VersaoCompleta
 
                 Dim vrLiq As Decimal?
                 vrLiq = detPagtoFl?.vrLiq
-                Dim qtrtPgtoTot As Integer?
-                qtrtPgtoTot = detPagtoFl?.retPgtoTot?.Count
-                If (vrLiq.HasValue AndAlso vrLiq.GetValueOrDefault() = 0) AndAlso (qtrtPgtoTot.HasValue AndAlso qtrtPgtoTot.GetValueOrDefault() = 0) Then
+                Dim qtdRetPgtoTot As Integer?
+                qtdRetPgtoTot = detPagtoFl?.retPgtoTot?.Count
+                If (vrLiq.HasValue AndAlso vrLiq.GetValueOrDefault() = 0) AndAlso (qtdRetPgtoTot.HasValue AndAlso qtdRetPgtoTot.GetValueOrDefault() = 0) Then
                     mEvt.evtPgtos.ideBenef.infoPgto.RemoveAt(mEvt.evtPgtos.ideBenef.infoPgto.Count - 1)
                 End If
             End If
@@ -265,7 +265,7 @@ Namespace VersaoCompleta
             End If
 
             ' Folha Caixa Rescisão?
-            If CInt(mFunc.FieldVal("Atividade")) = 4 Then
+            If CInt(mFunc.FieldVal("Atividade")) = Atividade.RescCompl Then
                 If CStr(mMon.FieldVal("TipoCalculoFeito")) = "F" Then
                     If mEmpresaRegimeCaixa Then
                         dt = MyApp.Competencia.DataUltimoDia
@@ -368,7 +368,7 @@ Namespace VersaoCompleta
             Dim pos As Object
             Dim qtd As Single
             Dim fator As Single
-            Dim inRetificando As Boolean
+            Dim temPensaoAlim As Boolean
             Dim penAlim As PenAlimBenef
             Dim tpPenAlim As TPensaoAlim
             Dim beneficiarios As Queue(Of PenAlimBenef)
@@ -384,14 +384,14 @@ Namespace VersaoCompleta
                 ' Code 1 and codes of 270 and up never become rubrics. Code 295 is still read
                 ' afterwards as the net value.
                 Select Case codigo
-                    Case 1 ' OCorr = 2, VrAdicNoturno OK
-                    Case Is < 270 ' OCorr = 4
+                    Case 1 ' VrAdicNoturno OK
+                    Case Is < 270
                         If CDec(folha.FieldVal("Valor")) > 0 Then
                             mEvtos.FindFirst(String.Format("Codigo = {0}", codigo))
                             ' Only rubrics with these IRRF incidence codes are listed. Other
                             ' positive rubrics below 270 count only through vrLiq.
                             Select Case RubricasHelper.CInc(mEvtos.FieldVal("CodIncidIrrf"))
-                                Case 31 To 35, 51 To 55, 81 To 83 ' OCorr = 9, Pensão correta, ajuste relatório para apresentar apenas Pensão
+                                Case 31 To 35, 51 To 55, 81 To 83 ' Pensão correta, ajuste relatório para apresentar apenas Pensão
                                     processado = True
                                 Case Else
                                     processado = False
@@ -399,7 +399,7 @@ Namespace VersaoCompleta
 
                             If processado Then
                                 valor = Welralix.Sped.Esocial.Helpers.ConvDec(CDec(folha.FieldVal("Valor")), 2)
-                                If codigo = 5 Then ' OCorr = 2
+                                If codigo = 5 Then
                                     ' The bookmark keeps the outer loop's position, because
                                     ' FindFirst moves the cursor. Example: code 5 at 1,000.00 with
                                     ' code 307 at 150.00 sends 850.00.
@@ -414,11 +414,11 @@ Namespace VersaoCompleta
                                 retPgtoTot.ideTabRubr = RubricasHelper.IdeTabRubr(TabRubrica.Geral, 0)
                                 If FolhaHelper.ApurarQuantidade(CByte(mEvtos.FieldVal("Tipo")), CSng(mEvtos.FieldVal("Indice")), CByte(mFunc.FieldVal("TipoSalario")), CSng(folha.FieldVal("Unidades")), qtd, fator) Then
                                     If qtd > 0 Then
-                                        retPgtoTot.qtdRubr = Welralix.Sped.Esocial.Helpers.ConvDec(qtd, 2) ' OCorr = 6
+                                        retPgtoTot.qtdRubr = Welralix.Sped.Esocial.Helpers.ConvDec(qtd, 2)
                                         retPgtoTot.qtdRubrSpecified = True
                                     End If
                                     If fator > 0 Then
-                                        retPgtoTot.fatorRubr = Welralix.Sped.Esocial.Helpers.ConvDec(fator, 2) ' OCorr = 7
+                                        retPgtoTot.fatorRubr = Welralix.Sped.Esocial.Helpers.ConvDec(fator, 2)
                                         retPgtoTot.fatorRubrSpecified = True
                                     End If
                                 End If
@@ -426,14 +426,14 @@ Namespace VersaoCompleta
 
                                 Select Case RubricasHelper.CInc(mEvtos.FieldVal("CodIncidIrrf"))
                                     Case 51 To 55
-                                        inRetificando = True
+                                        temPensaoAlim = True
                                     Case Else
-                                        inRetificando = False
+                                        temPensaoAlim = False
                                 End Select
                                 ' Incidence 51 to 55 always gets a penAlim list. The list stays
                                 ' empty when the benefits database is off or no beneficiary is
                                 ' registered.
-                                If inRetificando Then
+                                If temPensaoAlim Then
                                     retPgtoTot.penAlim = New List(Of TPensaoAlim)()
                                     If MainShared.gclsBancoDados(MainShared.ESistemasWelralix.qiBeneficios) Then
                                         ' Beneficiaries are handed out in BenPensaoID order, one
@@ -484,11 +484,11 @@ Namespace VersaoCompleta
             ' The receipt number is taken only when the worker's termination event has been
             ' accepted: S-2299 for type 2, S-2399 for type 3. Otherwise nrRecArq stays empty.
             If infoPgto.tpPgto = 2 Then
-                If FiltroXml.StatusDoEvento(mGuia.CodEmpresaRepresentante, EsocialTipoEvento.S2299, mFuncId, nrRecArq, 0, #12/30/1899#, Nothing, False, Nothing) = FiltroXml.StatusEventoEsocial.Aceito Then
+                If FiltroXml.StatusDoEvento(mGuia.CodEmpresaRepresentante, EsocialTipoEvento.S2299, mFuncId, nrRecArq, 0, gcdtmZero, Nothing, False, Nothing) = FiltroXml.StatusEventoEsocial.Aceito Then
                     detPgtoFl.nrRecArq = Welralix.Sped.Esocial.Helpers.ConvStr(nrRecArq)
                 End If
             ElseIf infoPgto.tpPgto = 3 Then
-                If FiltroXml.StatusDoEvento(mGuia.CodEmpresaRepresentante, EsocialTipoEvento.S2399, mFuncId, nrRecArq, 0, #12/30/1899#, Nothing, False, Nothing) = FiltroXml.StatusEventoEsocial.Aceito Then
+                If FiltroXml.StatusDoEvento(mGuia.CodEmpresaRepresentante, EsocialTipoEvento.S2399, mFuncId, nrRecArq, 0, gcdtmZero, Nothing, False, Nothing) = FiltroXml.StatusEventoEsocial.Aceito Then
                     detPgtoFl.nrRecArq = Welralix.Sped.Esocial.Helpers.ConvStr(nrRecArq)
                 End If
             End If
@@ -522,7 +522,7 @@ Namespace VersaoCompleta
                                                        String.Format(" And TipoFolha = {0}", CInt(TipoFolha.Ferias)), True, Nothing)
             Dim qtd As Single
             Dim fator As Single
-            Dim inRetificando As Boolean
+            Dim temPensaoAlim As Boolean
             Dim penAlim As PenAlimBenef
             Dim tpPenAlim As TPensaoAlim
             Dim beneficiarios As Queue(Of PenAlimBenef)
@@ -544,22 +544,22 @@ Namespace VersaoCompleta
                 hist.MoveFirst()
                 Do Until hist.EOF
                     processado = False
-                    inRetificando = False
+                    temPensaoAlim = False
                     codigo = hist("Codigo")
                     valor = hist("Valor")
                     Select Case codigo
-                        Case 1 ' OCorr = 2, VrAdicNoturno OK
-                        Case Is < 270 ' OCorr = 4
-                            If CDec(valor) > 0 Then
+                        Case 1 ' VrAdicNoturno OK
+                        Case Is < 270
+                            If valor > 0 Then
                                 mEvtos.FindFirst(String.Format("Codigo = {0}", codigo))
                                 Select Case RubricasHelper.CInc(mEvtos.FieldVal("CodIncidIrrf"))
                                     ' The vacation list of incidence codes differs from the
                                     ' payroll one, and only 53 carries alimony here.
                                     Case 0, 1, 9, 13, 33, 43, 46, 63, 75, 93
                                         processado = True
-                                    Case 53 ' OCorr = 9, Pensão correta
+                                    Case 53 ' Pensão correta
                                         processado = True
-                                        inRetificando = True
+                                        temPensaoAlim = True
                                     Case Else
                                         processado = False
                                 End Select
@@ -572,15 +572,15 @@ Namespace VersaoCompleta
                                     ' Unlike the payroll path, qtdRubr is sent whenever
                                     ' ApurarQuantidade succeeds, even when it is zero.
                                     If FolhaHelper.ApurarQuantidade(CByte(mEvtos.FieldVal("Tipo")), CSng(mEvtos.FieldVal("Indice")), CByte(mFunc.FieldVal("TipoSalario")), CSng(hist("Unidades")), qtd, fator) Then
-                                        detRubrFer.qtdRubr = Welralix.Sped.Esocial.Helpers.ConvDec(qtd, 2) ' OCorr = 6
+                                        detRubrFer.qtdRubr = Welralix.Sped.Esocial.Helpers.ConvDec(qtd, 2)
                                         detRubrFer.qtdRubrSpecified = True
                                         If fator > 0 Then
-                                            detRubrFer.fatorRubr = Welralix.Sped.Esocial.Helpers.ConvDec(fator, 2) ' OCorr = 7
+                                            detRubrFer.fatorRubr = Welralix.Sped.Esocial.Helpers.ConvDec(fator, 2)
                                             detRubrFer.fatorRubrSpecified = True
                                         End If
                                     End If
                                     detRubrFer.vrRubr = Welralix.Sped.Esocial.Helpers.ConvDec(valor, 2)
-                                    If inRetificando Then
+                                    If temPensaoAlim Then
                                         detRubrFer.penAlim = New List(Of TPensaoAlim)()
                                         If MainShared.gclsBancoDados(MainShared.ESistemasWelralix.qiBeneficios) Then
                                             penAlim = ObterBenefPenAlim(beneficiarios)
@@ -639,7 +639,7 @@ Namespace VersaoCompleta
 
                     ' Amounts of zero or less are skipped, so a codigo left from an earlier pass
                     ' is never sent.
-                    If CDec(valor) = 0 Then Continue For
+                    If valor = 0 Then Continue For
 
                     detRubrFer = New eSocialEvtPgtosIdeBenefInfoPgtoDetPgtoFerDetRubrFer()
                     detRubrFer.codRubr = CStr(codigo)

@@ -34,9 +34,9 @@ Friend Class Xml1299
 
         ' This is a template. The inner String.Format calls fill in environment, company and
         ' period, and the trailing "{0}" is left for the event-type list. For example,
-        ' String.Format(where, "1210") ends with "TipoEvento IN (1210)". Only rows with a
+        ' String.Format(sqlRecibosEnviados, "1210") ends with "TipoEvento IN (1210)". Only rows with a
         ' non-empty NrRecibo count as sent.
-        Dim where As String = String.Concat( _
+        Dim sqlRecibosEnviados As String = String.Concat( _
             "SELECT TOP 1 Id FROM EsocialMsgEventos",
             String.Format(" WHERE Ambiente = {0}", IdeEvento.Ambiente),
             String.Format(" AND CodEmpresa = {0}", mGuia.CodEmpresaRepresentante),
@@ -45,7 +45,7 @@ Friend Class Xml1299
         Dim dr As Object
         ' Remuneration counts as sent when any 1200, 2299 or 2399 event for the period has a
         ' receipt.
-        dr = db.ExecuteScalar(String.Format(where, "1200, 2299, 2399"))
+        dr = db.ExecuteScalar(String.Format(sqlRecibosEnviados, "1200, 2299, 2399"))
         Dim temRemun As Boolean = dr IsNot Nothing
         Dim temPgtos As Boolean
         ' These three flags are never looked up in the database and start as False.
@@ -57,11 +57,11 @@ Friend Class Xml1299
         If item.RotinaAnual Then
             temPgtos = False
         Else
-            dr = db.ExecuteScalar(String.Format(where, "1210"))
+            dr = db.ExecuteScalar(String.Format(sqlRecibosEnviados, "1210"))
             temPgtos = dr IsNot Nothing
         End If
 
-        dr = db.ExecuteScalar(String.Format(where, "1280"))
+        dr = db.ExecuteScalar(String.Format(sqlRecibosEnviados, "1280"))
         Dim temInfoComplPer As Boolean = dr IsNot Nothing
 
         ' When the personalized send is on, the dialog receives the detected flags. Returning

@@ -31,11 +31,11 @@ Namespace VersaoCompleta
         ' retorna False quando o afastamento é inválido
         Private Function GerarRegistro(item As ItemFiltro) As Boolean
             Dim idWelralix = item.IdRegistroWelralix
-            Dim quaFuncionario = MyApp.db.ExecuteDataSet($"SELECT * FROM Funcionarios WHERE FuncionarioID = {idWelralix}", True, Nothing)
+            Dim rsFunc = MyApp.db.ExecuteDataSet($"SELECT * FROM Funcionarios WHERE FuncionarioID = {idWelralix}", True, Nothing)
             Dim ultMot As String = Nothing
             Dim TotalDiasGoza As Integer = 0
             ' A missing employee makes the whole run return False, not just skip this record.
-            If quaFuncionario.RecordCount = 0 Then
+            If rsFunc.RecordCount = 0 Then
                 Return False
             End If
 
@@ -51,7 +51,7 @@ Namespace VersaoCompleta
             ' The leave is matched by start date or by return date, so a record that has only an
             ' end date can still be found.
             Dim rsAfast = MyApp.db.ExecuteDataSet("SELECT * FROM HistAfastamentos" &
-                                      $" WHERE FuncionarioID = {quaFuncionario("FuncionarioID")}" &
+                                      $" WHERE FuncionarioID = {rsFunc("FuncionarioID")}" &
                                       $" AND (Data = {DbHelper.DateToDBString(item.DataIniAfastamento)}" &
                                       $" OR DataRetorno = {DbHelper.DateToDBString(item.DataFimAfastamento)})", True, Nothing)
 
@@ -91,7 +91,7 @@ Namespace VersaoCompleta
                 End If
             End If
 
-            Dim rsFuncscto = MyApp.db.ExecuteDataSet($"SELECT * FROM FuncionarioDocumentos WHERE FuncionarioID = {idWelralix}", True, Nothing)
+            Dim rsFuncDocs = MyApp.db.ExecuteDataSet($"SELECT * FROM FuncionarioDocumentos WHERE FuncionarioID = {idWelralix}", True, Nothing)
 
             Dim Data As DateTime
             ' The event period comes from the start date when there is one, otherwise from the end
@@ -105,7 +105,7 @@ Namespace VersaoCompleta
 
             ' Must run before the XML is built, because the event Id is taken from mGuia.DbEvento.
             mGuia.CriarDbEvento(item.IdRegistroWelralix,
-                                FuncHelper.DescRegistro(quaFuncionario, True, FuncHelper.DescDatasAfast(item)),
+                                FuncHelper.DescRegistro(rsFunc, True, FuncHelper.DescDatasAfast(item)),
                                 Helpers.ConvDtPeriodo(Data),
                                 FolhaHelper.IndApuracao.Nenhum,
                                 0)
@@ -130,14 +130,14 @@ Namespace VersaoCompleta
 
             xml.evtAfastTemp.ideVinculo = New S2230.eSocialEvtAfastTempIdeVinculo()
             With xml.evtAfastTemp.ideVinculo
-                .cpfTrab = Helpers.ConvStr(rsFuncscto("CPF"))
-                .nisTrab = FuncHelper.NisTrabalhador(quaFuncionario, rsFuncscto)
+                .cpfTrab = Helpers.ConvStr(rsFuncDocs("CPF"))
+                .nisTrab = FuncHelper.NisTrabalhador(rsFunc, rsFuncDocs)
                 ' Only one of matricula or codCateg is filled, depending on whether the category
                 ' counts as employment.
-                If FuncHelper.TrabalhadorComVinculo(CShort(quaFuncionario("CategTrabalhadorEsocial"))) Then
-                    .matricula = FuncHelper.MatriculaTrabalhador(quaFuncionario)
+                If FuncHelper.TrabalhadorComVinculo(CShort(rsFunc("CategTrabalhadorEsocial"))) Then
+                    .matricula = FuncHelper.MatriculaTrabalhador(rsFunc)
                 Else
-                    .codCateg = FuncHelper.CodCategArquivo(quaFuncionario("CategTrabalhadorEsocial"))
+                    .codCateg = FuncHelper.CodCategArquivo(rsFunc("CategTrabalhadorEsocial"))
                 End If
             End With
 

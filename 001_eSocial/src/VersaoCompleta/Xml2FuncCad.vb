@@ -1,12 +1,12 @@
 Imports Welralix.Sped.Esocial
 Imports Welralix.Sped.Esocial.Helpers
 Imports eSocial.VersaoCompleta
-Imports ev1 = Welralix.Sped.Esocial.VersaoCompleta.S2190
-Imports ev2 = Welralix.Sped.Esocial.VersaoCompleta.S2200
-Imports ev2a = Welralix.Sped.Esocial.VersaoCompleta.S2205
-Imports ev2b = Welralix.Sped.Esocial.VersaoCompleta.S2206
-Imports ev2c = Welralix.Sped.Esocial.VersaoCompleta.S2300
-Imports ev2d = Welralix.Sped.Esocial.VersaoCompleta.S2306
+Imports S2190 = Welralix.Sped.Esocial.VersaoCompleta.S2190
+Imports S2200 = Welralix.Sped.Esocial.VersaoCompleta.S2200
+Imports S2205 = Welralix.Sped.Esocial.VersaoCompleta.S2205
+Imports S2206 = Welralix.Sped.Esocial.VersaoCompleta.S2206
+Imports S2300 = Welralix.Sped.Esocial.VersaoCompleta.S2300
+Imports S2306 = Welralix.Sped.Esocial.VersaoCompleta.S2306
 
 Namespace VersaoCompleta
     Friend Class Xml2FuncCad
@@ -82,8 +82,8 @@ Namespace VersaoCompleta
         Private Function GerarRegistroAdequado(item As ItemFiltro) As Boolean
 
             'Buscando da tabela de funcionários pois o id preenchido no filtro é o id do welralix
-            Dim rsX = MyApp.db.ExecuteDataSet($"SELECT * FROM Funcionarios WHERE FuncionarioID = {item.IdRegistroWelralix}", True, Nothing)
-            If rsX.RecordCount = 0 Then Return False
+            Dim rsFunc = MyApp.db.ExecuteDataSet($"SELECT * FROM Funcionarios WHERE FuncionarioID = {item.IdRegistroWelralix}", True, Nothing)
+            If rsFunc.RecordCount = 0 Then Return False
 
             Dim rotina As Func(Of ItemFiltro, IRecordset, Boolean) = Nothing
 
@@ -111,7 +111,7 @@ Namespace VersaoCompleta
 
             If rotina Is Nothing Then Return False
 
-            Return rotina(item, rsX)
+            Return rotina(item, rsFunc)
 
         End Function
 
@@ -128,19 +128,19 @@ Namespace VersaoCompleta
                                 ConvDtPeriodo(CDate(func("Admissao"))),
                                 Nothing, 0)
 
-            Dim x As New ev1.eSocial With {
-                .evtAdmPrelim = New ev1.eSocialEvtAdmPrelim With {
+            Dim x As New S2190.eSocial With {
+                .evtAdmPrelim = New S2190.eSocialEvtAdmPrelim With {
                     .Id = mGuia.DbEvento.IdEvento,
-                    .ideEvento = New ev1.TIdeCadastro With {
+                    .ideEvento = New S2190.TIdeCadastro With {
                         .tpAmb = IdeEvento.Ambiente,
                         .procEmi = IdeEvento.ProcessoEmissao,
                         .verProc = IdeEvento.VersaoAplicativoEmissor
                     },
-                    .ideEmpregador = New ev1.TEmpregador With {
+                    .ideEmpregador = New S2190.TEmpregador With {
                         .tpInsc = mGuia.Empregador.TipoInscricaoArquivo,
                         .nrInsc = mGuia.Empregador.NrInscricaoArquivo
                     },
-                    .infoRegPrelim = New ev1.eSocialEvtAdmPrelimInfoRegPrelim With {
+                    .infoRegPrelim = New S2190.eSocialEvtAdmPrelimInfoRegPrelim With {
                         .cpfTrab = ConvStr(rsDoc("CPF")),
                         .dtNascto = CDate(func("Nascimento")),
                         .dtAdm = CDate(func("Admissao"))
@@ -161,7 +161,7 @@ Namespace VersaoCompleta
         Private Function GerarRegistro2200(item As ItemFiltro, func As IRecordset) As Boolean
 
             Dim funcId = CInt(func("FuncionarioID"))
-            Dim nrReciboEvtMV As String = Nothing
+            Dim nrReciboAdmPrelim As String = Nothing
             Dim nrReciboEvento As String = Nothing
             Dim tipoRetif = IndiceRetificacao.Original
 
@@ -170,7 +170,7 @@ Namespace VersaoCompleta
             ' rectification put the receipt in nrRecibo and mark indRetif as a rectification.
             If item.OrigemRecibo = EsocialTipoEvento.InicioNaoPeriodicos Then
 
-                nrReciboEvtMV = item.NrReciboEvento
+                nrReciboAdmPrelim = item.NrReciboEvento
 
             ElseIf item.Retificacao Then
 
@@ -226,21 +226,21 @@ Namespace VersaoCompleta
                                 ConvDtPeriodo(dtIniEsocialEvento),
                                 Nothing, 0)
 
-            Dim x = New ev2.eSocial With {
-                .evtAdmissao = New ev2.eSocialEvtAdmissao With {
+            Dim x = New S2200.eSocial With {
+                .evtAdmissao = New S2200.eSocialEvtAdmissao With {
                     .Id = mGuia.DbEvento.IdEvento,
-                    .ideEvento = New ev2.TIdeEveTrab With {
+                    .ideEvento = New S2200.TIdeEveTrab With {
                         .indRetif = CSByte(tipoRetif),
                         .nrRecibo = ConvStr(nrReciboEvento),
                         .tpAmb = IdeEvento.Ambiente,
                         .procEmi = IdeEvento.ProcessoEmissao,
                         .verProc = IdeEvento.VersaoAplicativoEmissor
                     },
-                    .ideEmpregador = New ev2.TEmpregador With {
+                    .ideEmpregador = New S2200.TEmpregador With {
                         .tpInsc = mGuia.Empregador.TipoInscricaoArquivo,
                         .nrInsc = mGuia.Empregador.NrInscricaoArquivo
                     },
-                    .trabalhador = New ev2.eSocialEvtAdmissaoTrabalhador With {
+                    .trabalhador = New S2200.eSocialEvtAdmissaoTrabalhador With {
                         .cpfTrab = ConvStr(rsDoc("CPF")),
                         .nisTrab = FuncHelper.NisTrabalhador(func, rsDoc),
                         .nmTrab = ConvStr(func("Nome")),
@@ -265,7 +265,7 @@ Namespace VersaoCompleta
 
             End If
 
-            x.evtAdmissao.trabalhador.nascimento = New ev2.eSocialEvtAdmissaoTrabalhadorNascimento With {
+            x.evtAdmissao.trabalhador.nascimento = New S2200.eSocialEvtAdmissaoTrabalhadorNascimento With {
                 .dtNascto = CDate(func("Nascimento"))
             }
 
@@ -306,12 +306,12 @@ Namespace VersaoCompleta
 
             If rgCtps Or rgRic Or rgRg Or rgRne Or rgOc Or rgCnh Then
 
-                x.evtAdmissao.trabalhador.documentos = New ev2.eSocialEvtAdmissaoTrabalhadorDocumentos
+                x.evtAdmissao.trabalhador.documentos = New S2200.eSocialEvtAdmissaoTrabalhadorDocumentos
             End If
 
             If rgCtps Then
 
-                x.evtAdmissao.trabalhador.documentos.CTPS = New ev2.TCtps With {
+                x.evtAdmissao.trabalhador.documentos.CTPS = New S2200.TCtps With {
                     .nrCtps = ConvStr(rsDoc("CartProf")),
                     .serieCtps = ConvStr(rsDoc("CartProfSerie")),
                     .ufCtps = ConvStr(rsDoc("CartProfUF"))
@@ -321,7 +321,7 @@ Namespace VersaoCompleta
 
             If rgRic Then
 
-                x.evtAdmissao.trabalhador.documentos.RIC = New ev2.TRic With {
+                x.evtAdmissao.trabalhador.documentos.RIC = New S2200.TRic With {
                     .nrRic = ConvStr(rsDoc("RicNr")),
                     .orgaoEmissor = ConvStr(rsDoc("RicOrgaoEmissor"))
                 }
@@ -335,7 +335,7 @@ Namespace VersaoCompleta
 
             If rgRg Then
 
-                x.evtAdmissao.trabalhador.documentos.RG = New ev2.TRg With {
+                x.evtAdmissao.trabalhador.documentos.RG = New S2200.TRg With {
                     .nrRg = ConvStr(rsDoc("RG")),
                     .orgaoEmissor = ConvStr(rsDoc("RGOrgaoExpedidor"))
                 }
@@ -348,7 +348,7 @@ Namespace VersaoCompleta
 
             If rgRne Then
 
-                x.evtAdmissao.trabalhador.documentos.RNE = New ev2.TRne With {
+                x.evtAdmissao.trabalhador.documentos.RNE = New S2200.TRne With {
                     .nrRne = ConvStr(rsDoc("RneNr")),
                     .orgaoEmissor = ConvStr(rsDoc("RneOrgaoEmissor"))
                 }
@@ -362,7 +362,7 @@ Namespace VersaoCompleta
 
             If rgOc Then
 
-                x.evtAdmissao.trabalhador.documentos.OC = New ev2.TOc With {
+                x.evtAdmissao.trabalhador.documentos.OC = New S2200.TOc With {
                     .nrOc = ConvStr(rsDoc("OcNr")),
                     .orgaoEmissor = ConvStr(rsDoc("OcOrgaoEmissor"))
                 }
@@ -381,7 +381,7 @@ Namespace VersaoCompleta
 
             If rgCnh Then
 
-                x.evtAdmissao.trabalhador.documentos.CNH = New ev2.TCnh With {
+                x.evtAdmissao.trabalhador.documentos.CNH = New S2200.TCnh With {
                      .nrRegCnh = ConvStr(rsDoc("CNHNumero")),
                      .ufCnh = ConvStr(rsDoc("CNHUF")),
                      .dtValid = CDate(rsDoc("CNHVencimento")),
@@ -393,9 +393,9 @@ Namespace VersaoCompleta
             ' whatever the nationality.
             If Not rsEndFunc.EOF Then
 
-                x.evtAdmissao.trabalhador.endereco = New ev2.eSocialEvtAdmissaoTrabalhadorEndereco
+                x.evtAdmissao.trabalhador.endereco = New S2200.eSocialEvtAdmissaoTrabalhadorEndereco
 
-                Dim n As New ev2.TEnderecoBrasil
+                Dim n As New S2200.TEnderecoBrasil
 
                 x.evtAdmissao.trabalhador.endereco.Item = n
 
@@ -414,7 +414,7 @@ Namespace VersaoCompleta
             ' EstrangeiroDtChegada.
             If Not FuncHelper.PaisBrasil(x.evtAdmissao.trabalhador.nascimento.paisNac) Then
 
-                x.evtAdmissao.trabalhador.trabEstrangeiro = New ev2.TTrabEstrang With {
+                x.evtAdmissao.trabalhador.trabEstrangeiro = New S2200.TTrabEstrang With {
                     .classTrabEstrang = CSByte(rsDoc("EstrangeiroClassif"))}
 
                 If x.evtAdmissao.trabalhador.trabEstrangeiro.classTrabEstrang <> 6 Then
@@ -436,7 +436,7 @@ Namespace VersaoCompleta
             Dim deficiencia = CShort(rsDoc("Deficiencia"))
             If deficiencia > 0 Then
 
-                x.evtAdmissao.trabalhador.infoDeficiencia = New ev2.eSocialEvtAdmissaoTrabalhadorInfoDeficiencia With {
+                x.evtAdmissao.trabalhador.infoDeficiencia = New S2200.eSocialEvtAdmissaoTrabalhadorInfoDeficiencia With {
                     .defFisica = ConvBool(deficiencia = 1),
                     .defVisual = ConvBool(deficiencia = 3),
                     .defAuditiva = ConvBool(deficiencia = 2),
@@ -450,12 +450,12 @@ Namespace VersaoCompleta
             ' The list is created only when rows exist, so a worker without dependants omits the
             ' element. Its capacity is the record count.
             If Not rsDep.EOF Then
-                x.evtAdmissao.trabalhador.dependente = New List(Of ev2.TDependente)(rsDep.RecordCount)
+                x.evtAdmissao.trabalhador.dependente = New List(Of S2200.TDependente)(rsDep.RecordCount)
             End If
 
             Do While Not rsDep.EOF
 
-                Dim nv2 As New ev2.TDependente With {
+                Dim nv2 As New S2200.TDependente With {
                     .tpDep = FuncHelper.ConvTipoDependente(CByte(rsDep("Tipo"))),
                     .nmDep = ConvStr(rsDep("Nome")),
                     .dtNascto = CDate(rsDep("Nascimento")),
@@ -478,7 +478,7 @@ Namespace VersaoCompleta
 
             If hasFone Or hasCelular Or hasEmail Then
 
-                x.evtAdmissao.trabalhador.contato = New ev2.TContato
+                x.evtAdmissao.trabalhador.contato = New S2200.TContato
 
                 If hasFone Then x.evtAdmissao.trabalhador.contato.fonePrinc = Telefone(CStr(rsEnd("DddTelefone")), CStr(rsEnd("Telefone")))
                 If hasCelular Then x.evtAdmissao.trabalhador.contato.foneAlternat = Telefone(CStr(rsEnd("DddCelular")), CStr(rsEnd("Celular")))
@@ -489,19 +489,19 @@ Namespace VersaoCompleta
 
             ' The labour and social-security regimes are fixed at 1. nrRecInfPrelim is filled only
             ' when the receipt came from S-2190.
-            x.evtAdmissao.vinculo = New ev2.eSocialEvtAdmissaoVinculo With {
+            x.evtAdmissao.vinculo = New S2200.eSocialEvtAdmissaoVinculo With {
                 .matricula = FuncHelper.MatriculaTrabalhador(func),
                 .tpRegTrab = 1,
                 .tpRegPrev = 1,
-                .nrRecInfPrelim = nrReciboEvtMV,
+                .nrRecInfPrelim = nrReciboAdmPrelim,
                 .cadIni = ConvBool(admPrelimAntesInicio)
             }
 
-            x.evtAdmissao.vinculo.infoRegimeTrab = New ev2.eSocialEvtAdmissaoVinculoInfoRegimeTrab
+            x.evtAdmissao.vinculo.infoRegimeTrab = New S2200.eSocialEvtAdmissaoVinculoInfoRegimeTrab
 
             ' dtAdm keeps the recorded admission date even when a later transfer date set the
             ' period above. indAdmissao is fixed at 1.
-            Dim infoCeletista As New ev2.eSocialEvtAdmissaoVinculoInfoRegimeTrabInfoCeletista With {
+            Dim infoCeletista As New S2200.eSocialEvtAdmissaoVinculoInfoRegimeTrabInfoCeletista With {
                     .dtAdm = CDate(func("Admissao")),
                     .tpAdmissao = tpEnvioAdmissionais,
                     .indAdmissao = 1,
@@ -512,10 +512,9 @@ Namespace VersaoCompleta
 
             x.evtAdmissao.vinculo.infoRegimeTrab.Item = infoCeletista
 
-            ' The month is formatted with two digits and parsed back, so the number is unchanged
-            ' (3 becomes "03", then 3). Month 0 omits dtBase.
+            ' Month 0 omits dtBase.
             If mesDissidio > 0 Then
-                infoCeletista.dtBase = CSByte(String.Format("{0:00}", mesDissidio))
+                infoCeletista.dtBase = mesDissidio
                 infoCeletista.dtBaseSpecified = True
             End If
 
@@ -523,8 +522,8 @@ Namespace VersaoCompleta
             ' 1.
             Dim opcaoFgts = CBool(func("OpcaoFGTS"))
 
-            infoCeletista.FGTS = New ev2.TFgts With {
-                .opcFGTS = CSByte(CStr(If(opcaoFgts, 1, 2)))
+            infoCeletista.FGTS = New S2200.TFgts With {
+                .opcFGTS = CSByte(If(opcaoFgts, 1, 2))
             }
 
             If opcaoFgts Then
@@ -536,19 +535,19 @@ Namespace VersaoCompleta
             ' the service taker. Legal hypothesis 1 adds a single substituted worker's CPF.
             If CShort(func("CategTrabalhadorEsocial")) = 106 Then
 
-                infoCeletista.trabTemporario = New ev2.eSocialEvtAdmissaoVinculoInfoRegimeTrabInfoCeletistaTrabTemporario With {
+                infoCeletista.trabTemporario = New S2200.eSocialEvtAdmissaoVinculoInfoRegimeTrabInfoCeletistaTrabTemporario With {
                     .hipLeg = CSByte(func.FieldVal("TrabTempHipLegal")),
                     .justContr = CStr(func.FieldVal("TrabTempJustContr")),
                     .tpInclContr = CSByte(func.FieldVal("TrabTempTpInclContr")),
-                    .ideTomadorServ = New ev2.eSocialEvtAdmissaoVinculoInfoRegimeTrabInfoCeletistaTrabTemporarioIdeTomadorServ With {
+                    .ideTomadorServ = New S2200.eSocialEvtAdmissaoVinculoInfoRegimeTrabInfoCeletistaTrabTemporarioIdeTomadorServ With {
                         .tpInsc = CSByte(rsEmp("TpInscEmpr")), .nrInsc = FiltrarNumeros(CStr(rsEmp("NrInscEmpr")))}
                 }
 
                 If infoCeletista.trabTemporario.hipLeg = 1 Then
 
-                    infoCeletista.trabTemporario.ideTrabSubstituido = New List(Of ev2.eSocialEvtAdmissaoVinculoInfoRegimeTrabInfoCeletistaTrabTemporarioIdeTrabSubstituido)
+                    infoCeletista.trabTemporario.ideTrabSubstituido = New List(Of S2200.eSocialEvtAdmissaoVinculoInfoRegimeTrabInfoCeletistaTrabTemporarioIdeTrabSubstituido)
 
-                    Dim n As New ev2.eSocialEvtAdmissaoVinculoInfoRegimeTrabInfoCeletistaTrabTemporarioIdeTrabSubstituido With {
+                    Dim n As New S2200.eSocialEvtAdmissaoVinculoInfoRegimeTrabInfoCeletistaTrabTemporarioIdeTrabSubstituido With {
                             .cpfTrabSubst = ConvStr(func("TrabTempCpfTrabSubst"))}
 
                     infoCeletista.trabTemporario.ideTrabSubstituido.Add(n)
@@ -558,10 +557,10 @@ Namespace VersaoCompleta
             End If
 
             ' The position code goes through Integer, so it is sent without leading zeros.
-            x.evtAdmissao.vinculo.infoContrato = New ev2.eSocialEvtAdmissaoVinculoInfoContrato With {
+            x.evtAdmissao.vinculo.infoContrato = New S2200.eSocialEvtAdmissaoVinculoInfoContrato With {
                 .codCargo = CInt(func("CodCargo")).ToString,
                 .codCateg = FuncHelper.CodCategArquivo(func("CategTrabalhadorEsocial")),
-                .remuneracao = New ev2.TRemun With {
+                .remuneracao = New S2200.TRemun With {
                     .vrSalFx = ConvDec(salario, 2),
                     .undSalFixo = FuncHelper.UnidadeSalarioFixo(CShort(func("TipoSalario")))
                 }
@@ -570,7 +569,7 @@ Namespace VersaoCompleta
             ' Only contract type 2 carries the end date (when set) and clauAssec, which is always
             ' false here.
             With x.evtAdmissao.vinculo.infoContrato
-                .duracao = New ev2.eSocialEvtAdmissaoVinculoInfoContratoDuracao
+                .duracao = New S2200.eSocialEvtAdmissaoVinculoInfoContratoDuracao
                 Dim tpContrat As SByte
                 Dim dtTerm As Date
                 FuncHelper.DuracaoContratoTrab(func, tpContrat, dtTerm, Nothing)
@@ -589,13 +588,13 @@ Namespace VersaoCompleta
             ' row is missing, localTrabalho stays empty. Other categories send the establishment's
             ' inscription with only its digits kept.
             With x.evtAdmissao.vinculo.infoContrato
-                .localTrabalho = New ev2.eSocialEvtAdmissaoVinculoInfoContratoLocalTrabalho
+                .localTrabalho = New S2200.eSocialEvtAdmissaoVinculoInfoContratoLocalTrabalho
                 Select Case CShort(func("CategTrabalhadorEsocial"))
                     Case 104, 106
                         Dim rsLocTrab = MyApp.db.ExecuteDataSet($"SELECT * FROM Enderecos WHERE EnderecoID = {rsEmp("EnderecoID")}", True, Nothing)
                         If Not rsLocTrab.EOF Then
 
-                            .localTrabalho.localTrabDom = New ev2.TEnderecoBrasil
+                            .localTrabalho.localTrabDom = New S2200.TEnderecoBrasil
                             .localTrabalho.localTrabDom.tpLograd = ConvStr(rsLocTrab("TipoLogradouro"))
                             .localTrabalho.localTrabDom.dscLograd = ConvStr(rsLocTrab("Logradouro"))
                             .localTrabalho.localTrabDom.nrLograd = FuncHelper.NumeroLogradouro(CStr(rsLocTrab("PosicaoDeterminante")))
@@ -606,7 +605,7 @@ Namespace VersaoCompleta
                             .localTrabalho.localTrabDom.uf = ConvStr(rsLocTrab("UF"))
                         End If
                     Case Else
-                        .localTrabalho.localTrabGeral = New ev2.TLocalTrab
+                        .localTrabalho.localTrabGeral = New S2200.TLocalTrab
                         .localTrabalho.localTrabGeral.tpInsc = CSByte(rsEmp("TpInscEstab"))
                         .localTrabalho.localTrabGeral.nrInsc = FiltrarNumeros(CStr(rsEmp("NrInscEstab")))
                 End Select
@@ -619,7 +618,7 @@ Namespace VersaoCompleta
                 Dim rsHor = MyApp.db.ExecuteDataSet($"SELECT * FROM Horarios WHERE CodHorario = {func("Horario")}", True, Nothing)
                 If Not rsHor.EOF Then
 
-                    x.evtAdmissao.vinculo.infoContrato.horContratual = New ev2.eSocialEvtAdmissaoVinculoInfoContratoHorContratual
+                    x.evtAdmissao.vinculo.infoContrato.horContratual = New S2200.eSocialEvtAdmissaoVinculoInfoContratoHorContratual
 
                     If CDec(func("HorasSemana")) > 0 Then
                         x.evtAdmissao.vinculo.infoContrato.horContratual.qtdHrsSem = ConvDec(CDec(func("HorasSemana")), 2)
@@ -670,11 +669,11 @@ Namespace VersaoCompleta
 
                         Dim rsComp As IRecordset = MyApp.db.ExecuteDataSet(sql2, True, Nothing)
 
-                        x.evtAdmissao.vinculo.infoContrato.horContratual.horario = New List(Of ev2.THorario)
+                        x.evtAdmissao.vinculo.infoContrato.horContratual.horario = New List(Of S2200.THorario)
 
                         Do While Not rsComp.EOF
 
-                            Dim y As New ev2.THorario With {
+                            Dim y As New S2200.THorario With {
                                 .dia = CSByte(rsComp("NrDia")),
                                 .codHorContrat = CInt(rsComp("CodHorarioDia")).ToString
                             }
@@ -694,9 +693,9 @@ Namespace VersaoCompleta
             ' Union membership reuses the union CNPJ returned by ObterInfoSind.
             If CBool(func("Sindicalizado")) Then
 
-                x.evtAdmissao.vinculo.infoContrato.filiacaoSindical = New List(Of ev2.eSocialEvtAdmissaoVinculoInfoContratoFiliacaoSindical)
+                x.evtAdmissao.vinculo.infoContrato.filiacaoSindical = New List(Of S2200.eSocialEvtAdmissaoVinculoInfoContratoFiliacaoSindical)
 
-                Dim y As New ev2.eSocialEvtAdmissaoVinculoInfoContratoFiliacaoSindical With {
+                Dim y As New S2200.eSocialEvtAdmissaoVinculoInfoContratoFiliacaoSindical With {
                     .cnpjSindTrab = nrCnpjSind}
 
                 x.evtAdmissao.vinculo.infoContrato.filiacaoSindical.Add(y)
@@ -709,7 +708,7 @@ Namespace VersaoCompleta
 
                 Case 2, 3, 4
 
-                    x.evtAdmissao.vinculo.sucessaoVinc = New ev2.eSocialEvtAdmissaoVinculoSucessaoVinc With {
+                    x.evtAdmissao.vinculo.sucessaoVinc = New S2200.eSocialEvtAdmissaoVinculoSucessaoVinc With {
                         .tpInscAnt = tpInscAnt,
                         .cnpjEmpregAnt = cnpjEmpregAnt}
 
@@ -731,7 +730,7 @@ Namespace VersaoCompleta
             Dim dtIniAfastLancamento As Date
             Dim codMotAfast As String
 
-            If CInt(func("Atividade")) = 2 Then
+            If CInt(func("Atividade")) = Atividade.Afastado Then
 
                 If CDate(func("AfastamentoInicio")) < dtIni AndAlso
                    (Not DataHora.TemData(CDate(func("AfastamentoFim"))) OrElse CDate(func("AfastamentoFim")) >= dtIni) Then
@@ -762,7 +761,7 @@ Namespace VersaoCompleta
             ' empty start date from producing the group.
             If DataHora.TemData(dtIniAfastLancamento) Then
 
-                x.evtAdmissao.vinculo.afastamento = New ev2.eSocialEvtAdmissaoVinculoAfastamento With {
+                x.evtAdmissao.vinculo.afastamento = New S2200.eSocialEvtAdmissaoVinculoAfastamento With {
                     .dtIniAfast = dtIniAfastLancamento,
                     .codMotAfast = codMotAfast}
 
@@ -782,14 +781,14 @@ skipAfastMsoft:
                 'Cadastro não possui data do retorno quando foi dado upload
                 If Not DataHora.TemData(dtReint) Then
 
-                    x.evtAdmissao.vinculo.desligamento = New ev2.eSocialEvtAdmissaoVinculoDesligamento
+                    x.evtAdmissao.vinculo.desligamento = New S2200.eSocialEvtAdmissaoVinculoDesligamento
 
                     'Apagou o desligamento e reintegrou (acho que por engano) antes do início monitor em prod
                     'Rescisão está pendencia ainda, mas não houve reintegração após o início
                 ElseIf dtReint > mGuia.Empregador.DtInicioEsocialNaoPeriodicos And
                 dtDeslig < mGuia.Empregador.DtInicioEsocialNaoPeriodicos Then
 
-                    x.evtAdmissao.vinculo.desligamento = New ev2.eSocialEvtAdmissaoVinculoDesligamento
+                    x.evtAdmissao.vinculo.desligamento = New S2200.eSocialEvtAdmissaoVinculoDesligamento
 
                     If DataHora.TemData(dtDeslig) Then x.evtAdmissao.vinculo.desligamento.dtDeslig = dtDeslig
 
@@ -821,25 +820,25 @@ skipAfastMsoft:
                                 ConvDtPeriodo(Opções.DtAlteracao),
                                 Nothing, 0)
 
-            Dim x As New ev2a.eSocial With {
-                .evtAltCadastral = New ev2a.eSocialEvtAltCadastral With {
+            Dim x As New S2205.eSocial With {
+                .evtAltCadastral = New S2205.eSocialEvtAltCadastral With {
                     .Id = mGuia.DbEvento.IdEvento,
-                    .ideEvento = New ev2a.TIdeEveTrab With {
+                    .ideEvento = New S2205.TIdeEveTrab With {
                         .indRetif = 1,
                         .tpAmb = IdeEvento.Ambiente,
                         .procEmi = IdeEvento.ProcessoEmissao,
                         .verProc = IdeEvento.VersaoAplicativoEmissor
                     },
-                    .ideEmpregador = New ev2a.TEmpregador With {
+                    .ideEmpregador = New S2205.TEmpregador With {
                         .tpInsc = mGuia.Empregador.TipoInscricaoArquivo,
                         .nrInsc = mGuia.Empregador.NrInscricaoArquivo
                     },
-                    .ideTrabalhador = New ev2a.eSocialEvtAltCadastralIdeTrabalhador With {
+                    .ideTrabalhador = New S2205.eSocialEvtAltCadastralIdeTrabalhador With {
                         .cpfTrab = ConvStr(rsDoc("CPF"))
                     },
-                    .alteracao = New ev2a.eSocialEvtAltCadastralAlteracao With {
+                    .alteracao = New S2205.eSocialEvtAltCadastralAlteracao With {
                         .dtAlteracao = Opções.DtAlteracao,
-                        .dadosTrabalhador = New ev2a.eSocialEvtAltCadastralAlteracaoDadosTrabalhador With {
+                        .dadosTrabalhador = New S2205.eSocialEvtAltCadastralAlteracaoDadosTrabalhador With {
                             .nisTrab = FuncHelper.NisTrabalhador(func, rsDoc),
                             .nmTrab = ConvStr(func("Nome")),
                             .sexo = ConvSexo(CByte(func("Sexo"))),
@@ -855,7 +854,7 @@ skipAfastMsoft:
                 x.evtAltCadastral.alteracao.dadosTrabalhador.estCivSpecified = True
             End If
 
-            x.evtAltCadastral.alteracao.dadosTrabalhador.nascimento = New ev2a.eSocialEvtAltCadastralAlteracaoDadosTrabalhadorNascimento With {
+            x.evtAltCadastral.alteracao.dadosTrabalhador.nascimento = New S2205.eSocialEvtAltCadastralAlteracaoDadosTrabalhadorNascimento With {
                 .dtNascto = CDate(func("Nascimento"))
             }
 
@@ -888,12 +887,12 @@ skipAfastMsoft:
 
             If rgCtps Or rgRic Or rgRg Or rgRne Or rgOc Or rgCnh Then
 
-                x.evtAltCadastral.alteracao.dadosTrabalhador.documentos = New ev2a.eSocialEvtAltCadastralAlteracaoDadosTrabalhadorDocumentos
+                x.evtAltCadastral.alteracao.dadosTrabalhador.documentos = New S2205.eSocialEvtAltCadastralAlteracaoDadosTrabalhadorDocumentos
             End If
 
             If rgCtps Then
 
-                x.evtAltCadastral.alteracao.dadosTrabalhador.documentos.CTPS = New ev2a.TCtps With {
+                x.evtAltCadastral.alteracao.dadosTrabalhador.documentos.CTPS = New S2205.TCtps With {
                     .nrCtps = ConvStr(rsDoc("CartProf")),
                     .serieCtps = ConvStr(rsDoc("CartProfSerie")),
                     .ufCtps = ConvStr(rsDoc("CartProfUF"))
@@ -903,7 +902,7 @@ skipAfastMsoft:
 
             If rgRic Then
 
-                x.evtAltCadastral.alteracao.dadosTrabalhador.documentos.RIC = New ev2a.TRic With {
+                x.evtAltCadastral.alteracao.dadosTrabalhador.documentos.RIC = New S2205.TRic With {
                     .nrRic = ConvStr(rsDoc("RicNr")),
                     .orgaoEmissor = ConvStr(rsDoc("RicOrgaoEmissor"))
                 }
@@ -917,7 +916,7 @@ skipAfastMsoft:
 
             If rgRg Then
 
-                x.evtAltCadastral.alteracao.dadosTrabalhador.documentos.RG = New ev2a.TRg With {
+                x.evtAltCadastral.alteracao.dadosTrabalhador.documentos.RG = New S2205.TRg With {
                     .nrRg = ConvStr(rsDoc("RG")),
                     .orgaoEmissor = ConvStr(rsDoc("RGOrgaoExpedidor"))
                 }
@@ -930,7 +929,7 @@ skipAfastMsoft:
 
             If rgRne Then
 
-                x.evtAltCadastral.alteracao.dadosTrabalhador.documentos.RNE = New ev2a.TRne With {
+                x.evtAltCadastral.alteracao.dadosTrabalhador.documentos.RNE = New S2205.TRne With {
                     .nrRne = ConvStr(rsDoc("RneNr")),
                     .orgaoEmissor = ConvStr(rsDoc("RneOrgaoEmissor"))
                 }
@@ -944,7 +943,7 @@ skipAfastMsoft:
 
             If rgOc Then
 
-                x.evtAltCadastral.alteracao.dadosTrabalhador.documentos.OC = New ev2a.TOc With {
+                x.evtAltCadastral.alteracao.dadosTrabalhador.documentos.OC = New S2205.TOc With {
                     .nrOc = ConvStr(rsDoc("OcNr")),
                     .orgaoEmissor = ConvStr(rsDoc("OcOrgaoEmissor"))
                 }
@@ -963,7 +962,7 @@ skipAfastMsoft:
 
             If rgCnh Then
 
-                x.evtAltCadastral.alteracao.dadosTrabalhador.documentos.CNH = New ev2a.TCnh With {
+                x.evtAltCadastral.alteracao.dadosTrabalhador.documentos.CNH = New S2205.TCnh With {
                      .nrRegCnh = ConvStr(rsDoc("CNHNumero")),
                      .ufCnh = ConvStr(rsDoc("CNHUF")),
                      .dtValid = CDate(rsDoc("CNHVencimento")),
@@ -974,9 +973,9 @@ skipAfastMsoft:
 
             If Not rsEndFunc.EOF Then
 
-                x.evtAltCadastral.alteracao.dadosTrabalhador.endereco = New ev2a.eSocialEvtAltCadastralAlteracaoDadosTrabalhadorEndereco
+                x.evtAltCadastral.alteracao.dadosTrabalhador.endereco = New S2205.eSocialEvtAltCadastralAlteracaoDadosTrabalhadorEndereco
 
-                Dim n As New ev2a.TEnderecoBrasil
+                Dim n As New S2205.TEnderecoBrasil
 
                 x.evtAltCadastral.alteracao.dadosTrabalhador.endereco.Item = n
                 n.tpLograd = ConvStr(rsEndFunc("TipoLogradouro"))
@@ -992,7 +991,7 @@ skipAfastMsoft:
 
             If Not FuncHelper.PaisBrasil(x.evtAltCadastral.alteracao.dadosTrabalhador.nascimento.paisNac) Then
 
-                x.evtAltCadastral.alteracao.dadosTrabalhador.trabEstrangeiro = New ev2a.TTrabEstrang With {
+                x.evtAltCadastral.alteracao.dadosTrabalhador.trabEstrangeiro = New S2205.TTrabEstrang With {
                     .classTrabEstrang = CSByte(rsDoc("EstrangeiroClassif"))}
 
                 If x.evtAltCadastral.alteracao.dadosTrabalhador.trabEstrangeiro.classTrabEstrang <> 6 Then
@@ -1010,7 +1009,7 @@ skipAfastMsoft:
             Dim deficiencia = CShort(rsDoc("Deficiencia"))
             If deficiencia > 0 Then
 
-                x.evtAltCadastral.alteracao.dadosTrabalhador.infoDeficiencia = New ev2a.eSocialEvtAltCadastralAlteracaoDadosTrabalhadorInfoDeficiencia With {
+                x.evtAltCadastral.alteracao.dadosTrabalhador.infoDeficiencia = New S2205.eSocialEvtAltCadastralAlteracaoDadosTrabalhadorInfoDeficiencia With {
                     .defFisica = ConvBool(deficiencia = 1),
                     .defVisual = ConvBool(deficiencia = 3),
                     .defAuditiva = ConvBool(deficiencia = 2),
@@ -1022,12 +1021,12 @@ skipAfastMsoft:
             End If
 
             If Not rsDep.EOF Then
-                x.evtAltCadastral.alteracao.dadosTrabalhador.dependente = New List(Of ev2a.TDependente)(rsDep.RecordCount)
+                x.evtAltCadastral.alteracao.dadosTrabalhador.dependente = New List(Of S2205.TDependente)(rsDep.RecordCount)
             End If
 
             Do While Not rsDep.EOF
 
-                Dim nv2 As New ev2a.TDependente With {
+                Dim nv2 As New S2205.TDependente With {
                     .tpDep = FuncHelper.ConvTipoDependente(CByte(rsDep("Tipo"))),
                     .nmDep = ConvStr(rsDep("Nome")),
                     .dtNascto = CDate(rsDep("Nascimento")),
@@ -1048,7 +1047,7 @@ skipAfastMsoft:
 
             If hasFone Or hasCelular Or hasEmail Then
 
-                x.evtAltCadastral.alteracao.dadosTrabalhador.contato = New ev2a.TContato
+                x.evtAltCadastral.alteracao.dadosTrabalhador.contato = New S2205.TContato
 
                 If hasFone Then x.evtAltCadastral.alteracao.dadosTrabalhador.contato.fonePrinc = Telefone(CStr(rsEnd("DddTelefone")), CStr(rsEnd("Telefone")))
                 If hasCelular Then x.evtAltCadastral.alteracao.dadosTrabalhador.contato.foneAlternat = Telefone(CStr(rsEnd("DddCelular")), CStr(rsEnd("Celular")))
@@ -1103,25 +1102,25 @@ skipAfastMsoft:
                                 ConvDtPeriodo(dtIniEsocialEvento),
                                 Nothing, 0)
 
-            Dim x = New ev2b.eSocial With {
-                .evtAltContratual = New ev2b.eSocialEvtAltContratual With {
+            Dim x = New S2206.eSocial With {
+                .evtAltContratual = New S2206.eSocialEvtAltContratual With {
                     .Id = mGuia.DbEvento.IdEvento,
-                    .ideEvento = New ev2b.TIdeEveTrab With {
+                    .ideEvento = New S2206.TIdeEveTrab With {
                         .indRetif = 1,
                         .tpAmb = IdeEvento.Ambiente,
                         .procEmi = IdeEvento.ProcessoEmissao,
                         .verProc = IdeEvento.VersaoAplicativoEmissor
                     },
-                    .ideEmpregador = New ev2b.TEmpregador With {
+                    .ideEmpregador = New S2206.TEmpregador With {
                         .tpInsc = mGuia.Empregador.TipoInscricaoArquivo,
                         .nrInsc = mGuia.Empregador.NrInscricaoArquivo
                     },
-                    .ideVinculo = New ev2b.TIdeVinculoNisObrig With {
+                    .ideVinculo = New S2206.TIdeVinculoNisObrig With {
                         .cpfTrab = ConvStr(rsDoc("CPF")),
                         .nisTrab = FuncHelper.NisTrabalhador(func, rsDoc),
                         .matricula = FuncHelper.MatriculaTrabalhador(func)
                     },
-                    .altContratual = New ev2b.eSocialEvtAltContratualAltContratual With {
+                    .altContratual = New S2206.eSocialEvtAltContratualAltContratual With {
                         .dtAlteracao = dtIniEsocialEvento
                     }
                 }
@@ -1143,33 +1142,33 @@ skipAfastMsoft:
                 End If
             End If
 
-            x.evtAltContratual.altContratual.vinculo = New ev2b.eSocialEvtAltContratualAltContratualVinculo With {
+            x.evtAltContratual.altContratual.vinculo = New S2206.eSocialEvtAltContratualAltContratualVinculo With {
                 .tpRegPrev = 1
             }
 
-            x.evtAltContratual.altContratual.infoRegimeTrab = New ev2b.eSocialEvtAltContratualAltContratualInfoRegimeTrab
-            x.evtAltContratual.altContratual.infoRegimeTrab.infoCeletista = New ev2b.eSocialEvtAltContratualAltContratualInfoRegimeTrabInfoCeletista
+            x.evtAltContratual.altContratual.infoRegimeTrab = New S2206.eSocialEvtAltContratualAltContratualInfoRegimeTrab
+            x.evtAltContratual.altContratual.infoRegimeTrab.infoCeletista = New S2206.eSocialEvtAltContratualAltContratualInfoRegimeTrabInfoCeletista
 
             With x.evtAltContratual.altContratual.infoRegimeTrab.infoCeletista
                 .tpRegJor = CSByte(func("RegimeJornada"))
                 .natAtividade = FuncHelper.ConvNaturezaAtividade(CStr(func("Vinculo")))
                 If mesDissidio > 0 Then
-                    .dtBase = CSByte(String.Format("{0:00}", mesDissidio))
+                    .dtBase = mesDissidio
                     .dtBaseSpecified = True
                 End If
                 .cnpjSindCategProf = nrCnpjSind
             End With
 
-            x.evtAltContratual.altContratual.infoContrato = New ev2b.eSocialEvtAltContratualAltContratualInfoContrato With {
+            x.evtAltContratual.altContratual.infoContrato = New S2206.eSocialEvtAltContratualAltContratualInfoContrato With {
                 .codCargo = CInt(func("CodCargo")).ToString,
                 .codCateg = FuncHelper.CodCategArquivo(func("CategTrabalhadorEsocial")),
-                .remuneracao = New ev2b.TRemun With {
+                .remuneracao = New S2206.TRemun With {
                      .vrSalFx = ConvDec(salario, 2),
                      .undSalFixo = FuncHelper.UnidadeSalarioFixo(CShort(func("TipoSalario")))}
             }
 
             With x.evtAltContratual.altContratual.infoContrato
-                .duracao = New ev2b.eSocialEvtAltContratualAltContratualInfoContratoDuracao
+                .duracao = New S2206.eSocialEvtAltContratualAltContratualInfoContratoDuracao
                 Dim tpContrat As SByte
                 Dim dtTerm As Date
                 ' Unlike the admission, the duration is evaluated against the event date, and no
@@ -1185,12 +1184,12 @@ skipAfastMsoft:
             End With
 
             With x.evtAltContratual.altContratual.infoContrato
-                .localTrabalho = New ev2b.eSocialEvtAltContratualAltContratualInfoContratoLocalTrabalho
+                .localTrabalho = New S2206.eSocialEvtAltContratualAltContratualInfoContratoLocalTrabalho
                 Select Case CShort(func("CategTrabalhadorEsocial"))
                     Case 104, 106
                         Dim rsLocTrab As IRecordset = MyApp.db.ExecuteDataSet($"SELECT * FROM Enderecos WHERE EnderecoID = {rsEmp("EnderecoID")}", True, Nothing)
                         If Not rsLocTrab.EOF Then
-                            .localTrabalho.localTrabDom = New ev2b.TEnderecoBrasil
+                            .localTrabalho.localTrabDom = New S2206.TEnderecoBrasil
                             .localTrabalho.localTrabDom.tpLograd = ConvStr(rsLocTrab("TipoLogradouro"))
                             .localTrabalho.localTrabDom.dscLograd = ConvStr(rsLocTrab("Logradouro"))
                             .localTrabalho.localTrabDom.nrLograd = FuncHelper.NumeroLogradouro(CStr(rsLocTrab("PosicaoDeterminante")))
@@ -1202,7 +1201,7 @@ skipAfastMsoft:
 
                         End If
                     Case Else
-                        .localTrabalho.localTrabGeral = New ev2b.TLocalTrab
+                        .localTrabalho.localTrabGeral = New S2206.TLocalTrab
                         .localTrabalho.localTrabGeral.tpInsc = CSByte(rsEmp("TpInscEstab"))
                         .localTrabalho.localTrabGeral.nrInsc = FiltrarNumeros(CStr(rsEmp("NrInscEstab")))
                 End Select
@@ -1215,7 +1214,7 @@ skipAfastMsoft:
                 Dim rsHor As IRecordset = MyApp.db.ExecuteDataSet($"SELECT * FROM Horarios WHERE CodHorario = {func("Horario")}", True, Nothing)
                 If Not rsHor.EOF Then
 
-                    x.evtAltContratual.altContratual.infoContrato.horContratual = New ev2b.eSocialEvtAltContratualAltContratualInfoContratoHorContratual
+                    x.evtAltContratual.altContratual.infoContrato.horContratual = New S2206.eSocialEvtAltContratualAltContratualInfoContratoHorContratual
 
                     If CDec(func("HorasSemana")) > 0 Then
                         x.evtAltContratual.altContratual.infoContrato.horContratual.qtdHrsSem = ConvDec(CDec(func("HorasSemana")), 2)
@@ -1259,10 +1258,10 @@ skipAfastMsoft:
 
                         Dim rsComp As IRecordset = MyApp.db.ExecuteDataSet(sql2, True, Nothing)
 
-                        x.evtAltContratual.altContratual.infoContrato.horContratual.horario = New List(Of ev2b.THorario)
+                        x.evtAltContratual.altContratual.infoContrato.horContratual.horario = New List(Of S2206.THorario)
 
                         Do While Not rsComp.EOF
-                            Dim y As New ev2b.THorario With {
+                            Dim y As New S2206.THorario With {
                                 .dia = CSByte(rsComp("NrDia")),
                                 .codHorContrat = CInt(rsComp("CodHorarioDia")).ToString
                             }
@@ -1277,9 +1276,9 @@ skipAfastMsoft:
 
             If CBool(func("Sindicalizado")) Then
 
-                x.evtAltContratual.altContratual.infoContrato.filiacaoSindical = New List(Of ev2b.eSocialEvtAltContratualAltContratualInfoContratoFiliacaoSindical)
+                x.evtAltContratual.altContratual.infoContrato.filiacaoSindical = New List(Of S2206.eSocialEvtAltContratualAltContratualInfoContratoFiliacaoSindical)
 
-                Dim y As New ev2b.eSocialEvtAltContratualAltContratualInfoContratoFiliacaoSindical With {
+                Dim y As New S2206.eSocialEvtAltContratualAltContratualInfoContratoFiliacaoSindical With {
                     .cnpjSindTrab = nrCnpjSind
                 }
 
@@ -1289,9 +1288,9 @@ skipAfastMsoft:
 
             If covidOcorreuThisAltSalarial Then
 
-                x.evtAltContratual.altContratual.infoContrato.observacoes = New List(Of ev2b.eSocialEvtAltContratualAltContratualInfoContratoObservacoes)
+                x.evtAltContratual.altContratual.infoContrato.observacoes = New List(Of S2206.eSocialEvtAltContratualAltContratualInfoContratoObservacoes)
 
-                Dim z As New ev2b.eSocialEvtAltContratualAltContratualInfoContratoObservacoes With {
+                Dim z As New S2206.eSocialEvtAltContratualAltContratualInfoContratoObservacoes With {
                     .observacao = obsCovid
                 }
 
@@ -1371,20 +1370,20 @@ skipAfastMsoft:
                                 ConvDtPeriodo(dtIniEsocialEvento),
                                 Nothing, 0)
 
-            Dim x = New ev2c.eSocial With {
-                .evtTSVInicio = New ev2c.eSocialEvtTSVInicio With {
+            Dim x = New S2300.eSocial With {
+                .evtTSVInicio = New S2300.eSocialEvtTSVInicio With {
                     .Id = mGuia.DbEvento.IdEvento,
-                    .ideEvento = New ev2c.TIdeEveTrab With {
+                    .ideEvento = New S2300.TIdeEveTrab With {
                         .indRetif = 1,
                         .tpAmb = IdeEvento.Ambiente,
                         .procEmi = IdeEvento.ProcessoEmissao,
                         .verProc = IdeEvento.VersaoAplicativoEmissor
                     },
-                    .ideEmpregador = New ev2c.TEmpregador With {
+                    .ideEmpregador = New S2300.TEmpregador With {
                         .tpInsc = mGuia.Empregador.TipoInscricaoArquivo,
                         .nrInsc = mGuia.Empregador.NrInscricaoArquivo
                     },
-                    .trabalhador = New ev2c.eSocialEvtTSVInicioTrabalhador With {
+                    .trabalhador = New S2300.eSocialEvtTSVInicioTrabalhador With {
                         .cpfTrab = ConvStr(rsDoc("CPF")),
                         .nisTrab = FuncHelper.NisTrabalhador(func, rsDoc),
                         .nmTrab = ConvStr(func("Nome")),
@@ -1408,7 +1407,7 @@ skipAfastMsoft:
                 nacionalidade = MyApp.ListasFixas.RetornarPaisEsocial(CStr(func("Nacionalidade")))
             End If
 
-            x.evtTSVInicio.trabalhador.nascimento = New ev2c.eSocialEvtTSVInicioTrabalhadorNascimento With {
+            x.evtTSVInicio.trabalhador.nascimento = New S2300.eSocialEvtTSVInicioTrabalhadorNascimento With {
                 .dtNascto = CDate(func("Nascimento"))
             }
 
@@ -1433,12 +1432,12 @@ skipAfastMsoft:
 
             If rgCtps Or rgRic Or rgRg Or rgRne Or rgOc Or rgCnh Then
 
-                x.evtTSVInicio.trabalhador.documentos = New ev2c.eSocialEvtTSVInicioTrabalhadorDocumentos
+                x.evtTSVInicio.trabalhador.documentos = New S2300.eSocialEvtTSVInicioTrabalhadorDocumentos
             End If
 
             If rgCtps Then
 
-                x.evtTSVInicio.trabalhador.documentos.CTPS = New ev2c.TCtps With {
+                x.evtTSVInicio.trabalhador.documentos.CTPS = New S2300.TCtps With {
                     .nrCtps = ConvStr(rsDoc("CartProf")),
                     .serieCtps = ConvStr(rsDoc("CartProfSerie")),
                     .ufCtps = ConvStr(rsDoc("CartProfUF"))
@@ -1448,7 +1447,7 @@ skipAfastMsoft:
 
             If rgRic Then
 
-                x.evtTSVInicio.trabalhador.documentos.RIC = New ev2c.TRic With {
+                x.evtTSVInicio.trabalhador.documentos.RIC = New S2300.TRic With {
                     .nrRic = ConvStr(rsDoc("RicNr")),
                     .orgaoEmissor = ConvStr(rsDoc("RicOrgaoEmissor"))
                 }
@@ -1462,7 +1461,7 @@ skipAfastMsoft:
 
             If rgRg Then
 
-                x.evtTSVInicio.trabalhador.documentos.RG = New ev2c.TRg With {
+                x.evtTSVInicio.trabalhador.documentos.RG = New S2300.TRg With {
                     .nrRg = ConvStr(rsDoc("RG")),
                     .orgaoEmissor = ConvStr(rsDoc("RGOrgaoExpedidor"))
                 }
@@ -1475,7 +1474,7 @@ skipAfastMsoft:
 
             If rgRne Then
 
-                x.evtTSVInicio.trabalhador.documentos.RNE = New ev2c.TRne With {
+                x.evtTSVInicio.trabalhador.documentos.RNE = New S2300.TRne With {
                     .nrRne = ConvStr(rsDoc("RneNr")),
                     .orgaoEmissor = ConvStr(rsDoc("RneOrgaoEmissor"))
                 }
@@ -1489,7 +1488,7 @@ skipAfastMsoft:
 
             If rgOc Then
 
-                x.evtTSVInicio.trabalhador.documentos.OC = New ev2c.TOc With {
+                x.evtTSVInicio.trabalhador.documentos.OC = New S2300.TOc With {
                     .nrOc = ConvStr(rsDoc("OcNr")),
                     .orgaoEmissor = ConvStr(rsDoc("OcOrgaoEmissor"))
                 }
@@ -1508,7 +1507,7 @@ skipAfastMsoft:
 
             If rgCnh Then
 
-                x.evtTSVInicio.trabalhador.documentos.CNH = New ev2c.TCnh With {
+                x.evtTSVInicio.trabalhador.documentos.CNH = New S2300.TCnh With {
                      .nrRegCnh = ConvStr(rsDoc("CNHNumero")),
                      .ufCnh = ConvStr(rsDoc("CNHUF")),
                      .dtValid = CDate(rsDoc("CNHVencimento")),
@@ -1519,9 +1518,9 @@ skipAfastMsoft:
 
             If Not rsEndFunc.EOF Then
 
-                x.evtTSVInicio.trabalhador.endereco = New ev2c.eSocialEvtTSVInicioTrabalhadorEndereco
+                x.evtTSVInicio.trabalhador.endereco = New S2300.eSocialEvtTSVInicioTrabalhadorEndereco
 
-                Dim n As New ev2c.TEnderecoBrasil
+                Dim n As New S2300.TEnderecoBrasil
 
                 x.evtTSVInicio.trabalhador.endereco.Item = n
                 n.tpLograd = ConvStr(rsEndFunc("TipoLogradouro"))
@@ -1542,7 +1541,7 @@ skipAfastMsoft:
 
             If Not FuncHelper.PaisBrasil(x.evtTSVInicio.trabalhador.nascimento.paisNac) Then
 
-                x.evtTSVInicio.trabalhador.trabEstrangeiro = New ev2c.TTrabEstrang With {
+                x.evtTSVInicio.trabalhador.trabEstrangeiro = New S2300.TTrabEstrang With {
                     .classTrabEstrang = CSByte(rsDoc("EstrangeiroClassif"))}
 
                 If x.evtTSVInicio.trabalhador.trabEstrangeiro.classTrabEstrang <> 6 Then
@@ -1561,7 +1560,7 @@ skipAfastMsoft:
             ' Same mapping as the admission, but without infoCota.
             If deficiencia > 0 Then
 
-                x.evtTSVInicio.trabalhador.infoDeficiencia = New ev2c.eSocialEvtTSVInicioTrabalhadorInfoDeficiencia With {
+                x.evtTSVInicio.trabalhador.infoDeficiencia = New S2300.eSocialEvtTSVInicioTrabalhadorInfoDeficiencia With {
                     .defFisica = ConvBool(deficiencia = 1),
                     .defVisual = ConvBool(deficiencia = 3),
                     .defAuditiva = ConvBool(deficiencia = 2),
@@ -1572,12 +1571,12 @@ skipAfastMsoft:
             End If
 
             If Not rsDep.EOF Then
-                x.evtTSVInicio.trabalhador.dependente = New List(Of ev2c.TDependente)(rsDep.RecordCount)
+                x.evtTSVInicio.trabalhador.dependente = New List(Of S2300.TDependente)(rsDep.RecordCount)
             End If
 
             Do While Not rsDep.EOF
 
-                Dim nv2 As New ev2c.TDependente With {
+                Dim nv2 As New S2300.TDependente With {
                     .tpDep = FuncHelper.ConvTipoDependente(CByte(rsDep("Tipo"))),
                     .nmDep = ConvStr(rsDep("Nome")),
                     .dtNascto = CDate(rsDep("Nascimento")),
@@ -1598,7 +1597,7 @@ skipAfastMsoft:
 
             If hasFone Or hasCelular Or hasEmail Then
 
-                x.evtTSVInicio.trabalhador.contato = New ev2c.TContato
+                x.evtTSVInicio.trabalhador.contato = New S2300.TContato
 
                 If hasFone Then x.evtTSVInicio.trabalhador.contato.fonePrinc = Telefone(CStr(rsEnd("DddTelefone")), CStr(rsEnd("Telefone")))
                 If hasCelular Then x.evtTSVInicio.trabalhador.contato.foneAlternat = Telefone(CStr(rsEnd("DddCelular")), CStr(rsEnd("Celular")))
@@ -1606,7 +1605,7 @@ skipAfastMsoft:
 
             End If
 
-            x.evtTSVInicio.infoTSVInicio = New ev2c.eSocialEvtTSVInicioInfoTSVInicio With {
+            x.evtTSVInicio.infoTSVInicio = New S2300.eSocialEvtTSVInicioInfoTSVInicio With {
                 .cadIni = ConvBool(admPrelimAntesInicio),
                 .codCateg = FuncHelper.CodCategArquivo(func("CategTrabalhadorEsocial")),
                 .dtInicio = CDate(func("Admissao"))
@@ -1648,17 +1647,17 @@ skipAfastMsoft:
                 ' infoComplementares must exist before any child is set, and each child below
                 ' checks the same flag that created it.
                 If infoCargo Or infoSalario Or infoFgts Or infoEstagiario Then
-                    .infoTSVInicio.infoComplementares = New ev2c.eSocialEvtTSVInicioInfoTSVInicioInfoComplementares
+                    .infoTSVInicio.infoComplementares = New S2300.eSocialEvtTSVInicioInfoTSVInicioInfoComplementares
                 End If
 
                 If infoCargo Then
-                    .infoTSVInicio.infoComplementares.cargoFuncao = New ev2c.eSocialEvtTSVInicioInfoTSVInicioInfoComplementaresCargoFuncao With {
+                    .infoTSVInicio.infoComplementares.cargoFuncao = New S2300.eSocialEvtTSVInicioInfoTSVInicioInfoComplementaresCargoFuncao With {
                         .codCargo = CInt(func("CodCargo")).ToString
                     }
                 End If
 
                 If infoSalario Then
-                    .infoTSVInicio.infoComplementares.remuneracao = New ev2c.TRemun With {
+                    .infoTSVInicio.infoComplementares.remuneracao = New S2300.TRemun With {
                         .vrSalFx = ConvDec(salario, 2),
                         .undSalFixo = FuncHelper.UnidadeSalarioFixo(CShort(func("TipoSalario")))}
                 End If
@@ -1667,8 +1666,8 @@ skipAfastMsoft:
 
                     Dim opcaoFgts As Boolean = CBool(func("OpcaoFGTS"))
 
-                    .infoTSVInicio.infoComplementares.fgts = New ev2c.eSocialEvtTSVInicioInfoTSVInicioInfoComplementaresFgts With {
-                        .opcFGTS = CSByte(CStr(If(opcaoFgts, 1, 2)))
+                    .infoTSVInicio.infoComplementares.fgts = New S2300.eSocialEvtTSVInicioInfoTSVInicioInfoComplementaresFgts With {
+                        .opcFGTS = CSByte(If(opcaoFgts, 1, 2))
                     }
 
                     If opcaoFgts = True Then
@@ -1692,7 +1691,7 @@ skipAfastMsoft:
                             ' vlrBolsaSpecified reads the vlrBolsa assigned earlier in the same
                             ' initializer, so a zero grant omits the value. That member order must
                             ' be kept.
-                            .infoEstagiario = New ev2c.eSocialEvtTSVInicioInfoTSVInicioInfoComplementaresInfoEstagiario With {
+                            .infoEstagiario = New S2300.eSocialEvtTSVInicioInfoTSVInicioInfoComplementaresInfoEstagiario With {
                                 .natEstagio = ConvStr(rsEstag("NatEstagio")),
                                 .nivEstagio = CSByte(rsEstag("NivEstagio")),
                                 .areaAtuacao = ConvStr(rsEstag("AreaAtuacao")),
@@ -1700,7 +1699,7 @@ skipAfastMsoft:
                                 .vlrBolsa = ConvDec(CDec(rsEstag("VlrBolsa")), 2),
                                 .vlrBolsaSpecified = (.vlrBolsa > 0),
                                 .dtPrevTerm = CDate(rsEstag("DtPrevTermino")),
-                                .instEnsino = New ev2c.eSocialEvtTSVInicioInfoTSVInicioInfoComplementaresInfoEstagiarioInstEnsino With {
+                                .instEnsino = New S2300.eSocialEvtTSVInicioInfoTSVInicioInfoComplementaresInfoEstagiarioInstEnsino With {
                                     .cnpjInstEnsino = ConvStr(rsEstag("CnpjInstEnsino")),
                                     .nmRazao = ConvStr(rsEstag("NomeInstEnsino"))
                                 }
@@ -1725,7 +1724,7 @@ skipAfastMsoft:
                             ' CNPJ or CPF is filled.
                             If Not String.IsNullOrEmpty(CStr(rsEstag("CnpjAgntInteg"))) Then
 
-                                .infoEstagiario.ageIntegracao = New ev2c.eSocialEvtTSVInicioInfoTSVInicioInfoComplementaresInfoEstagiarioAgeIntegracao With {
+                                .infoEstagiario.ageIntegracao = New S2300.eSocialEvtTSVInicioInfoTSVInicioInfoComplementaresInfoEstagiarioAgeIntegracao With {
                                     .cnpjAgntInteg = ConvStr(rsEstag("CnpjAgntInteg")),
                                     .nmRazao = ConvStr(rsEstag("NomeAgntInteg"))
                                 }
@@ -1745,7 +1744,7 @@ skipAfastMsoft:
                             End If
 
                             If Not String.IsNullOrEmpty(CStr(rsEstag("CpfSupervisor"))) Then
-                                .infoEstagiario.supervisorEstagio = New ev2c.eSocialEvtTSVInicioInfoTSVInicioInfoComplementaresInfoEstagiarioSupervisorEstagio With {
+                                .infoEstagiario.supervisorEstagio = New S2300.eSocialEvtTSVInicioInfoTSVInicioInfoComplementaresInfoEstagiarioSupervisorEstagio With {
                                     .cpfSupervisor = ConvStr(rsEstag("CpfSupervisor")),
                                     .nmSuperv = ConvStr(rsEstag("NomeSupervisor"))
                                 }
@@ -1791,25 +1790,25 @@ skipAfastMsoft:
                                 ConvDtPeriodo(Opções.DtAlteracao),
                                 Nothing, 0)
 
-            Dim x = New ev2d.eSocial With {
-                .evtTSVAltContr = New ev2d.eSocialEvtTSVAltContr With {
+            Dim x = New S2306.eSocial With {
+                .evtTSVAltContr = New S2306.eSocialEvtTSVAltContr With {
                     .Id = mGuia.DbEvento.IdEvento,
-                    .ideEvento = New ev2d.TIdeEveTrab With {
+                    .ideEvento = New S2306.TIdeEveTrab With {
                         .indRetif = 1,
                         .tpAmb = IdeEvento.Ambiente,
                         .procEmi = IdeEvento.ProcessoEmissao,
                         .verProc = IdeEvento.VersaoAplicativoEmissor
                     },
-                    .ideEmpregador = New ev2d.TEmpregador With {
+                    .ideEmpregador = New S2306.TEmpregador With {
                         .tpInsc = mGuia.Empregador.TipoInscricaoArquivo,
                         .nrInsc = mGuia.Empregador.NrInscricaoArquivo
                     },
-                    .ideTrabSemVinculo = New ev2d.eSocialEvtTSVAltContrIdeTrabSemVinculo With {
+                    .ideTrabSemVinculo = New S2306.eSocialEvtTSVAltContrIdeTrabSemVinculo With {
                         .cpfTrab = ConvStr(rsDoc("CPF")),
                         .nisTrab = FuncHelper.NisTrabalhador(func, rsDoc),
                         .codCateg = FuncHelper.CodCategArquivo(func("CategTrabalhadorEsocial"))
                     },
-                    .infoTSVAlteracao = New ev2d.eSocialEvtTSVAltContrInfoTSVAlteracao With {
+                    .infoTSVAlteracao = New S2306.eSocialEvtTSVAltContrInfoTSVAlteracao With {
                         .dtAlteracao = Opções.DtAlteracao
                     }
                 }
@@ -1841,17 +1840,17 @@ skipAfastMsoft:
                 Dim infoEstagiario = (CInt(func("CategTrabalhadorEsocial")) = 901)
 
                 If infoCargo Or infoSalario Or infoEstagiario Then
-                    .infoTSVAlteracao.infoComplementares = New ev2d.eSocialEvtTSVAltContrInfoTSVAlteracaoInfoComplementares
+                    .infoTSVAlteracao.infoComplementares = New S2306.eSocialEvtTSVAltContrInfoTSVAlteracaoInfoComplementares
                 End If
 
                 If infoCargo Then
-                    .infoTSVAlteracao.infoComplementares.cargoFuncao = New ev2d.eSocialEvtTSVAltContrInfoTSVAlteracaoInfoComplementaresCargoFuncao With {
+                    .infoTSVAlteracao.infoComplementares.cargoFuncao = New S2306.eSocialEvtTSVAltContrInfoTSVAlteracaoInfoComplementaresCargoFuncao With {
                         .codCargo = CInt(func("CodCargo")).ToString
                     }
                 End If
 
                 If infoSalario Then
-                    .infoTSVAlteracao.infoComplementares.remuneracao = New ev2d.TRemun With {
+                    .infoTSVAlteracao.infoComplementares.remuneracao = New S2306.TRemun With {
                         .vrSalFx = ConvDec(salario, 2),
                         .undSalFixo = FuncHelper.UnidadeSalarioFixo(CShort(func("TipoSalario")))}
                 End If
@@ -1865,7 +1864,7 @@ skipAfastMsoft:
 
                         With .infoTSVAlteracao.infoComplementares
 
-                            .infoEstagiario = New ev2d.eSocialEvtTSVAltContrInfoTSVAlteracaoInfoComplementaresInfoEstagiario With {
+                            .infoEstagiario = New S2306.eSocialEvtTSVAltContrInfoTSVAlteracaoInfoComplementaresInfoEstagiario With {
                                 .natEstagio = ConvStr(rsEstag("NatEstagio")),
                                 .nivEstagio = CSByte(rsEstag("NivEstagio")),
                                 .areaAtuacao = ConvStr(rsEstag("AreaAtuacao")),
@@ -1873,7 +1872,7 @@ skipAfastMsoft:
                                 .vlrBolsa = ConvDec(CDec(rsEstag("VlrBolsa")), 2),
                                 .vlrBolsaSpecified = (.vlrBolsa > 0),
                                 .dtPrevTerm = CDate(rsEstag("DtPrevTermino")),
-                                .instEnsino = New ev2d.eSocialEvtTSVAltContrInfoTSVAlteracaoInfoComplementaresInfoEstagiarioInstEnsino With {
+                                .instEnsino = New S2306.eSocialEvtTSVAltContrInfoTSVAlteracaoInfoComplementaresInfoEstagiarioInstEnsino With {
                                     .cnpjInstEnsino = ConvStr(rsEstag("CnpjInstEnsino")),
                                     .nmRazao = ConvStr(rsEstag("NomeInstEnsino"))
                                 }
@@ -1894,7 +1893,7 @@ skipAfastMsoft:
 
                             If Not String.IsNullOrEmpty(CStr(rsEstag("CnpjAgntInteg"))) Then
 
-                                .infoEstagiario.ageIntegracao = New ev2d.eSocialEvtTSVAltContrInfoTSVAlteracaoInfoComplementaresInfoEstagiarioAgeIntegracao With {
+                                .infoEstagiario.ageIntegracao = New S2306.eSocialEvtTSVAltContrInfoTSVAlteracaoInfoComplementaresInfoEstagiarioAgeIntegracao With {
                                     .cnpjAgntInteg = ConvStr(rsEstag("CnpjAgntInteg")),
                                     .nmRazao = ConvStr(rsEstag("NomeAgntInteg"))
                                 }
@@ -1914,7 +1913,7 @@ skipAfastMsoft:
                             End If
 
                             If Not String.IsNullOrEmpty(CStr(rsEstag("CpfSupervisor"))) Then
-                                .infoEstagiario.supervisorEstagio = New ev2d.eSocialEvtTSVAltContrInfoTSVAlteracaoInfoComplementaresInfoEstagiarioSupervisorEstagio With {
+                                .infoEstagiario.supervisorEstagio = New S2306.eSocialEvtTSVAltContrInfoTSVAlteracaoInfoComplementaresInfoEstagiarioSupervisorEstagio With {
                                     .cpfSupervisor = ConvStr(rsEstag("CpfSupervisor")),
                                     .nmSuperv = ConvStr(rsEstag("NomeSupervisor"))
                                 }

@@ -190,14 +190,14 @@ Namespace VersaoSimplificada
             ' The trailing {0} is left unformatted on purpose, so each query below fills it with
             ' its own event-type list. Only events with a non-empty receipt number, in the same
             ' environment, company and period, count as sent.
-            Dim whereClause = "SELECT TOP 1 Id FROM EsocialMsgEventos" &
+            Dim sqlRecibosEnviados = "SELECT TOP 1 Id FROM EsocialMsgEventos" &
                              String.Format(" WHERE Ambiente = {0}", IdeEvento.Ambiente) &
                              String.Format(" AND CodEmpresa = {0}", mGuia.CodEmpresaRepresentante) &
                              String.Format(" AND Competencia = {0}", DbHelper.FormatDBString(PeriodoApur)) &
                              " AND Len(NrRecibo) > 0 AND TipoEvento IN ({0})"
 
             ' Remuneration is counted as sent if any 1200, 2299 or 2399 event has a receipt.
-            rst = MyApp.db.ExecuteScalar(String.Format(whereClause, "1200, 2299, 2399"))
+            rst = MyApp.db.ExecuteScalar(String.Format(sqlRecibosEnviados, "1200, 2299, 2399"))
             Dim EventosRemuneracaoEnviados As Boolean = rst IsNot Nothing
 
             Dim EventosPagtoEnviados As Boolean
@@ -206,12 +206,12 @@ Namespace VersaoSimplificada
             If item.RotinaAnual Then
                 EventosPagtoEnviados = False
             Else
-                rst = MyApp.db.ExecuteScalar(String.Format(whereClause, "1210"))
+                rst = MyApp.db.ExecuteScalar(String.Format(sqlRecibosEnviados, "1210"))
                 EventosPagtoEnviados = rst IsNot Nothing
             End If
 
             ' evtInfoComplPer reflects whether a 1280 for this period already has a receipt.
-            rst = MyApp.db.ExecuteScalar(String.Format(whereClause, "1280"))
+            rst = MyApp.db.ExecuteScalar(String.Format(sqlRecibosEnviados, "1280"))
             Dim CompInfoEnviadas As Boolean = rst IsNot Nothing
 
             ' OBS 1: não verifica o movimento da Contribuição Seg. Social Substituída, pois agora o Esocial deve validar apenas se 

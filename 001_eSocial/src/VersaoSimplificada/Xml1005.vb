@@ -123,48 +123,48 @@ Namespace VersaoSimplificada
       End If
 
       If item.TipoOperacao = XmlTipoOperacaoEvento.Inclusão Then
-        Dim itemAlteracao As New Welralix.Sped.Esocial.VersaoSimplificada.S1005.eSocialEvtTabEstabInfoEstabInclusao()
-        evt1005.evtTabEstab.infoEstab.Item = itemAlteracao
+        Dim itemInclusao As New Welralix.Sped.Esocial.VersaoSimplificada.S1005.eSocialEvtTabEstabInfoEstabInclusao()
+        evt1005.evtTabEstab.infoEstab.Item = itemInclusao
 
-        itemAlteracao.ideEstab = New Welralix.Sped.Esocial.VersaoSimplificada.S1005.T_ideEstab
-        itemAlteracao.ideEstab.tpInsc = TpInscEstab
-        itemAlteracao.ideEstab.nrInsc = NrInscEstab
-        itemAlteracao.ideEstab.iniValid = item.TabIniValid
+        itemInclusao.ideEstab = New Welralix.Sped.Esocial.VersaoSimplificada.S1005.T_ideEstab
+        itemInclusao.ideEstab.tpInsc = TpInscEstab
+        itemInclusao.ideEstab.nrInsc = NrInscEstab
+        itemInclusao.ideEstab.iniValid = item.TabIniValid
 
-        itemAlteracao.dadosEstab = New Welralix.Sped.Esocial.VersaoSimplificada.S1005.T_dadosEstab
-        itemAlteracao.dadosEstab.cnaePrep = ConvStr(rs.FieldVal("CnaePrep"))
+        itemInclusao.dadosEstab = New Welralix.Sped.Esocial.VersaoSimplificada.S1005.T_dadosEstab
+        itemInclusao.dadosEstab.cnaePrep = ConvStr(rs.FieldVal("CnaePrep"))
 
-        itemAlteracao.dadosEstab.aliqGilrat = New Welralix.Sped.Esocial.VersaoSimplificada.S1005.T_dadosEstabAliqGilrat
+        itemInclusao.dadosEstab.aliqGilrat = New Welralix.Sped.Esocial.VersaoSimplificada.S1005.T_dadosEstabAliqGilrat
         ' The rate passes through Single before CSByte, which rounds to the nearest even number:
         ' 1.5 becomes 2 and 2.5 also becomes 2.
-        itemAlteracao.dadosEstab.aliqGilrat.aliqRat = CSByte(CSng(rs.FieldVal("AliqRat")))
+        itemInclusao.dadosEstab.aliqGilrat.aliqRat = CSByte(CSng(rs.FieldVal("AliqRat")))
 
         ' On insert, FAP is sent only for employer inscription types other than 2, and only when
         ' the item asks for it. A zero FAP is left out of the XML.
         If mGuia.Empregador.TipoInscricaoArquivo <> 2 AndAlso item.Tab1005EnviarFap Then
-          itemAlteracao.dadosEstab.aliqGilrat.fap = ConvDec(CDec(CSng(rs.FieldVal("Fap"))), 4)
-          itemAlteracao.dadosEstab.aliqGilrat.fapSpecified = (itemAlteracao.dadosEstab.aliqGilrat.fap > 0)
+          itemInclusao.dadosEstab.aliqGilrat.fap = ConvDec(CDec(CSng(rs.FieldVal("Fap"))), 4)
+          itemInclusao.dadosEstab.aliqGilrat.fapSpecified = (itemInclusao.dadosEstab.aliqGilrat.fap > 0)
         End If
 
         ' CAEPF data goes only with inscription type 3.
-        If itemAlteracao.ideEstab.tpInsc = 3 Then
-          itemAlteracao.dadosEstab.infoCaepf = New Welralix.Sped.Esocial.VersaoSimplificada.S1005.T_dadosEstabInfoCaepf
-          itemAlteracao.dadosEstab.infoCaepf.tpCaepf = CSByte(rs.FieldVal("TipoCaepf"))
+        If itemInclusao.ideEstab.tpInsc = 3 Then
+          itemInclusao.dadosEstab.infoCaepf = New Welralix.Sped.Esocial.VersaoSimplificada.S1005.T_dadosEstabInfoCaepf
+          itemInclusao.dadosEstab.infoCaepf.tpCaepf = CSByte(rs.FieldVal("TipoCaepf"))
         End If
 
         ' Construction-site data goes only for a construction company with inscription type 4.
         ' TipoDesoneracao 0 gives indSubstPatrObra 2, and any other value gives 1.
         If CByte(rs.FieldVal("TipoConstrutora")) = 1 AndAlso TpInscEstab = 4 Then
-          itemAlteracao.dadosEstab.infoObra = New Welralix.Sped.Esocial.VersaoSimplificada.S1005.T_dadosEstabInfoObra
+          itemInclusao.dadosEstab.infoObra = New Welralix.Sped.Esocial.VersaoSimplificada.S1005.T_dadosEstabInfoObra
           If CInt(rs.FieldVal("TipoDesoneracao")) = 0 Then
-            itemAlteracao.dadosEstab.infoObra.indSubstPatrObra = 2
+            itemInclusao.dadosEstab.infoObra.indSubstPatrObra = 2
           Else
-            itemAlteracao.dadosEstab.infoObra.indSubstPatrObra = 1
+            itemInclusao.dadosEstab.infoObra.indSubstPatrObra = 1
           End If
         End If
 
         ' infoTrab is attached empty, and nothing here fills it.
-        itemAlteracao.dadosEstab.infoTrab = New Welralix.Sped.Esocial.VersaoSimplificada.S1005.T_dadosEstabInfoTrab
+        itemInclusao.dadosEstab.infoTrab = New Welralix.Sped.Esocial.VersaoSimplificada.S1005.T_dadosEstabInfoTrab
 
       ElseIf item.TipoOperacao = XmlTipoOperacaoEvento.Alteração Then
         ' A change carries the same data as an insert, except for the FAP rule.

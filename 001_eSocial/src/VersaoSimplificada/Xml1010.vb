@@ -104,22 +104,22 @@ Namespace VersaoSimplificada
 
       ' Insert and change fill identical fields. Keep both branches in step.
       If item.TipoOperacao = XmlTipoOperacaoEvento.Inclusão Then
-        Dim itemAlteracao As New Welralix.Sped.Esocial.VersaoSimplificada.S1010.eSocialEvtTabRubricaInfoRubricaInclusao()
-        evt1010.evtTabRubrica.infoRubrica.Item = itemAlteracao
+        Dim itemInclusao As New Welralix.Sped.Esocial.VersaoSimplificada.S1010.eSocialEvtTabRubricaInfoRubricaInclusao()
+        evt1010.evtTabRubrica.infoRubrica.Item = itemInclusao
 
-        itemAlteracao.ideRubrica = New Welralix.Sped.Esocial.VersaoSimplificada.S1010.T_ideRubrica
-        itemAlteracao.ideRubrica.codRubr = Rubrica
-        itemAlteracao.ideRubrica.ideTabRubr = ideTabRubr
-        itemAlteracao.ideRubrica.iniValid = item.TabIniValid
+        itemInclusao.ideRubrica = New Welralix.Sped.Esocial.VersaoSimplificada.S1010.T_ideRubrica
+        itemInclusao.ideRubrica.codRubr = Rubrica
+        itemInclusao.ideRubrica.ideTabRubr = ideTabRubr
+        itemInclusao.ideRubrica.iniValid = item.TabIniValid
 
-        itemAlteracao.dadosRubrica = New Welralix.Sped.Esocial.VersaoSimplificada.S1010.T_dadosRubrica
-        itemAlteracao.dadosRubrica.dscRubr = ConvStr(rs.FieldVal("Nome"))
-        itemAlteracao.dadosRubrica.natRubr = CodNatRubrica
-        itemAlteracao.dadosRubrica.tpRubr = TipoRubrica
-        itemAlteracao.dadosRubrica.codIncCP = CodIncidContribPrev
-        itemAlteracao.dadosRubrica.codIncIRRF = CodIncidIrRf
-        itemAlteracao.dadosRubrica.codIncFGTS = CodIncidFgts
-        itemAlteracao.dadosRubrica.codIncPisPasep = CodRubricaPisPasep
+        itemInclusao.dadosRubrica = New Welralix.Sped.Esocial.VersaoSimplificada.S1010.T_dadosRubrica
+        itemInclusao.dadosRubrica.dscRubr = ConvStr(rs.FieldVal("Nome"))
+        itemInclusao.dadosRubrica.natRubr = CodNatRubrica
+        itemInclusao.dadosRubrica.tpRubr = TipoRubrica
+        itemInclusao.dadosRubrica.codIncCP = CodIncidContribPrev
+        itemInclusao.dadosRubrica.codIncIRRF = CodIncidIrRf
+        itemInclusao.dadosRubrica.codIncFGTS = CodIncidFgts
+        itemInclusao.dadosRubrica.codIncPisPasep = CodRubricaPisPasep
 
       ElseIf item.TipoOperacao = XmlTipoOperacaoEvento.Alteração Then
         Dim itemAlteracao As New Welralix.Sped.Esocial.VersaoSimplificada.S1010.eSocialEvtTabRubricaInfoRubricaAlteracao()

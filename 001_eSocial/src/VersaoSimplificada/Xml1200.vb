@@ -6,7 +6,7 @@ Namespace VersaoSimplificada
 ''' <summary>
 ''' Builds one evtRemun per selected employee. All of the worker's links with the same employer go
 ''' into one event, with one demonstrative per payment type and link, and each event is added to the
-''' S100 batch.
+''' periodic-events batch.
 ''' </summary>
 Friend Class Xml1200
     Inherits XmlEventoBase
@@ -177,7 +177,7 @@ Friend Class Xml1200
     End Function
 
     Private Sub PagamentosEfetuados()
-        Dim anoMes As Date
+        Dim dtFerias As Date
         Dim tpFolha As TipoFolha
 
         If mindApuracao = FolhaHelper.IndApuracao.Anual Then
@@ -187,20 +187,20 @@ Friend Class Xml1200
         End If
 
         ' Esses afastamentos usam apenas a folha mensal, mesmo para rescisão
-        If CInt(mFunc.FieldVal("Atividade")) = 4 Then Pagamento(TipoFolha.RescisaoComplementar, mFuncF)
+        If CInt(mFunc.FieldVal("Atividade")) = Atividade.RescCompl Then Pagamento(TipoFolha.RescisaoComplementar, mFuncF)
 
         ' A partir da rotina 2063, o código |31| foi desmembrado em parcelas.
         For tpFolha = TipoFolha.Sal13Parcela1 To TipoFolha.Sal13Parcela6
             PagamentoHistorico(tpFolha)
         Next
 
-        ' anoMes starts as Nothing. PagamentoHistorico uses it as the month only when
+        ' dtFerias starts as Nothing. PagamentoHistorico uses it as the month only when
         ' DataHora.TemData accepts it, otherwise the current competence.
-        If FolhaHelper.FuncTemDemonstrativoFeriasNoMes(mFuncId, anoMes, #1/1/1900#) Then PagamentoHistorico(TipoFolha.Ferias, anoMes)
+        If FolhaHelper.FuncTemDemonstrativoFeriasNoMes(mFuncId, dtFerias, #1/1/1900#) Then PagamentoHistorico(TipoFolha.Ferias, dtFerias)
 
         ' A termination in the current month replaces the monthly payroll block with the
         ' rescission history.
-        If CInt(mFunc.FieldVal("Atividade")) = 3 AndAlso DataHora.AnoMes(mFunc.FieldVal("DataRescisao")) = MyApp.Competencia.AnoMes Then
+        If CInt(mFunc.FieldVal("Atividade")) = Atividade.Desligado AndAlso DataHora.AnoMes(mFunc.FieldVal("DataRescisao")) = MyApp.Competencia.AnoMes Then
             PagamentoHistorico(TipoFolha.Rescisao)
             Return
         End If
@@ -263,7 +263,7 @@ Friend Class Xml1200
             Case Else
                 ' For Atividade 4 every payment type except RescisaoComplementar stops here, so
                 ' those workers get only the complementary termination demonstrative.
-                If CInt(mFunc.FieldVal("Atividade")) = 4 Then
+                If CInt(mFunc.FieldVal("Atividade")) = Atividade.RescCompl Then
                     Return
                 End If
 
@@ -290,7 +290,7 @@ Friend Class Xml1200
                                   folha As IRecordset,
                                   Optional tabelaRubrica As TabRubrica = TabRubrica.Geral)
         Dim rsLcto As IRecordset = Nothing
-        Dim temVariosDepto As Boolean = False
+        Dim temLancamentosTomador As Boolean = False
         Dim rsLctoDepto As AdoNetRecordset
 
 
@@ -308,13 +308,13 @@ Friend Class Xml1200
 
             ' True even with a single department; it only means the tomador has entries this
             ' month.
-            temVariosDepto = (rsLcto.RecordCount > 0)
+            temLancamentosTomador = (rsLcto.RecordCount > 0)
 
         End If
 
         ' Sem tomadora ou sem lançamentos na tomadora, seguir como antes,
         ' gerando apenas um período infoPerApur com o código e lotação do FuncionarioGFIP.
-        If Not temVariosDepto Then
+        If Not temLancamentosTomador Then
             PagamentoDetalhesLotacao(dmDev, mFunc.FieldVal("CodDepto"), folha, tabelaRubrica)
 
 
@@ -406,7 +406,7 @@ Friend Class Xml1200
         ' so it is rewound before reading.
         If folha.RecordCount > 0 Then folha.MoveFirst()
 
-        Dim liberadoParaPagarProLabore As Boolean
+        Dim temBaseFgts As Boolean
 
         Do Until folha.EOF
 
@@ -425,7 +425,7 @@ Friend Class Xml1200
             ' RubricaDeveEntrar's FindFirst. That call must run first for each row, or these reads
             ' come from another rubric.
             If CShort(mEvtos.FieldVal("NatRubrica")) = 9219 Then
-                liberadoParaPagarProLabore = True
+                temBaseFgts = True
             End If
 
             ' In a dissídio month the rubrics configured in Opções.Dissidio.Meses stay out of the
@@ -548,12 +548,12 @@ Friend Class Xml1200
 
         If tpFolha = TipoFolha.Dissidio Then
             Dim sindicato As String = Nothing
-            Dim codConv As SByte
-            FuncHelper.ObterInfoSind(mFunc.FieldVal("Sindicato"), mFunc.FieldVal("Empresa"), sindicato, codConv)
+            Dim mesDissidio As SByte
+            FuncHelper.ObterInfoSind(mFunc.FieldVal("Sindicato"), mFunc.FieldVal("Empresa"), sindicato, mesDissidio)
             ' The union's month must be 1–12; otherwise no dissídio block is generated.
-            If codConv < 1 OrElse codConv > 12 Then Return
+            If mesDissidio < 1 OrElse mesDissidio > 12 Then Return
 
-            mesApurAcordo = New Date(MyApp.Competencia.Ano, codConv, 1)
+            mesApurAcordo = New Date(MyApp.Competencia.Ano, mesDissidio, 1)
 
         End If
 

@@ -44,7 +44,6 @@ Namespace VersaoSimplificada
         Protected Overrides Function GerarXml() As Boolean
 
             Dim item As ItemFiltro
-            Dim oK As Boolean
 
             If mGuia.Filtro.Count = 0 Then
                 mGuia.MsgRotinaCriacaoXml = "Nenhum funcionário para enviar."
@@ -53,8 +52,7 @@ Namespace VersaoSimplificada
 
             mGuia.CriarGerenciadorLote(GrupoEnvio.EventosPeriodicos)
             For Each item In mGuia.Filtro
-                oK = GerarRegistro(item)
-                If Not oK Then
+                If Not GerarRegistro(item) Then
                     Return False
                 End If
             Next
@@ -240,7 +238,7 @@ Namespace VersaoSimplificada
                 End If
             End If
 
-            Dim mesAnteriorAnterior, adtoJaLancadoMesAnterior As Boolean
+            Dim pagarFolhaMesAnterior, folhaComoRescisaoComplementar As Boolean
 
             ' Cash regime: the previous competence's payroll paid inside this competence is
             ' reported now. For example, last month's payroll paid on the 5th of this month goes
@@ -259,47 +257,47 @@ Namespace VersaoSimplificada
                 ' Eligibility after the previous competence means the employee had no previous
                 ' payroll to report.
                 If DataHora.AnoMes(dtAdmelegibilidadeLegada) > MyApp.CompetenciaAnterior.AnoMes Then
-                    mesAnteriorAnterior = False
+                    pagarFolhaMesAnterior = False
                 Else
-                    mesAnteriorAnterior = True
+                    pagarFolhaMesAnterior = True
                 End If
 
             Else
-                mesAnteriorAnterior = False
+                pagarFolhaMesAnterior = False
             End If
 
-            If mesAnteriorAnterior Then
+            If pagarFolhaMesAnterior Then
                 ' This is excluded when the employee was terminated in the previous competence.
                 If DataHora.AnoMes(dtRescisao) = MyApp.CompetenciaAnterior.AnoMes Then
-                    mesAnteriorAnterior = False
+                    pagarFolhaMesAnterior = False
                 End If
                 ' This is also excluded when that payroll was paid on or before the employer's
                 ' start date for periodic events.
                 If DataHora.AnoMes(CDate(mEmpMes.FieldVal("DtPagtoFolhaAnterior"))) <= DataHora.AnoMes(mGuia.Empregador.DtInicioEsocialOficialPeriodicos) Then
-                    mesAnteriorAnterior = False
+                    pagarFolhaMesAnterior = False
                 End If
             End If
 
-            adtoJaLancadoMesAnterior = False
+            folhaComoRescisaoComplementar = False
 
             ' For Atividade 4, and for Atividade 3 when the complementary termination date falls
             ' in the month being composed, the payroll is reported further down as a complementary
             ' termination slip and not as a regular payroll.
-            If CInt(mFunc.FieldVal("Atividade")) = 4 Then
-                adtoJaLancadoMesAnterior = True
-            ElseIf CInt(mFunc.FieldVal("Atividade")) = 3 Then
+            If CInt(mFunc.FieldVal("Atividade")) = Atividade.RescCompl Then
+                folhaComoRescisaoComplementar = True
+            ElseIf CInt(mFunc.FieldVal("Atividade")) = Atividade.Desligado Then
                 Dim qualMesComporHistorico As Integer
-                If mesAnteriorAnterior Then
+                If pagarFolhaMesAnterior Then
                     qualMesComporHistorico = MyApp.CompetenciaAnterior.AnoMes
                 Else
                     qualMesComporHistorico = MyApp.Competencia.AnoMes
                 End If
                 If DataHora.AnoMes(CDate(mFunc.FieldVal("DataRescisaoComplementar"))) = qualMesComporHistorico Then
-                    adtoJaLancadoMesAnterior = True
+                    folhaComoRescisaoComplementar = True
                 End If
             End If
 
-            If mesAnteriorAnterior And Not adtoJaLancadoMesAnterior Then
+            If pagarFolhaMesAnterior And Not folhaComoRescisaoComplementar Then
                 dt = ObterHistFolha(MyApp.CompetenciaAnterior.Data, TipoFolha.Folha)
                 If dt.RecordCount > 0 Then
 
@@ -354,9 +352,9 @@ Namespace VersaoSimplificada
                 End If
             End If
 
-            If adtoJaLancadoMesAnterior Then
+            If folhaComoRescisaoComplementar Then
 
-                If mesAnteriorAnterior Then
+                If pagarFolhaMesAnterior Then
                     dt = ObterHistFolha(MyApp.CompetenciaAnterior.Data, TipoFolha.Folha)
                     dtPgto = CDate(mEmpMes.FieldVal("DtPagtoFolhaAnterior"))
                     perRef = Helpers.ConvDtPeriodo(MyApp.CompetenciaAnterior.Data)
@@ -508,13 +506,13 @@ Namespace VersaoSimplificada
                 Exit Sub
             End If
 
-            ' A Decimal set to Nothing is 0, so netAdianta stays 0 when there is no code 295 line.
-            Dim netAdianta As Decimal = Nothing
+            ' A Decimal set to Nothing is 0, so valorLiquido stays 0 when there is no code 295 line.
+            Dim valorLiquido As Decimal = Nothing
             If detalhePagto.FindFirst("Codigo = 295") Then
-                netAdianta = Helpers.ConvDec(CDec(detalhePagto.FieldVal("Valor")), 2)
+                valorLiquido = Helpers.ConvDec(CDec(detalhePagto.FieldVal("Valor")), 2)
                 'Não há obrigatoriedade das empresas lançarem Adiantamento na folha antecipadamente.
                 'Portanto, somente ignorar o beneficiário se o demonstrativo só tiver o adto com valor 0
-                If netAdianta = 0 AndAlso detalhePagto.RecordCount = 1 Then
+                If valorLiquido = 0 AndAlso detalhePagto.RecordCount = 1 Then
                     Exit Sub
                 End If
             End If
@@ -522,7 +520,7 @@ Namespace VersaoSimplificada
             ' With no advance value and type S1200, the slip is kept only if at least one rubric
             ' passes RubricaDeveEntrarNoS1200. Other payment types skip this check. The loop
             ' leaves the cursor moved.
-            If netAdianta = 0 AndAlso tpPgto = TipoPagamento.S1200 Then
+            If valorLiquido = 0 AndAlso tpPgto = TipoPagamento.S1200 Then
 
                 Dim beneficiarioComRubricasNatS1200 As Boolean = False
 
@@ -567,13 +565,13 @@ Namespace VersaoSimplificada
 
             ' Each call overwrites the payment date, so the last slip merged into a block sets it.
             infoPgto.dtPgto = dtPgto
-            infoPgto.vrLiq += netAdianta
+            infoPgto.vrLiq += valorLiquido
 
             ' This relies on the slip of the current call having been registered just before, by
             ' ObterHistFolha or AdicionarDemonstrativoConsultado, so that Last() is that slip and
             ' receives its net advance value.
             If mDemonstrativosConsultados.Count > 0 Then
-                mDemonstrativosConsultados.Last().Liquido = netAdianta
+                mDemonstrativosConsultados.Last().Liquido = valorLiquido
             End If
 
             If adicionado AndAlso infoPgto IsNot Nothing Then
@@ -664,7 +662,7 @@ Namespace VersaoSimplificada
                 infoIRComplem.infoDep = New List(Of eSocialEvtPgtosIdeBenefInfoIRComplemInfoDep)
             End If
 
-            Dim depId As S1210.eSocialEvtPgtosIdeBenefInfoIRComplemInfoDep
+            Dim infoDep As S1210.eSocialEvtPgtosIdeBenefInfoIRComplemInfoDep
 
             While Not dependentes.EOF
 
@@ -672,37 +670,37 @@ Namespace VersaoSimplificada
                         CByte(dependentes.Item("TipoIdent")),
                         CStr(dependentes.Item("Identificacao")))
 
-                depId = infoIRComplem.infoDep.Find(Function(info As eSocialEvtPgtosIdeBenefInfoIRComplemInfoDep) info.cpfDep = cpfDep)
+                infoDep = infoIRComplem.infoDep.Find(Function(info As eSocialEvtPgtosIdeBenefInfoIRComplemInfoDep) info.cpfDep = cpfDep)
 
                 If Not String.IsNullOrEmpty(cpfDep) AndAlso
-                        depId Is Nothing Then
+                        infoDep Is Nothing Then
 
-                    depId = New S1210.eSocialEvtPgtosIdeBenefInfoIRComplemInfoDep
-                    depId.cpfDep = cpfDep
+                    infoDep = New S1210.eSocialEvtPgtosIdeBenefInfoIRComplemInfoDep
+                    infoDep.cpfDep = cpfDep
 
                     ' The birth date and its Specified flag are set only when a date is stored.
                     If DataHora.TemData(CDate(dependentes.Item("Nascimento"))) Then
-                        depId.dtNascto = CDate(dependentes.Item("Nascimento"))
-                        depId.dtNasctoSpecified = True
+                        infoDep.dtNascto = CDate(dependentes.Item("Nascimento"))
+                        infoDep.dtNasctoSpecified = True
                     End If
 
-                    depId.nome = Helpers.ConvStr(dependentes.Item("Nome"))
+                    infoDep.nome = Helpers.ConvStr(dependentes.Item("Nome"))
 
                     ' The IRRF flag and dependent type are sent only for IRRF dependents. Type
                     ' "99" also requires the dependency description.
                     If CBool(dependentes.Item("DependIRRF")) Then
 
-                        depId.depIRRF = TS_depIRRF_IR.Sim
-                        depId.depIRRFSpecified = True
+                        infoDep.depIRRF = TS_depIRRF_IR.Sim
+                        infoDep.depIRRFSpecified = True
 
-                        depId.tpDep = FuncHelper.ConvTipoDependente(CByte(dependentes.Item("Tipo")))
-                        If depId.tpDep = "99" Then
-                            depId.descrDep = CStr(dependentes.Item("DescDependencia"))
+                        infoDep.tpDep = FuncHelper.ConvTipoDependente(CByte(dependentes.Item("Tipo")))
+                        If infoDep.tpDep = "99" Then
+                            infoDep.descrDep = CStr(dependentes.Item("DescDependencia"))
                         End If
 
                     End If
 
-                    infoIRComplem.infoDep.Add(depId)
+                    infoIRComplem.infoDep.Add(infoDep)
                 End If
 
                 dependentes.MoveNext()
@@ -750,7 +748,7 @@ Namespace VersaoSimplificada
 
             Dim dependentesIRRFCur As AdoNetRecordset
             Dim dedDependValor As Decimal
-            Dim domineMaxValor As AdoNetRecordset
+            Dim rsDedDep As AdoNetRecordset
 
             dependentesIRRFCur = MyApp.db.ExecuteDataSet(
                 "SELECT TipoIdent, Identificacao FROM FuncionarioDependentes" &
@@ -762,15 +760,15 @@ Namespace VersaoSimplificada
 
             ' Cash regime takes DedDepTab2 and accrual takes DedDepTab1, both converted with 2
             ' decimal places.
-            domineMaxValor = MyApp.db.ExecuteDataSet("SELECT DedDepTab1, DedDepTab2 FROM Monitor", True, Nothing)
+            rsDedDep = MyApp.db.ExecuteDataSet("SELECT DedDepTab1, DedDepTab2 FROM Monitor", True, Nothing)
 
             If mFuncRegimeCaixa Then
-                dedDependValor = Helpers.ConvDec(CDec(domineMaxValor.Item("DedDepTab2")), 2)
+                dedDependValor = Helpers.ConvDec(CDec(rsDedDep.Item("DedDepTab2")), 2)
             Else 'Regime competência
-                dedDependValor = Helpers.ConvDec(CDec(domineMaxValor.Item("DedDepTab1")), 2)
+                dedDependValor = Helpers.ConvDec(CDec(rsDedDep.Item("DedDepTab1")), 2)
             End If
 
-            domineMaxValor.CloseRecordset()
+            rsDedDep.CloseRecordset()
 
             If infoIRCR.dedDepen Is Nothing Then
                 infoIRCR.dedDepen = New List(Of eSocialEvtPgtosIdeBenefInfoIRComplemInfoIRCRDedDepen)

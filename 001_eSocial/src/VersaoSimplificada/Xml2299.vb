@@ -182,17 +182,17 @@ Namespace VersaoSimplificada
 				Case "11", "12", "13", "28", "29", "30", "37"
 					Dim tpInsc As SByte
 					Dim nrInsc As String = Nothing
-					Dim rsUF As AdoNetRecordset
+					Dim rsTransf As AdoNetRecordset
 
 					'Tpinsc/nrminsc
-					rsUF = MyApp.db.ExecuteDataSet("SELECT TOP 1 * FROM HistTransferencias" &
+					rsTransf = MyApp.db.ExecuteDataSet("SELECT TOP 1 * FROM HistTransferencias" &
 					 String.Format(" WHERE FuncionarioID = {0}", mFuncId) &
 					 " AND TipoTransf = 'S'" &
 					 " ORDER BY DtTransf DESC", True, Nothing)
 
-					If rsUF.RecordCount > 0 Then
-						tpInsc = rsUF("TipoInscricaoExterno")
-						nrInsc = rsUF("NrInscricaoExterno")
+					If rsTransf.RecordCount > 0 Then
+						tpInsc = rsTransf("TipoInscricaoExterno")
+						nrInsc = rsTransf("NrInscricaoExterno")
 					End If
 
 					mEvt.evtDeslig.infoDeslig.sucessaoVinc = New S2299.eSocialEvtDesligInfoDesligSucessaoVinc
@@ -281,7 +281,7 @@ Namespace VersaoSimplificada
 			End If
 		End Sub
 
-		Private Sub PagamentoHistorico(tpFolha As TipoFolha, Optional dtCalculo As Date = #12/30/1899#)
+		Private Sub PagamentoHistorico(tpFolha As TipoFolha, Optional dtCalculo As Date = gcdtmZero)
 			Dim rsHist As AdoNetRecordset
 			Dim anoMes As Integer
 
@@ -467,7 +467,7 @@ NextRow:
 			Dim detVerbas As S2299.T_detVerbas
 			Dim ideADC As S2299.eSocialEvtDesligInfoDesligVerbasRescDmDevIdeADC
 			Dim idePeriodo As S2299.eSocialEvtDesligInfoDesligVerbasRescDmDevIdeADCIdePeriodo
-			Dim infoPerApur As S2299.T_ideEstabLot_infoPerAnt
+			Dim ideEstabLot As S2299.T_ideEstabLot_infoPerAnt
 			Dim nrInscDissidio As String
 			Dim strTpAcConv As String
 
@@ -508,15 +508,15 @@ NextRow:
 
 			idePeriodo.perRef = Helpers.ConvDtPeriodo(MyApp.Competencia.Data)
 			idePeriodo.ideEstabLot = New List(Of S2299.T_ideEstabLot_infoPerAnt)
-			infoPerApur = New S2299.T_ideEstabLot_infoPerAnt
+			ideEstabLot = New S2299.T_ideEstabLot_infoPerAnt
 
 			FolhaHelper.IdeEstabLot(mFunc.FieldVal("Empresa"), mFunc.FieldVal("CodDepto"), tpInsc, nrInsc, codLotacao)
 
-			infoPerApur.tpInsc = tpInsc
-			infoPerApur.nrInsc = nrInsc
-			infoPerApur.codLotacao = codLotacao
+			ideEstabLot.tpInsc = tpInsc
+			ideEstabLot.nrInsc = nrInsc
+			ideEstabLot.codLotacao = codLotacao
 
-			infoPerApur.detVerbas = New List(Of S2299.T_detVerbas)
+			ideEstabLot.detVerbas = New List(Of S2299.T_detVerbas)
 
 			folha.MoveFirst()
 
@@ -573,23 +573,23 @@ NextRow:
 				End If
 
 				'Adicionar detalhamento ao detalhamento
-				infoPerApur.detVerbas.Add(detVerbas)
+				ideEstabLot.detVerbas.Add(detVerbas)
 NextRow:
 				folha.MoveNext()
 			End While
 
 			'infoAgNocivo
-			infoPerApur.infoAgNocivo = New S2299.T_infoAgNocivo
-			infoPerApur.infoAgNocivo.grauExp = FuncHelper.ConvGrauExposicaoAgenteNocivo(mFunc.FieldVal("Ocorrencia"))
+			ideEstabLot.infoAgNocivo = New S2299.T_infoAgNocivo
+			ideEstabLot.infoAgNocivo.grauExp = FuncHelper.ConvGrauExposicaoAgenteNocivo(mFunc.FieldVal("Ocorrencia"))
 
 			'infoSimples
 			If CStr(mEmpr.FieldVal("ClassificacaoTrib")) = "03" Then
-				infoPerApur.infoSimples = New S2299.T_infoSimples
-				infoPerApur.infoSimples.indSimples = mFunc.FieldVal("IndSimplesContribSubst")
+				ideEstabLot.infoSimples = New S2299.T_infoSimples
+				ideEstabLot.infoSimples.indSimples = mFunc.FieldVal("IndSimplesContribSubst")
 			End If
 
-			'infoPerApur
-			idePeriodo.ideEstabLot.Add(infoPerApur)
+			'ideEstabLot
+			idePeriodo.ideEstabLot.Add(ideEstabLot)
 
 			'ideADC
 			ideADC.idePeriodo.Add(idePeriodo)

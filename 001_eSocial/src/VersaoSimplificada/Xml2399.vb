@@ -383,7 +383,7 @@ Friend Class Xml2399
             'Pensao alimenticia nao é rubrica de pagto
             If RubricasHelper.IsPensaoAliment(CShort(codEvt), mMonC) Then GoTo LOOP_NEXT
             '
-            Dim codRubr As Integer
+            Dim natRubrica As Integer
             Dim codIncid As Integer
             '
             Select Case codEvt
@@ -411,13 +411,13 @@ Friend Class Xml2399
             '
             If tabelaRubrica = TabRubrica.Ferias AndAlso CInt(folha.FieldVal("FeriasNatRubrica")) > 0 Then
                 '
-                codRubr = CInt(folha.FieldVal("FeriasNatRubrica"))
+                natRubrica = CInt(folha.FieldVal("FeriasNatRubrica"))
                 ' With codIncid 0, vacation natures never hit the incidence filter below.
                 codIncid = 0
                 '
             Else
                 '
-                codRubr = CInt(folha.FieldVal("NatRubrica"))
+                natRubrica = CInt(folha.FieldVal("NatRubrica"))
                 codIncid = RubricasHelper.CInc(folha.FieldVal("CodIncidContrPrevid"))
                 '
             End If
@@ -430,7 +430,7 @@ Friend Class Xml2399
 
             End Select
             '
-            Select Case codRubr
+            Select Case natRubrica
 
                 Case 1801, 9220
 

@@ -55,8 +55,8 @@ Namespace VersaoSimplificada
             Dim dtInicioEsocial As Date = If(dtTransf > mGuia.Empregador.DtInicioEsocialNaoPeriodicos,
                 dtTransf, mGuia.Empregador.DtInicioEsocialNaoPeriodicos)
 
-            'PUP 215 – se o status do trabalhador no eSocial for de "em afastamento" (trabalhador de férias, licença etc)
-            If CInt(func.FieldVal("Atividade")) = 2 Then
+            'Se o status do trabalhador no eSocial for de "em afastamento" (trabalhador de férias, licença etc)
+            If CInt(func.FieldVal("Atividade")) = Atividade.Afastado Then
                 ' An absence beginning on or after the reference start is not an existing status
                 ' at that start, so it is not reported inside the admission.
                 If CDate(func.FieldVal("AfastamentoInicio")) >= dtInicioEsocial Then Return False
@@ -290,8 +290,7 @@ Namespace VersaoSimplificada
             ' not used to rectify this one.
             If item.OrigemRecibo = EsocialTipoEvento.InicioNaoPeriodicos Then
                 'Admissão para prestadores de serviços
-                'SIN2-R1007
-                'PUP123 - Se o trabalhador foi cadastrado para prestador de serviços,
+                'Se o trabalhador foi cadastrado para prestador de serviços,
                 'ele não está no sistema no formato de empregados e portanto não possui um evento S-2200.
             Else
                 ' Only outside the preliminary-admission case does a retification flag on the item
@@ -326,14 +325,14 @@ Namespace VersaoSimplificada
                                                                      Nothing)
             Dim wSalario As Decimal = ObterSalario(funcID, CShort(func.FieldVal("TipoSalario")))
 
-            Dim codSind As String = Nothing
-            Dim diaCompetencia As SByte
-            ' Fills codSind and diaCompetencia by reference. diaCompetencia 0 means no base month,
+            Dim cnpjSind As String = Nothing
+            Dim mesDissidio As SByte
+            ' Fills cnpjSind and mesDissidio by reference. mesDissidio 0 means no base month,
             ' and then dtBase is not sent.
             FuncHelper.ObterInfoSind(CShort(func.FieldVal("Sindicato")),
                                      CShort(func.FieldVal("Empresa")),
-                                     codSind,
-                                     diaCompetencia)
+                                     cnpjSind,
+                                     mesDissidio)
 
             Dim catTrab As Short = CShort(func.FieldVal("CategTrabalhadorEsocial"))
 
@@ -512,23 +511,22 @@ Namespace VersaoSimplificada
 
             eSocialFunc.evtAdmissao.vinculo.infoRegimeTrab = New Welralix.Sped.Esocial.VersaoSimplificada.S2200.eSocialEvtAdmissaoVinculoInfoRegimeTrab()
 
-            Dim eSocia200Cel = New Welralix.Sped.Esocial.VersaoSimplificada.S2200.eSocialEvtAdmissaoVinculoInfoRegimeTrabInfoCeletista()
-            eSocialFunc.evtAdmissao.vinculo.infoRegimeTrab.Item = eSocia200Cel
+            Dim infoCeletista = New Welralix.Sped.Esocial.VersaoSimplificada.S2200.eSocialEvtAdmissaoVinculoInfoRegimeTrabInfoCeletista()
+            eSocialFunc.evtAdmissao.vinculo.infoRegimeTrab.Item = infoCeletista
 
-            eSocia200Cel.dtAdm = DataAdmissao
-            eSocia200Cel.tpAdmissao = tpAdmis
-            eSocia200Cel.indAdmissao = 1
-            eSocia200Cel.tpRegJor = CSByte(func.FieldVal("RegimeJornada"))
-            eSocia200Cel.natAtividade = FuncHelper.ConvNaturezaAtividade(CStr(func.FieldVal("Vinculo")))
+            infoCeletista.dtAdm = DataAdmissao
+            infoCeletista.tpAdmissao = tpAdmis
+            infoCeletista.indAdmissao = 1
+            infoCeletista.tpRegJor = CSByte(func.FieldVal("RegimeJornada"))
+            infoCeletista.natAtividade = FuncHelper.ConvNaturezaAtividade(CStr(func.FieldVal("Vinculo")))
 
-            ' Formatting to two digits and converting back leaves the number unchanged, for
-            ' example 3 becomes "03" and then 3 again. Values above 0 are taken as the base month.
-            If diaCompetencia > 0 Then
-                eSocia200Cel.dtBase = CSByte(String.Format("{0:00}", diaCompetencia))
-                eSocia200Cel.dtBaseSpecified = True
+            ' Values above 0 are taken as the base month.
+            If mesDissidio > 0 Then
+                infoCeletista.dtBase = mesDissidio
+                infoCeletista.dtBaseSpecified = True
             End If
 
-            eSocia200Cel.cnpjSindCategProf = codSind
+            infoCeletista.cnpjSindCategProf = cnpjSind
 
             ' Net effect of these two conditions: tpAdmis 6 never gets the FGTS block. Category
             ' 104 gets it only when admitted before the later cut-off date in the inner test. Any
@@ -541,31 +539,31 @@ Namespace VersaoSimplificada
                 ' This inner test only narrows category 104. For every other category that passed
                 ' the outer test, the first operand is already True.
                 If catTrab <> 104 OrElse DataAdmissao < #10/1/2015# Then
-                    eSocia200Cel.FGTS = New Welralix.Sped.Esocial.VersaoSimplificada.S2200.eSocialEvtAdmissaoVinculoInfoRegimeTrabInfoCeletistaFGTS
-                    eSocia200Cel.FGTS.dtOpcFGTS = CDate(func.FieldVal("DataOpcao"))
+                    infoCeletista.FGTS = New Welralix.Sped.Esocial.VersaoSimplificada.S2200.eSocialEvtAdmissaoVinculoInfoRegimeTrabInfoCeletistaFGTS
+                    infoCeletista.FGTS.dtOpcFGTS = CDate(func.FieldVal("DataOpcao"))
                 End If
             End If
 
             ' Temporary workers identify the establishment through the employer's inscription
             ' (TpInscEmpr/NrInscEmpr), keeping digits only.
             If catTrab = 106 Then
-                eSocia200Cel.trabTemporario = New Welralix.Sped.Esocial.VersaoSimplificada.S2200.eSocialEvtAdmissaoVinculoInfoRegimeTrabInfoCeletistaTrabTemporario()
-                eSocia200Cel.trabTemporario.hipLeg = CSByte(func.FieldVal("TrabTempHipLegal"))
-                eSocia200Cel.trabTemporario.justContr = CStr(func.FieldVal("TrabTempJustContr"))
+                infoCeletista.trabTemporario = New Welralix.Sped.Esocial.VersaoSimplificada.S2200.eSocialEvtAdmissaoVinculoInfoRegimeTrabInfoCeletistaTrabTemporario()
+                infoCeletista.trabTemporario.hipLeg = CSByte(func.FieldVal("TrabTempHipLegal"))
+                infoCeletista.trabTemporario.justContr = CStr(func.FieldVal("TrabTempJustContr"))
 
-                eSocia200Cel.trabTemporario.ideEstabVinc = New Welralix.Sped.Esocial.VersaoSimplificada.S2200.eSocialEvtAdmissaoVinculoInfoRegimeTrabInfoCeletistaTrabTemporarioIdeEstabVinc()
-                eSocia200Cel.trabTemporario.ideEstabVinc.tpInsc = CSByte(rsEmp.Item("TpInscEmpr"))
-                eSocia200Cel.trabTemporario.ideEstabVinc.nrInsc = Welralix.Sped.Esocial.Helpers.FiltrarNumeros(CStr(rsEmp.Item("NrInscEmpr")))
+                infoCeletista.trabTemporario.ideEstabVinc = New Welralix.Sped.Esocial.VersaoSimplificada.S2200.eSocialEvtAdmissaoVinculoInfoRegimeTrabInfoCeletistaTrabTemporarioIdeEstabVinc()
+                infoCeletista.trabTemporario.ideEstabVinc.tpInsc = CSByte(rsEmp.Item("TpInscEmpr"))
+                infoCeletista.trabTemporario.ideEstabVinc.nrInsc = Welralix.Sped.Esocial.Helpers.FiltrarNumeros(CStr(rsEmp.Item("NrInscEmpr")))
 
                 ' A substituted worker is listed only for legal hypothesis 1, always as a single
                 ' entry.
-                If eSocia200Cel.trabTemporario.hipLeg = 1 Then
-                    eSocia200Cel.trabTemporario.ideTrabSubstituido = New List(Of Welralix.Sped.Esocial.VersaoSimplificada.S2200.eSocialEvtAdmissaoVinculoInfoRegimeTrabInfoCeletistaTrabTemporarioIdeTrabSubstituido)
+                If infoCeletista.trabTemporario.hipLeg = 1 Then
+                    infoCeletista.trabTemporario.ideTrabSubstituido = New List(Of Welralix.Sped.Esocial.VersaoSimplificada.S2200.eSocialEvtAdmissaoVinculoInfoRegimeTrabInfoCeletistaTrabTemporarioIdeTrabSubstituido)
 
                     Dim eSoc = New Welralix.Sped.Esocial.VersaoSimplificada.S2200.eSocialEvtAdmissaoVinculoInfoRegimeTrabInfoCeletistaTrabTemporarioIdeTrabSubstituido()
                     eSoc.cpfTrabSubst = Welralix.Sped.Esocial.Helpers.ConvStr(func.FieldVal("TrabTempCpfTrabSubst"))
 
-                    eSocia200Cel.trabTemporario.ideTrabSubstituido.Add(eSoc)
+                    infoCeletista.trabTemporario.ideTrabSubstituido.Add(eSoc)
                 End If
             End If
 
@@ -578,21 +576,21 @@ Namespace VersaoSimplificada
                                                     True,
                                                     Nothing)
                 If Not rsApr.EOF Then
-                    eSocia200Cel.aprend = New Welralix.Sped.Esocial.VersaoSimplificada.S2200.T_aprend()
-                    eSocia200Cel.aprend.indAprend = CSByte(rsApr.Item("ModalidadeContratacao"))
+                    infoCeletista.aprend = New Welralix.Sped.Esocial.VersaoSimplificada.S2200.T_aprend()
+                    infoCeletista.aprend.indAprend = CSByte(rsApr.Item("ModalidadeContratacao"))
 
                     ' Modality 1 identifies the qualifying entity by CNPJ, and modality 2 by
                     ' establishment inscription. Any other value sends only cnpjPrat.
-                    Select Case eSocia200Cel.aprend.indAprend
+                    Select Case infoCeletista.aprend.indAprend
                         Case 1
-                            eSocia200Cel.aprend.cnpjEntQual = Welralix.Sped.Esocial.Helpers.ConvStr(rsApr.Item("CnpjEntidadeQualificadora"))
+                            infoCeletista.aprend.cnpjEntQual = Welralix.Sped.Esocial.Helpers.ConvStr(rsApr.Item("CnpjEntidadeQualificadora"))
                         Case 2
-                            eSocia200Cel.aprend.tpInsc = CSByte(rsApr.Item("TpInscEstab"))
-                            eSocia200Cel.aprend.tpInscSpecified = True
-                            eSocia200Cel.aprend.nrInsc = Welralix.Sped.Esocial.Helpers.ConvStr(rsApr.Item("NrInscEstab"))
+                            infoCeletista.aprend.tpInsc = CSByte(rsApr.Item("TpInscEstab"))
+                            infoCeletista.aprend.tpInscSpecified = True
+                            infoCeletista.aprend.nrInsc = Welralix.Sped.Esocial.Helpers.ConvStr(rsApr.Item("NrInscEstab"))
                     End Select
 
-                    eSocia200Cel.aprend.cnpjPrat = Welralix.Sped.Esocial.Helpers.ConvStr(rsApr.Item("CnpjEstabAtivPraticas"))
+                    infoCeletista.aprend.cnpjPrat = Welralix.Sped.Esocial.Helpers.ConvStr(rsApr.Item("CnpjEstabAtivPraticas"))
                 End If
             End If
 
@@ -676,7 +674,7 @@ Namespace VersaoSimplificada
 
             ' The working-hours group is built only for journey regime 1 and only when the
             ' Horarios row exists.
-            If eSocia200Cel.tpRegJor = 1 Then
+            If infoCeletista.tpRegJor = 1 Then
                 Dim rsHor As AdoNetRecordset = MyApp.db.ExecuteDataSet($"SELECT * FROM Horarios WHERE CodHorario = {func.FieldVal("Horario")}",
                                                                        True,
                                                                        Nothing)
@@ -732,7 +730,6 @@ Namespace VersaoSimplificada
                 Cadini Then
                 'Informações do desligamento
                 ' para trabalhadores sem vínculo (transferência)
-                'SIN2-R1001
                 Dim DataReintegracao As Date = CDate(func.FieldVal("DtReintegracao"))
                 Dim dtDesligamento As Date = CDate(func.FieldVal("DataRescisao"))
                 If Not DataHora.TemData(DataReintegracao) Then
@@ -907,23 +904,23 @@ Namespace VersaoSimplificada
 
             Dim dtStatus As Date
             Dim dscAlt As String = Nothing
-            Dim desc As String = Nothing
+            Dim nrRecibo As String = Nothing
             ' This call is used for dtStatus, the status date of the S-2206 for this worker, which
             ' TemSalarioAlterado needs further down.
             Call FiltroXml.StatusDoEvento(mGuia.CodEmpresaRepresentante,
                                           EsocialTipoEvento.S2206,
-                                          funcID, desc, 0, dtStatus, Nothing, False, Nothing)
+                                          funcID, nrRecibo, 0, dtStatus, Nothing, False, Nothing)
 
-            Dim sinBase2206 As String = Nothing
+            Dim obsCovid As String = Nothing
             Dim dtSalario As Date
             Dim idHistCargosSalarios As Integer
-            ' When this returns True, dtSalario becomes the alteration date, sinBase2206 is sent
+            ' When this returns True, dtSalario becomes the alteration date, obsCovid is sent
             ' as the observation, and idHistCargosSalarios is the history row marked after the XML
             ' is filled.
             Dim CovidFuncSalario As Boolean = FuncHelper.CovidAlteracaoSalario(funcID,
                                                                                dtSalario,
                                                                                wSalario,
-                                                                               sinBase2206,
+                                                                               obsCovid,
                                                                                idHistCargosSalarios)
 
             ' The choice made here drives both the event period and dtAlteracao, so they always
@@ -931,12 +928,12 @@ Namespace VersaoSimplificada
             Dim dtAltContratual = If(CovidFuncSalario,
                                      dtSalario, Opções.DtAlteracao)
 
-            Dim codSind As String = Nothing
-            Dim diaCompetencia As SByte
+            Dim cnpjSind As String = Nothing
+            Dim mesDissidio As SByte
             FuncHelper.ObterInfoSind(CShort(func.FieldVal("Sindicato")),
                                      CShort(func.FieldVal("Empresa")),
-                                     codSind,
-                                     diaCompetencia)
+                                     cnpjSind,
+                                     mesDissidio)
 
             Dim catTrab As Short = CShort(func.FieldVal("CategTrabalhadorEsocial"))
 
@@ -969,17 +966,17 @@ Namespace VersaoSimplificada
 
             Dim dtEfeito As Date = Opções.DtEfeito
             ' AndAlso binds tighter than OrElse, so this reads as: agreement date present AND
-            ' ((diaCompetencia in 1..12) OR dtEfeito present). For example, with an agreement
-            ' date, diaCompetencia 0 and a filled DtEfeito, dtEf is still written.
+            ' ((mesDissidio in 1..12) OR dtEfeito present). For example, with an agreement
+            ' date, mesDissidio 0 and a filled DtEfeito, dtEf is still written.
             If DataHora.TemData(Opções.Dissidio.DtAcordoColetivo) AndAlso
-                (1 <= diaCompetencia AndAlso diaCompetencia <= 12 OrElse
+                (1 <= mesDissidio AndAlso mesDissidio <= 12 OrElse
                  DataHora.TemData(dtEfeito)) Then
                 ' With this option set, the effective date is rebuilt as day 1 of month
-                ' diaCompetencia in the current competence year. Here diaCompetencia is used as a
+                ' mesDissidio in the current competence year. Here mesDissidio is used as a
                 ' month number, so it must be 1 to 12 for New Date to accept it. For example, 5
                 ' gives the first of May of the competence year.
                 If Opções.DtEfeitoUsarTabela Then
-                    dtEfeito = New Date(CInt(MyApp.Competencia.Ano), diaCompetencia, 1)
+                    dtEfeito = New Date(CInt(MyApp.Competencia.Ano), mesDissidio, 1)
                 End If
 
                 eSocialFunc.evtAltContratual.altContratual.dtEf = dtEfeito
@@ -996,18 +993,18 @@ Namespace VersaoSimplificada
             eSocialFunc.evtAltContratual.altContratual.vinculo.tpRegPrev = 1 'RGPS
 
             eSocialFunc.evtAltContratual.altContratual.vinculo.infoRegimeTrab = New Welralix.Sped.Esocial.VersaoSimplificada.S2206.eSocialEvtAltContratualAltContratualVinculoInfoRegimeTrab
-            Dim eSocia200Cel = New Welralix.Sped.Esocial.VersaoSimplificada.S2206.eSocialEvtAltContratualAltContratualVinculoInfoRegimeTrabInfoCeletista
+            Dim infoCeletista = New Welralix.Sped.Esocial.VersaoSimplificada.S2206.eSocialEvtAltContratualAltContratualVinculoInfoRegimeTrabInfoCeletista
 
-            eSocialFunc.evtAltContratual.altContratual.vinculo.infoRegimeTrab.infoCeletista = eSocia200Cel
-            eSocia200Cel.tpRegJor = CSByte(func.FieldVal("RegimeJornada"))
-            eSocia200Cel.natAtividade = FuncHelper.ConvNaturezaAtividade(CStr(func.FieldVal("Vinculo")))
+            eSocialFunc.evtAltContratual.altContratual.vinculo.infoRegimeTrab.infoCeletista = infoCeletista
+            infoCeletista.tpRegJor = CSByte(func.FieldVal("RegimeJornada"))
+            infoCeletista.natAtividade = FuncHelper.ConvNaturezaAtividade(CStr(func.FieldVal("Vinculo")))
 
-            If diaCompetencia > 0 Then
-                eSocia200Cel.dtBase = CSByte(String.Format("{0:00}", diaCompetencia))
-                eSocia200Cel.dtBaseSpecified = True
+            If mesDissidio > 0 Then
+                infoCeletista.dtBase = mesDissidio
+                infoCeletista.dtBaseSpecified = True
             End If
 
-            eSocia200Cel.cnpjSindCategProf = codSind
+            infoCeletista.cnpjSindCategProf = cnpjSind
 
             If catTrab = 103 Then 'Aprendiz
                 Dim rsApr = MyApp.db.ExecuteDataSet("SELECT *" &
@@ -1016,19 +1013,19 @@ Namespace VersaoSimplificada
                                                     True,
                                                     Nothing)
                 If Not rsApr.EOF Then
-                    eSocia200Cel.aprend = New Welralix.Sped.Esocial.VersaoSimplificada.S2206.T_aprend
-                    eSocia200Cel.aprend.indAprend = CSByte(rsApr.Item("ModalidadeContratacao"))
+                    infoCeletista.aprend = New Welralix.Sped.Esocial.VersaoSimplificada.S2206.T_aprend
+                    infoCeletista.aprend.indAprend = CSByte(rsApr.Item("ModalidadeContratacao"))
 
-                    Select Case eSocia200Cel.aprend.indAprend
+                    Select Case infoCeletista.aprend.indAprend
                         Case 1
-                            eSocia200Cel.aprend.cnpjEntQual = Welralix.Sped.Esocial.Helpers.ConvStr(rsApr.Item("CnpjEntidadeQualificadora"))
+                            infoCeletista.aprend.cnpjEntQual = Welralix.Sped.Esocial.Helpers.ConvStr(rsApr.Item("CnpjEntidadeQualificadora"))
                         Case 2
-                            eSocia200Cel.aprend.tpInsc = CSByte(rsApr.Item("TpInscEstab"))
-                            eSocia200Cel.aprend.tpInscSpecified = True
-                            eSocia200Cel.aprend.nrInsc = Welralix.Sped.Esocial.Helpers.ConvStr(rsApr.Item("NrInscEstab"))
+                            infoCeletista.aprend.tpInsc = CSByte(rsApr.Item("TpInscEstab"))
+                            infoCeletista.aprend.tpInscSpecified = True
+                            infoCeletista.aprend.nrInsc = Welralix.Sped.Esocial.Helpers.ConvStr(rsApr.Item("NrInscEstab"))
                     End Select
 
-                    eSocia200Cel.aprend.cnpjPrat = Welralix.Sped.Esocial.Helpers.ConvStr(rsApr.Item("CnpjEstabAtivPraticas"))
+                    infoCeletista.aprend.cnpjPrat = Welralix.Sped.Esocial.Helpers.ConvStr(rsApr.Item("CnpjEstabAtivPraticas"))
                 End If
             End If
 
@@ -1097,7 +1094,7 @@ Namespace VersaoSimplificada
 
             End With
 
-            If eSocia200Cel.tpRegJor = 1 Then
+            If infoCeletista.tpRegJor = 1 Then
                 Dim rsHor As AdoNetRecordset = MyApp.db.ExecuteDataSet($"SELECT * FROM Horarios WHERE CodHorario = {func.FieldVal("Horario")}",
                                                                        True,
                                                                        Nothing)
@@ -1124,9 +1121,9 @@ Namespace VersaoSimplificada
             If CovidFuncSalario Then
                 eSocialFunc.evtAltContratual.altContratual.vinculo.infoContrato.observacoes = New List(Of Welralix.Sped.Esocial.VersaoSimplificada.S2206.eSocialEvtAltContratualAltContratualVinculoInfoContratoObservacoes)
 
-                Dim eSovb = New Welralix.Sped.Esocial.VersaoSimplificada.S2206.eSocialEvtAltContratualAltContratualVinculoInfoContratoObservacoes()
-                eSovb.observacao = sinBase2206
-                eSocialFunc.evtAltContratual.altContratual.vinculo.infoContrato.observacoes.Add(eSovb)
+                Dim observacao = New Welralix.Sped.Esocial.VersaoSimplificada.S2206.eSocialEvtAltContratualAltContratualVinculoInfoContratoObservacoes()
+                observacao.observacao = obsCovid
+                eSocialFunc.evtAltContratual.altContratual.vinculo.infoContrato.observacoes.Add(observacao)
 
                 CovidAtualizarHistCargosSalarios(idHistCargosSalarios)
             End If
@@ -1465,12 +1462,12 @@ Namespace VersaoSimplificada
                                                                      Nothing)
             Dim catTrab As Short = CShort(func.FieldVal("CategTrabalhadorEsocial"))
             Dim wSalario As Decimal = ObterSalario(funcID, CShort(func.FieldVal("TipoSalario")))
-            Dim codSind As String = Nothing
-            Dim diaCompetencia As SByte
+            Dim cnpjSind As String = Nothing
+            Dim mesDissidio As SByte
             FuncHelper.ObterInfoSind(CShort(func.FieldVal("Sindicato")),
                                      CShort(func.FieldVal("Empresa")),
-                                     codSind,
-                                     diaCompetencia)
+                                     cnpjSind,
+                                     mesDissidio)
 
             mGuia.CriarDbEvento(item.IdRegistroWelralix,
                                 FuncHelper.DescRegistro(func, True, Nothing),

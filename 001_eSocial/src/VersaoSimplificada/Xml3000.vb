@@ -60,9 +60,9 @@ Namespace VersaoSimplificada
             Dim nomeEvento = Eventos.ObterNome(tipoEventoParaExcluir)
             Dim obs = $" -> Exclusão de evento: {nomeEvento}"
             If deTrabalhador Then
-                mGuia.CriarDbEvento(item.IdEsocialMsgEvento, FuncHelper.DescRegistro(funcRs, True, obs), ConvDtPeriodo(MyApp.Competencia.Data), CType(0, FolhaHelper.IndApuracao), 0)
+                mGuia.CriarDbEvento(item.IdEsocialMsgEvento, FuncHelper.DescRegistro(funcRs, True, obs), ConvDtPeriodo(MyApp.Competencia.Data), FolhaHelper.IndApuracao.Nenhum, 0)
             Else
-                mGuia.CriarDbEvento(item.IdEsocialMsgEvento, FolhaHelper.DescRegistro(mGuia, item.RotinaAnual) & obs, ConvDtPeriodo(MyApp.Competencia.Data), CType(0, FolhaHelper.IndApuracao), 0)
+                mGuia.CriarDbEvento(item.IdEsocialMsgEvento, FolhaHelper.DescRegistro(mGuia, item.RotinaAnual) & obs, ConvDtPeriodo(MyApp.Competencia.Data), FolhaHelper.IndApuracao.Nenhum, 0)
             End If
 
             Dim xml = New Welralix.Sped.Esocial.VersaoSimplificada.S3000.eSocial

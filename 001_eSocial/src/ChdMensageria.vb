@@ -344,12 +344,11 @@ Public Class ChdMensageria
     Private Function VerificarCamposSelecionados(ByVal verificarEventos As Boolean, Optional ByVal armazenarEventos As Boolean = True) As Boolean
         Dim aInicioNaoPeriodicos As Boolean = False
         Dim aS2200 As Boolean = False
-        Dim mdi As MdiEsocial
+        Dim mdi As MdiEsocial = MyApp.MainForm
 
         'Verifica se um empregador foi selecionado
         If MyApp.EmpregadorSelecionado Is Nothing Then
             MsgBox("É necessário escolher um empregador antes de iniciar.", MsgBoxStyle.Exclamation)
-            mdi = MyApp.MainForm
             mdi.EmpregadorSetFocus()
 
             'Cancela o início do processamento
@@ -358,7 +357,6 @@ Public Class ChdMensageria
 
         If Not MyApp.EmpregadorSelecionado.Empregador.NumeroInscricaoValido Then
             MsgBox("É necessário escolher um empregador com um número de inscrição válido.", MsgBoxStyle.Exclamation)
-            mdi = MyApp.MainForm
             mdi.EmpregadorSetFocus()
             Return False
         End If
@@ -410,7 +408,6 @@ Public Class ChdMensageria
             ' Exactly one event is left here, since an empty list was rejected above and more than
             ' one just now.
             Dim evt As EsocialTipoEvento = _checkedEventos(0)
-            mdi = MyApp.MainForm
             ' Events whose enum value is 2190 or more are treated here as non-periodic, and
             ' excluding one requires a single employee in the main form's selection.
             If evt >= EsocialTipoEvento.InicioNaoPeriodicos And

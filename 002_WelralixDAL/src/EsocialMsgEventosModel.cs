@@ -72,7 +72,8 @@ namespace Welralix.DAL
                 }
 
                 // SkipCurrentRow stops the adapter from overwriting the row with its own refresh,
-                // keeping the Id just assigned.
+                // keeping the Id just assigned; it also leaves the row Added, so it is accepted here
+                // and a later Gravar does not insert it again.
                 e.Row.AcceptChanges();
                 e.Status = UpdateStatus.SkipCurrentRow;
             }

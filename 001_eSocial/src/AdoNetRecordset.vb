@@ -130,7 +130,7 @@ Friend Class AdoNetRecordset
         ' and moves the cursor to index 3.
         _dataAdapter.Update(_dataTable)
 
-        If _rowIndex >= _dataTable.Rows.Count - 1 Then
+        If _rowIndex >= _dataTable.Rows.Count Then
             _rowIndex -= 1
         End If
 
@@ -196,6 +196,7 @@ Friend Class AdoNetRecordset
     End Sub
 
     Public Sub Requery() Implements IRecordset.Requery
+        If _isReader Then Return
         _dataTable.Clear()
         _dataAdapter.Fill(_dataTable)
         ' The cursor returns to the first row after refilling.

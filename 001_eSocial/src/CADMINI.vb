@@ -56,7 +56,7 @@ Friend Class CAdmINI
             ' Names are separated by null characters and the list ends with two, so the empty
             ' entry between them stops the loop. An empty section leaves NomeChaves untouched and
             ' returns 0.
-            Do While lngPos - lngPosAnt > 1
+            Do While lngPos - lngPosAnt > 0
                 NumChaves = NumChaves + 1
                 ReDim Preserve NomeChaves(0 To NumChaves - 1)
                 NomeChaves(NumChaves - 1) = Mid(bufTemp, lngPosAnt, lngPos - lngPosAnt)
@@ -79,9 +79,9 @@ Friend Class CAdmINI
         Dim intNumBytesRet As Short
         Dim inc As Short
         Dim bufTemp As String
-        ' A single cut-off value returns size - 1. When both section and key are empty a list
+        ' A single cut-off value returns size - 1. When the section or the key is null a list
         ' comes back, which is cut off at size - 2.
-        inc = If(Len(NomeSecao) = 0 And Len(NomeChave) = 0, 2, 1)
+        inc = If(NomeSecao Is Nothing OrElse NomeChave Is Nothing, 2, 1)
 
         Do
             NumBytes = NumBytes + 256

@@ -97,7 +97,7 @@ Friend Class CBancoDados
         End With
 
         SetWaitCursor()
-        If LCase(Right(strNomeBDNovo, 4)) <> ".mdb" Then strNomeBDNovo = strNomeBDNovo & ".mdb"
+        If LCase(Right(strNomeBDNovo, 4)) <> ".mdb" And LCase(Right(strNomeBDNovo, 4)) <> ".qrh" Then strNomeBDNovo = strNomeBDNovo & ".mdb"
         'se não for o mesmo arquivo já aberto...
         If strNomeBDNovo <> strCaminhoBD Then
             'Se o arquivo de destino já existir...
@@ -214,10 +214,12 @@ Friend Class CBancoDados
                 strResp = InputBox("O banco de dados '" & NomeNovoBD & "' precisa ser convertido." & vbCrLf & _
                     vbCrLf & _
                     "Para convertê-lo agora, informe a Senha Gerencial do banco de dados:")
-                If UCase(strResp) <> UCase(bd.FieldVal("SenhaGer")) And (strResp <> "@@") Then
+                If UCase(strResp) <> UCase(bd.FieldVal("SenhaGer")) And Not (strResp = "@@" And System.Diagnostics.Debugger.IsAttached) Then
                     If Len(strResp) > 0 Then
                         MsgBox("Senha inválida.", MsgBoxStyle.Exclamation)
                     End If
+                    bd.CloseRecordset()
+                    db.CloseDatabase()
                     ReleaseWaitCursor(False)
                     Exit Function
                 End If

@@ -224,6 +224,7 @@ Friend Class CDialogosComuns
         ' Any result other than OK returns False and keeps the previous directory and file
         ' name.
         If (dlgResult <> DialogResult.OK) Then
+            dlg.Dispose()
             Return False
         End If
 
@@ -232,13 +233,14 @@ Friend Class CDialogosComuns
         mDiretorio = NormalizarPath(Path.GetDirectoryName(dlg.FileName))
         ' SafeFileNames holds names without a path. CaminhoCompleto pairs them with the
         ' directory taken from FileName.
-        If (mPermitirArquivosMultiplos) Then
+        If (mPermitirArquivosMultiplos AndAlso tipoDialogo = ETipoDialogo.etdAbrir) Then
 
             'Lista de arquivos
             mArquivos = CType(dlg, OpenFileDialog).SafeFileNames()
 
         End If
 
+        dlg.Dispose()
         Return True
 
     End Function
@@ -266,10 +268,12 @@ Friend Class CDialogosComuns
 
             Case DialogResult.OK
                 mDiretorio = NormalizarPath(dlg.SelectedPath)
+                dlg.Dispose()
                 Return True
 
             Case Else
                 mDiretorio = ""
+                dlg.Dispose()
                 Return False
 
         End Select

@@ -502,6 +502,9 @@ Friend Class CNavegacao
             strOrderBy = " ORDER BY Empresa"
         End If
 
+        If (mrstEmpresas IsNot Nothing) Then
+            mrstEmpresas.CloseRecordset()
+        End If
         mrstEmpresas = moBancoDados.BancoDados.ExecuteDataSet(strSQL & strOrderBy, True, Nothing)
         mintEmpresa = 0
         mlngMatricula = Nothing
@@ -544,7 +547,7 @@ Friend Class CNavegacao
 
         ' The employee query is always limited to the current company.
         strSQL = "SELECT f.*" & strSQLFrom & " WHERE f.Empresa=" & CType(mintEmpresa, String)
-        If (mfrmComboSelecao.Selecao = frmComboSelecao.ESelecao.slcSelecao And frmComboVisao.RefreshSelecao) Then
+        If (mfrmComboSelecao.Selecao = frmComboSelecao.ESelecao.slcSelecao And mfrmComboVisao.RefreshSelecao) Then
             strWhere = Me.mfrmComboSelecao.SQLSelecaoFuncionarios
         End If
 
@@ -564,6 +567,9 @@ Friend Class CNavegacao
         End If
         ' SQLOrganizacao is appended as-is at the end of the statement.
         strSQL = strSQL & Me.mfrmComboVisao.SQLOrganizacao
+        If (mrstFuncionarios IsNot Nothing) Then
+            mrstFuncionarios.CloseRecordset()
+        End If
         mrstFuncionarios = moBancoDados.BancoDados.ExecuteDataSet(strSQL, True, Nothing)
         If (Not mrstFuncionarios.EOF) Then
             mrstFuncionarios.MoveLast()

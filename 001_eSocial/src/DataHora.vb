@@ -97,7 +97,7 @@ AND_Error:
         End If
 
         If MonthYearFormat Then
-            ChangeDate = Format(lngDateResult, gcMonthYearFmt)
+            ChangeDate = Format(CDate(lngDateResult), gcMonthYearFmt)
         Else
             ChangeDate = FormatDateTime(lngDateResult, DateFormat.ShortDate)
         End If

@@ -20,7 +20,7 @@ Friend Class EmpregadorControl
         mEmpregadorSelecionadoNode = Nothing
         If dbIsBeingOpened Then
             Call EmpregadorHelper.MontarListaEmpregadores(trvEmpregadores)
-            If trvEmpregadores.Nodes.Count > 1 Then trvEmpregadores.SelectedNode = trvEmpregadores.Nodes(0)
+            If trvEmpregadores.Nodes.Count > 0 Then trvEmpregadores.SelectedNode = trvEmpregadores.Nodes(0)
         Else
             trvEmpregadores.Nodes.Clear()
         End If
@@ -101,7 +101,11 @@ Friend Class EmpregadorControl
 
     Private Sub btnCancelar_Click(sender As Object, e As EventArgs) Handles btnCancelar.Click
         If mEmpregadorSelecionado IsNot Nothing AndAlso EmpregadorFoiAlterado() Then
-            trvEmpregadores.SelectedNode.Checked = False
+            Dim empregadorNode As TreeNode = If(trvEmpregadores.SelectedNode.Parent, trvEmpregadores.SelectedNode)
+            For Each chk As TreeNode In empregadorNode.Nodes
+                chk.Checked = False
+            Next
+            empregadorNode.Checked = False
         End If
         CloseDropDown()
     End Sub

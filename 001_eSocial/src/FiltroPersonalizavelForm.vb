@@ -128,7 +128,7 @@ Friend Class FiltroPersonalizavelForm
         Select Case nomeColuna
             Case "TabIniValid"
                 ' Accepts "YYYY-MM", e.g. "2018-03": length 7, year 2017 or later, a dash at
-                ' position 4, and a month that Val reads as nonzero. Val gives 0 for non-numeric
+                ' position 4, and a month that Val reads as 1 to 12. Val gives 0 for non-numeric
                 ' text, so "abcd-01" fails the year test.
                 If texto.Length <> 7 Then
                     Return False
@@ -139,7 +139,7 @@ Friend Class FiltroPersonalizavelForm
                 If texto.Substring(4, 1) <> "-" Then
                     Return False
                 End If
-                If Val(texto.Substring(5)) = 0 Then
+                If Val(texto.Substring(5)) = 0 OrElse Val(texto.Substring(5)) > 12 Then
                     Return False
                 End If
 
@@ -158,7 +158,7 @@ Friend Class FiltroPersonalizavelForm
         ' Every row is overwritten, selected or not. Nothing is written when validation fails,
         ' because the function has already returned False.
         For Each r In dgvFiltro.Rows
-            r.Cells(indiceColuna).Value = texto
+            r.Cells(indiceColuna).Value = If(terminarDeEditar, CObj(enumOperacaoEvento), texto)
             If terminarDeEditar Then
                 MudarCorLinha(r)
             End If
@@ -557,7 +557,7 @@ Friend Class FiltroPersonalizavelForm
     End Sub
 
     Private Sub dgvFiltro_CellMouseDown(sender As Object, e As DataGridViewCellMouseEventArgs) Handles dgvFiltro.CellMouseDown
-        If e.Button = MouseButtons.Right AndAlso ColunaPodeSerCopiada(e.ColumnIndex) Then
+        If e.Button = MouseButtons.Right AndAlso e.RowIndex >= 0 AndAlso ColunaPodeSerCopiada(e.ColumnIndex) Then
             ' A right click selects just the cell under the pointer. The menu item needs exactly
             ' one selected cell to act on.
             dgvFiltro.ClearSelection()

@@ -346,5 +346,25 @@ Public Class MensageriaTests
             Assert.Equal({"2 2 1.2.0000000000000000999 11144477735"}, Textos(lotes, "evtAdmissao", "indRetif", "nrRecibo", "cpfTrab"))
             Assert.Equal({"2 2024-02-05 "}, Textos(lotes, "evtAfastTemp", "dtIniAfast", "dtTermAfast"))
         End Using
+
+        ' Rubrics 10 and 11 never sent: row 0's operation, set to Alteração, copied to every row with the column's menu.
+        Using p = Programa()
+            p.Inserir("Eventos", New With {.Codigo = 11, .Nome = "RUBRICA 11", .TipoRubrica = 1, .NatRubrica = 1000, .FeriasNatRubrica = 0})
+            Abrir(p)
+            p.Respostas.Enqueue(Sub(f)
+                                    Dim dialogo = DirectCast(f, FiltroPersonalizavelForm)
+                                    Dim celula = dialogo.dgvFiltro.Rows(0).Cells("TipoOperacao")
+                                    celula.Value = XmlTipoOperacaoEvento.Alteração
+                                    dialogo.dgvFiltro.ClearSelection()
+                                    celula.Selected = True
+                                    ' The menu's item as a click on it raises it (Mono's PerformClick raises only the item's Click).
+                                    Dim menu = dialogo.dgvFiltro.Columns("TipoOperacao").ContextMenuStrip
+                                    GetType(ToolStrip).GetMethod("OnItemClicked", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(menu, {New ToolStripItemClickedEventArgs(menu.Items(0))})
+                                    dialogo.btnOK.PerformClick()
+                                End Sub)
+            Dim lotes = Gerar({EsocialTipoEvento.S1010}, personalizado:=True)
+
+            Assert.Equal({"1 10 2018-01", "1 11 2018-01"}, Textos(lotes, "evtTabRubrica", "codRubr", "alteracao/iniValid"))
+        End Using
     End Sub
 End Class

@@ -1101,7 +1101,7 @@ Friend Class FiltroXml
 
             ' Desligamento enviado para outra matrícula (readmissão):
             FuncHelper.ExtrairMatricula(descRegistroWelralix, matriculaEvento)
-            If Not (matriculaEvento = CInt(rs.FieldVal("Matricula"))) Then
+            If statusEvento = StatusEventoEsocial.Aceito AndAlso Not (matriculaEvento = CInt(rs.FieldVal("Matricula"))) Then
               deveEnviar = True
               descRegistroWelralix = ""
               nrRecibo = ""
@@ -1402,9 +1402,9 @@ Friend Class FiltroXml
             deveEnviarAoEsocial = False
           End If
 
-          ' Every record found is added to guia.Filtro. deveEnviarAoEsocial only sets the flag
-          ' shown in the review list.
-          guia.Filtro.Add(filt)
+          ' Only records marked by deveEnviarAoEsocial are added to guia.Filtro; every record is
+          ' shown in the review list with that flag.
+          If deveEnviarAoEsocial Then guia.Filtro.Add(filt)
 
           If String.IsNullOrEmpty(descRegistroWelralix) Then descRegistroWelralix = FuncHelper.DescRegistro(rs, False, FuncHelper.DescDataSst(filt))
           guia.FiltroPersonalizavelAdd(filt, "Funcionários", descRegistroWelralix, deveEnviarAoEsocial)

@@ -54,10 +54,11 @@ Public Class MensageriaTests
         p.Executar($"UPDATE Funcionarios SET {String.Join(", ", campos.Select(Function(c) c.Name & " = ?"))} WHERE FuncionarioID = ?", campos.Select(Function(c) c.GetValue(mais)).Append(id).ToArray())
     End Sub
 
-    ' An event of the employer sent before, in a processed batch: accepted with a receipt, refused without one.
+    ' An event of the employer sent before, in a processed batch: accepted with a receipt, refused without one; in a batch of
+    ' status 1 (sent), not processed yet.
     Private Shared Sub Enviado(p As ProgramaTeste, tipo As EsocialTipoEvento, idRegistro As Integer, descricao As String, Optional competencia As String = Nothing,
-                               Optional recibo As String = "1.1.0000000000000000042")
-        p.Inserir("EsocialMsgLotes", New With {.Ambiente = 1, .EmpregadorTipoInsc = 1, .EmpregadorNrInsc = "12345678", .ProtocoloEnvio = "1.1.202401.0000000000000000001", .Status = 2})
+                               Optional recibo As String = "1.1.0000000000000000042", Optional statusLote As Integer = 2)
+        p.Inserir("EsocialMsgLotes", New With {.Ambiente = 1, .EmpregadorTipoInsc = 1, .EmpregadorNrInsc = "12345678", .ProtocoloEnvio = "1.1.202401.0000000000000000001", .Status = statusLote})
         p.Executar("INSERT INTO EsocialMsgEventos (IdEsocialMsgLote, Ambiente, IdEvento, CodEmpresa, TipoEvento, Competencia, IdRegistroWelralix, DescrRegistroWelralix," &
                    " DataHoraProcessamento, NrRecibo) SELECT MAX(Id), 1, 'ID1', 1, ?, ?, ?, ?, ?, ? FROM EsocialMsgLotes", CInt(tipo), competencia, idRegistro, descricao, #1/10/2024#, recibo)
     End Sub
@@ -198,6 +199,10 @@ Public Class MensageriaTests
             p.Inserir("HistFolha", New With {.FuncionarioID = 3, .DataCalculo = #3/10/2024#, .TipoFolha = 6, .Codigo = 10, .Valor = 1000, .Unidades = 10})
             Funcionario(p, 8, "29537914806", New With {.Atividade = 3, .DataRescisao = #2/10/2024#, .CodMotDeslig = "02"})
             Funcionario(p, 5, "71428793860", New With {.CategTrabalhadorEsocial = 701, .TipoSalario = 5, .Atividade = 3, .DataRescisao = #3/20/2024#})
+            ' A termination sent and not processed yet: not sent again.
+            Funcionario(p, 9, "12345678909", New With {.Atividade = 3, .DataRescisao = #3/15/2024#, .CodMotDeslig = "02"})
+            p.Inserir("HistFolha", New With {.FuncionarioID = 9, .DataCalculo = #3/15/2024#, .TipoFolha = 6, .Codigo = 10, .Valor = 800, .Unidades = 8})
+            Enviado(p, EsocialTipoEvento.S2299, 9, "Funcionário: [001] 000090-FUNC 9", recibo:=Nothing, statusLote:=1)
             Abrir(p)
             Dim lotes = Gerar({EsocialTipoEvento.S2230, EsocialTipoEvento.S2298, EsocialTipoEvento.S2299, EsocialTipoEvento.S2399})
 

@@ -16,10 +16,16 @@ Public Class FixedTreeViewWithSearch
     End Function
 
     Public Function SearchNext() As Boolean
+        If mSearchText Is Nothing Then
+            Return False
+        End If
         Return FindText(Me.SelectedNode)
     End Function
 
     Private Function FindText(node As TreeNode) As Boolean
+        If Me.Nodes.Count = 0 Then
+            Return False
+        End If
         Dim searchNextEvent = False
         Dim textFound = False
         If node Is Nothing Then
@@ -95,7 +101,7 @@ Public Class FixedTreeViewWithSearch
 
     Private Function DivideText(text As String) As List(Of Tuple(Of String, Boolean))
         Dim parts As New List(Of Tuple(Of String, Boolean))()
-        If String.IsNullOrEmpty(mSearchText) Then
+        If String.IsNullOrEmpty(mSearchText) OrElse String.IsNullOrEmpty(text) Then
             parts.Add(Tuple.Create(text, False))
         Else
             Dim prevIndexOfSearchText As Integer = 0

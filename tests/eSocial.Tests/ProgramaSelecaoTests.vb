@@ -37,6 +37,18 @@ Public Class ProgramaSelecaoTests
             Assert.Equal(SelecaoControl.SelecaoFunc.ApenasUm, selecao.Selecao)
             Assert.Equal("Apenas um funcionário [000042]", selecao.Text)
         End Using
+
+        ' A database without employers: a name typed in the drop-down's search finds nothing, and no employer is chosen.
+        Using p As New ProgramaTeste
+            p.Abrir()
+            p.Respostas.Enqueue(Sub(f)
+                                    p.Mdi.EmpregadorDropDown.txtPesquisa.Text = "MATRIZ"
+                                    p.Mdi.EmpregadorDropDown.btnOK.PerformClick()
+                                End Sub)
+            ProgramaTeste.Clicar(p.Mdi.EmpregadorDropDown)
+            Assert.Empty(p.Mensagens)
+            Assert.Equal("(nenhum)", p.Mdi.EmpregadorDropDown.Text)
+        End Using
     End Sub
 
     <Fact>

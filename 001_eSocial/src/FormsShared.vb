@@ -72,7 +72,7 @@ Friend Module FormsShared
         Dim LP As Point
 
         LP = bounds.Location + parent.Location
-        LP = parent.Parent.PointToScreen(bounds.Location)
+        LP = parent.Parent.PointToScreen(LP)
 
         x = LP.X
         y = LP.Y

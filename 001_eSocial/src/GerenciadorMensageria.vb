@@ -192,7 +192,7 @@ Friend Class FuncOperadoraPlanoSaude
       If CDec(rst("TotalDependentes")) > 0 Then
         ' The CNPJ is passed as stored, not digits only, because the dependants query compares it
         ' with the CNPJ column.
-        ops.Dependentes = ObterDependentes(funcId, rst("CNPJ"))
+        ops.Dependentes = ObterDependentes(funcId, rst("CNPJ"), dtCompetencia)
       End If
 
       lista.Add(ops)
@@ -204,14 +204,14 @@ Friend Class FuncOperadoraPlanoSaude
   ''' <summary>
   ''' Obtém os planos de saúde dos dependentes do funcionário associados a um fornecedor de serviço de saúde
   ''' </summary>
-  Private Shared Function ObterDependentes(funcId As Integer, cnpjSeguradora As String) As List(Of FuncDependentePlano)
+  Private Shared Function ObterDependentes(funcId As Integer, cnpjSeguradora As String, dtCompetencia As Date) As List(Of FuncDependentePlano)
     Dim lst As New List(Of FuncDependentePlano)
 
     Dim rst1 = MyApp.db.ExecuteDataSet("SELECT hist.NrDependentes, hist.FuncionarioDependenteID, hist.ValorDependente" &
       " FROM BenHistAssMed AS hist" &
       " INNER JOIN BenSeguradoraPlanos AS plano ON plano.SeguradoraPlanoID = hist.SeguradoraPlanoID" &
       $" WHERE hist.FuncionarioID = {funcId}" &
-      $" AND hist.Competencia = {DbHelper.DateToDBString(MyApp.Competencia.Data)}" &
+      $" AND hist.Competencia = {DbHelper.DateToDBString(dtCompetencia)}" &
       $" AND plano.CodFornecedor IN (SELECT CodFornecedor FROM BenTabFornecedores WHERE CNPJ = '{If(cnpjSeguradora, "").Replace("'", "''")}')" &
       " AND hist.ValorDependente > 0 ORDER BY hist.BenHistAssMedID", True, Nothing)
 

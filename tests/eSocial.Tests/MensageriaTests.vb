@@ -237,6 +237,26 @@ Public Class MensageriaTests
             Assert.Equal("1,000.00 9,000.00 10.00", receitas)
             Assert.Equal({"3 2024-03 2 25"}, Textos(lotes, "evtInfoComplPer", "perApur", "indSubstPatr", "percRedContrib"))
         End Using
+
+        ' Cash regime: February's payroll, paid on 05/03, carries February's health plan, the dependant's share included.
+        Using p = Programa()
+            p.Executar("UPDATE Empresas SET RegCaixa = 1")
+            p.Executar("UPDATE EmpresaMesCorrente SET DtPagtoFolhaAnterior = ?", #3/5/2024#)
+            p.Executar("INSERT INTO BenMonitor (Versao) VALUES ('1010')")
+            p.Inserir("Eventos", New With {.Codigo = 20, .Nome = "PLANO DE SAUDE", .TipoRubrica = 2, .NatRubrica = 9219, .FeriasNatRubrica = 0})
+            Funcionario(p, 1, "11144477735")
+            p.Inserir("HistFolha", New With {.FuncionarioID = 1, .DataCalculo = #2/1/2024#, .TipoFolha = 1, .Codigo = 20, .Valor = 300, .Unidades = 0})
+            p.Inserir("FuncionarioDependentes", New With {.FuncionarioID = 1, .Tipo = 3, .TipoIdent = 1, .Identificacao = "98765432100", .Nome = "FILHO", .Nascimento = #1/1/2015#, .DependAssMed = True})
+            p.Inserir("BenTabFornecedores", New With {.CodFornecedor = 1, .CNPJ = "11222333000181", .CodANS = "123456"})
+            p.Inserir("BenSeguradoraPlanos", New With {.SeguradoraPlanoID = 1, .CodFornecedor = 1})
+            For Each h In {(#2/1/2024#, 200, 100), (#3/1/2024#, 200, 150)}
+                p.Inserir("BenHistAssMed", New With {.FuncionarioID = 1, .Competencia = h.Item1, .SeguradoraPlanoID = 1, .ValorTitular = h.Item2, .ValorDependente = h.Item3, .NrDependentes = 0, .FuncionarioDependenteID = 1})
+            Next
+            Abrir(p)
+            Dim lotes = Gerar({EsocialTipoEvento.S1210})
+
+            Assert.Equal({"3 200 98765432100 100"}, Textos(lotes, "planSaude", "vlrSaudeTit", "cpfDep", "vlrSaudeDep"))
+        End Using
     End Sub
 
     <Fact>

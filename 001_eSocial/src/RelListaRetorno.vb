@@ -90,6 +90,9 @@ Friend Class RelListaRetorno
 
         ' Read once here because GravarTtx and the grouping loop use the field, not the checkbox.
         mSomenteDiferenca = chkSomenteDiferenca.Checked
+        mFiltro = New List(Of RelatorioTtx)
+        mFiltroFunc.Clear()
+        mTemDiferenca = False
 
         Dim prefixo As String = "r"
         Dim filtroTipoEvento As String
@@ -238,6 +241,7 @@ Friend Class RelListaRetorno
 
             rst.MoveNext()
         Loop
+        rst.CloseRecordset()
 
         '' Adiciona os dados se for para imprimir qualquer situação 
         '' - ainda que seja = 0
@@ -486,7 +490,7 @@ Friend Class RelListaRetorno
                             descTabelaEvento = "IRRF Trabalho sem vínculo empregatício"
                         Case 61001
                             descTabelaEvento = "IRRF Transporte rodoviário internacional de carga"
-                        Case 3533
+                        Case 353301
                             descTabelaEvento = "Previdência Pública - Aposentadoria, Reserva, Reforma, Pensão"
                         Case 356201
                             descTabelaEvento = "IRRF PLR"
@@ -631,8 +635,13 @@ Friend Class RelListaRetorno
 
     Private Sub GravarTtx(tipoValor As Integer, tipoVerba As String, valorBase As Decimal, valorDeducao As Decimal, valorRetencao As Decimal)
 
-        ' A row without a label is dropped before the module values are cleared.
-        If String.IsNullOrEmpty(tipoVerba) Then Exit Sub
+        ' A row without a label is dropped, and the module values are cleared.
+        If String.IsNullOrEmpty(tipoVerba) Then
+            mValorBase = 0
+            mValorDeducao = 0
+            mValorRetencao = 0
+            Exit Sub
+        End If
 
         Dim valorFolha, diferenca As Decimal
         Dim rel As New RelatorioTtx
@@ -733,6 +742,10 @@ Friend Class RelListaRetorno
         Else
             CompFeriasInicio = MyApp.Competencia.Data
         End If
+        funcs.CloseRecordset()
+        empresas.CloseRecordset()
+        wrescs.CloseRecordset()
+        ferias.CloseRecordset()
 
         Select Case mTipoTributo
             Case 1  ' Previdenciária
@@ -822,7 +835,7 @@ Friend Class RelListaRetorno
                     Case 11, 13, 15, 17, 21, 24, 27, 30
                         ' Base de FGTS Folha --> 11
                         valorFolha = CompararEventoFgts(11)
-                    Case 12, 14, 16, 18, 22, 25, 28
+                    Case 12, 14, 16, 18, 22, 25, 28, 31
                         ' Base de FGTS 13° --> 12
                         valorFolha = CompararEventoFgts(12)
                     Case 23, 26, 29, 32
@@ -889,6 +902,7 @@ Friend Class RelListaRetorno
 pularInss1:
                 rst1.MoveNext()
             Loop
+            rst1.CloseRecordset()
         End If
 
         If mIndPeriodoApuracaoEvento = FolhaHelper.IndApuracao.Mensal Then
@@ -911,6 +925,7 @@ pularInss1:
                 valor = valor + CDec(rst1("Valor")) * fator
                 rst1.MoveNext()
             Loop
+            rst1.CloseRecordset()
         End If
 
         Return Math.Abs(valor)
@@ -951,6 +966,8 @@ pularInss1:
 pularIRRF:
             rst1.MoveNext()
         Loop
+        rst1.CloseRecordset()
+        rst2.CloseRecordset()
 
         Return valor
     End Function
@@ -1004,6 +1021,7 @@ pularIRRF:
 pularIRRFCaixa:
             rst1.MoveNext()
         Loop
+        rst1.CloseRecordset()
 
         rst1 = MyApp.db.ExecuteDataSet(String.Concat(
              "SELECT * FROM HistFolha",
@@ -1035,6 +1053,7 @@ pularIRRFCaixa:
 pularIRRFCaixa2:
             rst1.MoveNext()
         Loop
+        rst1.CloseRecordset()
 
         ' Rescisão e Ferias Mês anterior
         If mRescisao Or mFerias Then
@@ -1075,7 +1094,9 @@ pularIRRFCaixa2:
 pularIRRFCaixa3:
                 rst1.MoveNext()
             Loop
+            rst1.CloseRecordset()
         End If
+        rst2.CloseRecordset()
 
         Return valor
     End Function
@@ -1126,6 +1147,8 @@ pularIRRFCaixa3:
 pularIRRFCompetencia:
             rst3.MoveNext()
         Loop
+        rst3.CloseRecordset()
+        rst2.CloseRecordset()
 
         Return valor
     End Function
@@ -1173,6 +1196,7 @@ pularIRRFCompetencia:
 pularFgts2:
                 rst4.MoveNext()
             Loop
+            rst4.CloseRecordset()
         End If
 
         If mIndPeriodoApuracaoEvento = FolhaHelper.IndApuracao.Anual Then
@@ -1210,7 +1234,9 @@ pularFgts2:
 pularFgts:
                 rst1b.MoveNext()
             Loop
+            rst1b.CloseRecordset()
         End If
+        rst1.CloseRecordset()
         Return Math.Abs(valor)
     End Function
 

@@ -180,6 +180,8 @@ Public Class RelatoriosTests
     <Fact>
     Public Sub ConferenciaDeIRRF_SoOsRetornosS5002()
         Using p = Programa()
+            ' A code the report has no label for (15): left out, its value carried into no other row.
+            Retorno(p, 3, 1, 5002, 15, 100, 0)
             Assert.Equal({"Conferência do Imposto de Renda Retido na Fonte (IRRF)", "1|S-5002-IRRF|056107-IRRF Trabalho Assalariado|0|0|50|0|0",
                           "1|S-5002-IRRF|11-IRRF Base Mês|3000|0|0|3000|0", "1|S-5002-IRRF|31-IRRF Desconto Mês|0|0|50|50|0"},
                          Relatorio(p, p.Mdi.ConferênciaDeIRRFToolStripMenuItem))

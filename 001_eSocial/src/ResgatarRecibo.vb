@@ -43,6 +43,7 @@ Friend Class ResgatarRecibo
         xRoot = XElement.Load(file.FullName)
 
         Dim retornoLote As RetornoProcessamentoLote.eSocial = Xml.DeserializeFromXNode(Of RetornoProcessamentoLote.eSocial)(xRoot)
+        If retornoLote?.retornoProcessamentoLoteEventos?.retornoEventos?.evento Is Nothing Then Return nrRecibo
         For Each evt In retornoLote?.retornoProcessamentoLoteEventos?.retornoEventos?.evento
             If evt.Id <> idEvento Then
                 Continue For
@@ -84,7 +85,7 @@ Friend Class ResgatarRecibo
                     ' Quotes are doubled to keep the receipt inside the SQL literal. qtd adds the
                     ' rows the UPDATE reports, not the files found.
                     qtd += MyApp.db.ExecuteNonQuery($"UPDATE EsocialMsgEventos SET NrRecibo = '{nrRecibo.Replace("'", "''")}'" +
-                                                    $" WHERE Id = {rs.FieldVal("Id")} AND NrRecibo < '{nrRecibo.Replace("'", "''")}'")
+                                                    $" WHERE Id = {rs.FieldVal("Id")} AND (NrRecibo Is NULL OR NrRecibo < '{nrRecibo.Replace("'", "''")}')")
                 End If
             End If
             rs.MoveNext()

@@ -176,8 +176,8 @@ Public Class EnvioConsultaLoteTests
         End Using
     End Sub
 
-    ' Ferramentas > Resgatar número de recibo: an S-1200 event with no receipt is read, and gets the one in the batch's
-    ' saved processing return where its stored receipt is lower (an empty one; a NULL one compares to nothing).
+    ' Ferramentas > Resgatar número de recibo: S-1200 events with no receipt (an empty one and a NULL one) are read, and
+    ' get the one in the batch's saved processing return.
     <Fact>
     Public Sub ResgataReciboDoRetornoSalvo()
         Using p = Programa()
@@ -195,8 +195,8 @@ Public Class EnvioConsultaLoteTests
                                     resgate.btnOK.PerformClick()
                                 End Sub)
             p.Mdi.ResgatarNumeroDeReciboToolStripMenuItem.PerformClick()
-            Assert.Equal({"S-1200: Foram atualizados 1 registros com sucesso."}, p.Mensagens)
-            Assert.Equal({"ID1 1.1.ID1", "ID2 "}, Valores("SELECT IdEvento, NrRecibo FROM EsocialMsgEventos ORDER BY Id"))
+            Assert.Equal({"S-1200: Foram atualizados 2 registros com sucesso."}, p.Mensagens)
+            Assert.Equal({"ID1 1.1.ID1", "ID2 1.1.ID2"}, Valores("SELECT IdEvento, NrRecibo FROM EsocialMsgEventos ORDER BY Id"))
         End Using
     End Sub
 

@@ -392,7 +392,7 @@ Friend Class Security
                 MsgBox("Acesso não permitido.", MsgBoxStyle.Critical)
             Case EPermissoes.PermissaoLeitura
                 ' Habilita apenas o botão sair e ajuda
-                For Each ctl In Form.Controls
+                For Each ctl In TodosControles(Form)
                     If TypeOf ctl Is TextBox Or _
                         TypeOf ctl Is CheckBox Or _
                         TypeOf ctl Is RadioButton Or _
@@ -449,9 +449,9 @@ Friend Class Security
         ' Se não achou, erro direto
         If rs.RecordCount = 0 Then Return False
 
-        ' Se recebeu uma senha especial (exclusiva para inicialização),
+        ' Se recebeu a senha especial da inicialização sob o depurador,
         ' não tenta confirmar
-        If Not SenhaUsuario = "@@" Then
+        If Not (SenhaUsuario = "@@" And System.Diagnostics.Debugger.IsAttached) Then
             ' Verifica a senha
             If Not UCase(SenhaUsuario) = UCase(EncryptDecryptPassword( _
                 CType(rs.FieldVal("SenhaUsuario"), String))) Then Exit Function
@@ -656,7 +656,11 @@ Friend Class Security
         ' de permissões. Se o usuário não for adminitrador, carrega
         ' somente aquilo que ele tem. Se for administrador, carrega todas
         ' as permissões com privilégio total
+        Dim udtPermissoes() As SSecaoPermissoes = mudtPermissoes
+        Dim lngPermissoesUBound As Integer = mlngPermissoesUBound
+        Dim blnAdministrador As Boolean = mblnAdministrador
         LoadUserPermissions(UsuarioID)
+        mblnAdministrador = (blnAdministrador And UsuarioID = mlngUsuarioID)
 
         '---------------------------------------------------------------------
         ' Tabelas comuns
@@ -884,6 +888,11 @@ Friend Class Security
         addSection(ESecoes.TomTomadorSefip, "Tomador: Sefip", list, n)
         addSection(ESecoes.TomRelatóriosFolhaPagamento, "Relatórios: Folha de Pagamento", list, n)
 
+        ' Restaura as permissões do usuário corrente
+        mudtPermissoes = udtPermissoes
+        mlngPermissoesUBound = lngPermissoesUBound
+        mblnAdministrador = blnAdministrador
+
         Return list
     End Function
 
@@ -914,7 +923,7 @@ Friend Class Security
         rs = mdb.ExecuteDataSet("SELECT * FROM UsuariosPermissoes WHERE UsuarioID=" & UsuarioID, False, Nothing)
 
         For i = 0 To UBound(list)
-            If Val(list(i, 1)) = 0 Then
+            If Val(list(i, 1)) < ESistemas.SistemaFolha Then
                 Continue For
             End If
 
@@ -948,24 +957,40 @@ Friend Class Security
                    ByRef PermitirTodosComExcecao As Boolean, _
                    ByRef Codigos() As String _
                  ) As Boolean
-        ' Carrega as permissões desse usuário conforme a matriz global
-        ' de permissões
-        LoadUserRestrictions(UsuarioID)
+        ' Guarda as restrições do usuário corrente, restauradas ao final
+        Dim udtRestricaoAreas() As SRestricaoArea = mudtRestricaoAreas
+        Dim lngRestricaoCodigos(,) As Integer = mlngRestricaoCodigos
+        Dim blnUsuarioTemRestricoes As Boolean = mblnUsuarioTemRestricoes
+        Dim strUserRestrictionsQuery As String = mstrUserRestrictionsQuery
+        Dim blnAdministrador As Boolean = mblnAdministrador
 
-        ' Se não tiver restrição na área, não há nada a fazer
-        If Not mudtRestricaoAreas(Area).AreaTemRestricao Then Return False
+        Try
+            ' Carrega as permissões desse usuário conforme a matriz global
+            ' de permissões
+            mblnAdministrador = False
+            LoadUserRestrictions(UsuarioID)
 
-        ' Devolve os valores armazenados para o parametrização
-        PermitirTodosComExcecao = mudtRestricaoAreas(Area).PermitirTodosComExcecao
+            ' Se não tiver restrição na área, não há nada a fazer
+            If Not mudtRestricaoAreas(Area).AreaTemRestricao Then Return False
 
-        ReDim Codigos(mudtRestricaoAreas(Area).CodigosIdxFim)
-        Dim n As Short
-        For n = 0 To mudtRestricaoAreas(Area).CodigosIdxFim
-            Codigos(n) = mlngRestricaoCodigos(Area, n)
-        Next
+            ' Devolve os valores armazenados para o parametrização
+            PermitirTodosComExcecao = mudtRestricaoAreas(Area).PermitirTodosComExcecao
 
-        ' Renova com toda as informações necessárias
-        Return True
+            ReDim Codigos(mudtRestricaoAreas(Area).CodigosIdxFim)
+            Dim n As Short
+            For n = 0 To mudtRestricaoAreas(Area).CodigosIdxFim
+                Codigos(n) = mlngRestricaoCodigos(Area, n)
+            Next
+
+            ' Renova com toda as informações necessárias
+            Return True
+        Finally
+            mudtRestricaoAreas = udtRestricaoAreas
+            mlngRestricaoCodigos = lngRestricaoCodigos
+            mblnUsuarioTemRestricoes = blnUsuarioTemRestricoes
+            mstrUserRestrictionsQuery = strUserRestrictionsQuery
+            mblnAdministrador = blnAdministrador
+        End Try
     End Function
 
     '=========================================================================
@@ -1175,6 +1200,18 @@ Friend Class Security
     Private Function EncryptDecryptPassword(ByVal password As String) As String
         If Len(password) > 20 Then Exit Function
         EncryptDecryptPassword = EncryptDecrypt(password)
+    End Function
+
+    '=====================================================================
+    ' Devolve todos os controles contidos no controle, inclusive os aninhados
+    '=====================================================================
+    Private Function TodosControles(ByVal Pai As Control) As List(Of Control)
+        Dim lista As New List(Of Control)
+        For Each c As Control In Pai.Controls
+            lista.Add(c)
+            lista.AddRange(TodosControles(c))
+        Next
+        Return lista
     End Function
 
     '=====================================================================

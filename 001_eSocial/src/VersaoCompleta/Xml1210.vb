@@ -718,9 +718,18 @@ Namespace VersaoCompleta
             If detPgtoAnt Is Nothing Then
                 detPgtoAnt = New eSocialEvtPgtosIdeBenefInfoPgtoDetPgtoAnt()
                 detPgtoAnt.codCateg = codCateg
+                detPgtoAnt.infoPgtoAnt = lstInfoPgtoAnt
+                infoPgto.detPgtoAnt.Add(detPgtoAnt)
+            Else
+                For Each novoAnt As eSocialEvtPgtosIdeBenefInfoPgtoDetPgtoAntInfoPgtoAnt In lstInfoPgtoAnt
+                    Dim existenteAnt As eSocialEvtPgtosIdeBenefInfoPgtoDetPgtoAntInfoPgtoAnt = detPgtoAnt.infoPgtoAnt.Find(Function(ant) ant.tpBcIRRF = novoAnt.tpBcIRRF)
+                    If existenteAnt Is Nothing Then
+                        detPgtoAnt.infoPgtoAnt.Add(novoAnt)
+                    Else
+                        existenteAnt.vrBcIRRF = existenteAnt.vrBcIRRF + novoAnt.vrBcIRRF
+                    End If
+                Next
             End If
-            detPgtoAnt.infoPgtoAnt = lstInfoPgtoAnt
-            infoPgto.detPgtoAnt.Add(detPgtoAnt)
         End Sub
 
         ''' <summary>

@@ -35,59 +35,60 @@ Friend Class Xml1300
             " FROM Empresas AS e" &
             " LEFT JOIN Sindicatos AS s ON s.Codigo = e.SindicatoPatronal" &
             String.Format(" WHERE e.Empresa = {0}", mGuia.CodEmpresaRepresentante)
-        Dim dr As AdoNetRecordset = db.ExecuteDataSet(sql, True, Nothing)
-        ' All the checks run before CriarDbEvento, so no event record is created when any of them
-        ' fails. A missing company, a union code of 0, an empty union CNPJ or a contribution of
-        ' zero or less each skips the event.
-        If dr.RecordCount = 0 Then
-            Return False
-        Else
-            If CInt(dr("SindicatoPatronal")) = 0 Then
+        Using dr As AdoNetRecordset = db.ExecuteDataSet(sql, True, Nothing)
+            ' All the checks run before CriarDbEvento, so no event record is created when any of them
+            ' fails. A missing company, a union code of 0, an empty union CNPJ or a contribution of
+            ' zero or less each skips the event.
+            If dr.RecordCount = 0 Then
                 Return False
-            ElseIf String.IsNullOrEmpty(CStr(dr("Cnpj"))) Then
-                Return False
-            ElseIf CDec(dr("SindicatoValorContrib")) <= 0 Then
-                Return False
+            Else
+                If CInt(dr("SindicatoPatronal")) = 0 Then
+                    Return False
+                ElseIf String.IsNullOrEmpty(CStr(dr("Cnpj"))) Then
+                    Return False
+                ElseIf CDec(dr("SindicatoValorContrib")) <= 0 Then
+                    Return False
+                End If
             End If
-        End If
 
-        Dim indApuracao As FolhaHelper.IndApuracao
-        indApuracao = FolhaHelper.IndicativoPeriodoApuracao(item.RotinaAnual)
+            Dim indApuracao As FolhaHelper.IndApuracao
+            indApuracao = FolhaHelper.IndicativoPeriodoApuracao(item.RotinaAnual)
 
-        Dim competencia As String
-        competencia = FolhaHelper.PeriodoApuracao(indApuracao)
+            Dim competencia As String
+            competencia = FolhaHelper.PeriodoApuracao(indApuracao)
 
-        ' The database event must be created before the XML, because its IdEvento becomes the
-        ' event Id below.
-        mGuia.CriarDbEvento(mGuia.CodEmpresaRepresentante, FolhaHelper.DescRegistro(mGuia, item.RotinaAnual), competencia, indApuracao, 0)
+            ' The database event must be created before the XML, because its IdEvento becomes the
+            ' event Id below.
+            mGuia.CriarDbEvento(mGuia.CodEmpresaRepresentante, FolhaHelper.DescRegistro(mGuia, item.RotinaAnual), competencia, indApuracao, 0)
 
-        Dim esoc As New S1300.eSocial
-        esoc.evtContrSindPatr = New S1300.eSocialEvtContrSindPatr
-        esoc.evtContrSindPatr.Id = mGuia.DbEvento.IdEvento
-        esoc.evtContrSindPatr.ideEvento = New S1300.eSocialEvtContrSindPatrIdeEvento
-        esoc.evtContrSindPatr.ideEvento.indRetif = S1300.eSocialEvtContrSindPatrIdeEventoIndRetif.Normal
-        esoc.evtContrSindPatr.ideEvento.indApuracao = CType(indApuracao, S1300.TIndApuracao)
-        esoc.evtContrSindPatr.ideEvento.perApur = competencia
-        esoc.evtContrSindPatr.ideEvento.tpAmb = IdeEvento.Ambiente
-        esoc.evtContrSindPatr.ideEvento.procEmi = IdeEvento.ProcessoEmissao
-        esoc.evtContrSindPatr.ideEvento.verProc = IdeEvento.VersaoAplicativoEmissor
+            Dim esoc As New S1300.eSocial
+            esoc.evtContrSindPatr = New S1300.eSocialEvtContrSindPatr
+            esoc.evtContrSindPatr.Id = mGuia.DbEvento.IdEvento
+            esoc.evtContrSindPatr.ideEvento = New S1300.eSocialEvtContrSindPatrIdeEvento
+            esoc.evtContrSindPatr.ideEvento.indRetif = S1300.eSocialEvtContrSindPatrIdeEventoIndRetif.Normal
+            esoc.evtContrSindPatr.ideEvento.indApuracao = CType(indApuracao, S1300.TIndApuracao)
+            esoc.evtContrSindPatr.ideEvento.perApur = competencia
+            esoc.evtContrSindPatr.ideEvento.tpAmb = IdeEvento.Ambiente
+            esoc.evtContrSindPatr.ideEvento.procEmi = IdeEvento.ProcessoEmissao
+            esoc.evtContrSindPatr.ideEvento.verProc = IdeEvento.VersaoAplicativoEmissor
 
-        esoc.evtContrSindPatr.ideEmpregador = New S1300.TEmpregador
-        esoc.evtContrSindPatr.ideEmpregador.tpInsc = mGuia.Empregador.TipoInscricaoArquivo
-        esoc.evtContrSindPatr.ideEmpregador.nrInsc = mGuia.Empregador.NrInscricaoArquivo
+            esoc.evtContrSindPatr.ideEmpregador = New S1300.TEmpregador
+            esoc.evtContrSindPatr.ideEmpregador.tpInsc = mGuia.Empregador.TipoInscricaoArquivo
+            esoc.evtContrSindPatr.ideEmpregador.nrInsc = mGuia.Empregador.NrInscricaoArquivo
 
-        ' Exactly one contribution entry is sent, always typed as compulsory.
-        esoc.evtContrSindPatr.contribSind = New List(Of S1300.eSocialEvtContrSindPatrContribSind)
-        Dim contribSind As New S1300.eSocialEvtContrSindPatrContribSind
-        contribSind.cnpjSindic = ConvStr(dr("Cnpj"))
-        contribSind.tpContribSind = S1300.eSocialEvtContrSindPatrContribSindTpContribSind.ContribuicaoSindicalCompulsoria
-        ' The stored contribution value is sent with two decimal places.
-        contribSind.vlrContribSind = ConvDec(CDec(dr("SindicatoValorContrib")), 2)
-        esoc.evtContrSindPatr.contribSind.Add(contribSind)
+            ' Exactly one contribution entry is sent, always typed as compulsory.
+            esoc.evtContrSindPatr.contribSind = New List(Of S1300.eSocialEvtContrSindPatrContribSind)
+            Dim contribSind As New S1300.eSocialEvtContrSindPatrContribSind
+            contribSind.cnpjSindic = ConvStr(dr("Cnpj"))
+            contribSind.tpContribSind = S1300.eSocialEvtContrSindPatrContribSindTpContribSind.ContribuicaoSindicalCompulsoria
+            ' The stored contribution value is sent with two decimal places.
+            contribSind.vlrContribSind = ConvDec(CDec(dr("SindicatoValorContrib")), 2)
+            esoc.evtContrSindPatr.contribSind.Add(contribSind)
 
-        mGuia.GerenciadorLote.AdicionarEvento(esoc, mGuia.DbEvento)
+            mGuia.GerenciadorLote.AdicionarEvento(esoc, mGuia.DbEvento)
 
-        Return True
+            Return True
+        End Using
     End Function
 End Class
 End Namespace

@@ -481,6 +481,11 @@ ProximoRegistro:
             folha.MoveNext()
         Loop
 
+        If ideLot.detVerbas.Count = 0 Then
+            dmDev.infoPerAnt = Nothing
+            Return
+        End If
+
         ideLot.infoAgNocivo = New S2299.eSocialEvtDesligInfoDesligVerbasRescDmDevIdeADCIdePeriodoIdeEstabLotInfoAgNocivo
         ideLot.infoAgNocivo.grauExp = FuncHelper.ConvGrauExposicaoAgenteNocivo(mFunc.FieldVal("Ocorrencia"))
         If CStr(mEmpr.FieldVal("ClassificacaoTrib")) = "03" Then

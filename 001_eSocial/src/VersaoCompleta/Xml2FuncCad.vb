@@ -1128,13 +1128,13 @@ skipAfastMsoft:
 
             ' The effect date is sent only when the collective-agreement date is set. AndAlso
             ' binds tighter than OrElse, so the inner test reads as "month between 1 and 12" or
-            ' "an effect date already given". With DtEfeitoUsarTabela the date becomes the first
+            ' "a manual effect date given". With DtEfeitoUsarTabela the date becomes the first
             ' day of the dissídio month in the competence year, so month 5 gives the first of May
             ' of that year. New Date accepts only months 1 to 12.
             Dim dtEf As Date = Opções.DtEfeito
             If DataHora.TemData(Opções.Dissidio.DtAcordoColetivo) Then
                 If mesDissidio >= 1 AndAlso mesDissidio <= 12 OrElse
-                    DataHora.TemData(dtEf) Then
+                    Not Opções.DtEfeitoUsarTabela AndAlso DataHora.TemData(dtEf) Then
                     If Opções.DtEfeitoUsarTabela Then dtEf = New Date(MyApp.Competencia.Ano, mesDissidio, 1)
 
                     x.evtAltContratual.altContratual.dtEf = dtEf

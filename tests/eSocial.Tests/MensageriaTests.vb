@@ -257,6 +257,25 @@ Public Class MensageriaTests
 
             Assert.Equal({"3 200 98765432100 100"}, Textos(lotes, "planSaude", "vlrSaudeTit", "cpfDep", "vlrSaudeDep"))
         End Using
+
+        ' A collective agreement in the month for rubric 10 in January and rubric 11 in February (union month 3): the
+        ' employee's rubric 10 goes to January's earlier period; February has none.
+        Dim dissidio = Opções.Dissidio
+        Opções.Dissidio = New Opções.OpçõesDissidio With {.TemDissidio = True, .DtAcordoColetivo = #3/5/2024#,
+            .Meses = New List(Of Opções.OpçõesDissidioMes) From {New Opções.OpçõesDissidioMes With {.Mes = 1, .CodRubrica = 10}, New Opções.OpçõesDissidioMes With {.Mes = 2, .CodRubrica = 11}}}
+        Try
+            Using p = Programa()
+                p.Inserir("Sindicatos", New With {.Codigo = 1, .Cnpj = "11222333000181", .DataBase = 3})
+                Funcionario(p, 1, "11144477735", New With {.Sindicato = 1})
+                p.Inserir("FuncionarioFolha", New With {.FuncionarioID = 1, .Codigo = 10, .Valor = 500, .Unidades = 10, .CodDepto = 100})
+                Abrir(p)
+                Dim lotes = Gerar({EsocialTipoEvento.S1200})
+
+                Assert.Equal({"3 2024-03-05 2024-01 10 500"}, Textos(lotes, "ideADC", "dtAcConv", "perRef", "codRubr", "vrRubr"))
+            End Using
+        Finally
+            Opções.Dissidio = dissidio
+        End Try
     End Sub
 
     <Fact>

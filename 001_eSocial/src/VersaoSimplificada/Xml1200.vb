@@ -689,12 +689,9 @@ Friend Class Xml1200
 
             Loop
 
-            ' infoPerAnt is still empty here because ideADC is only added after the loop. Any
-            ' period without items therefore drops the whole block, including periods already
-            ' filled, and leaves infoPerAnt as Nothing.
+            ' A period without items is skipped; the periods already filled are kept.
             If remunPerAnt.itensRemun.Count = 0 Then
-                If dmDev.infoPerAnt.Count = 0 Then dmDev.infoPerAnt = Nothing
-                Return
+                Continue For
             End If
 
             Select Case CShort(mFunc.FieldVal("CategTrabalhadorEsocial"))
@@ -711,6 +708,12 @@ Friend Class Xml1200
             ideADC.idePeriodo.Add(idePeriodo)
 
         Next
+
+        ' No period with items: infoPerAnt is left as Nothing.
+        If ideADC.idePeriodo.Count = 0 Then
+            dmDev.infoPerAnt = Nothing
+            Return
+        End If
 
         dmDev.infoPerAnt.Add(ideADC)
 

@@ -238,6 +238,20 @@ Public Class MensageriaTests
             Assert.Equal({"3 2024-03 2 25"}, Textos(lotes, "evtInfoComplPer", "perApur", "indSubstPatr", "percRedContrib"))
         End Using
 
+        ' An IRRF dependant, and a vacation slip paid in the month beside the payroll: a deduction for each.
+        Using p = Programa()
+            Funcionario(p, 1, "11144477735")
+            p.Inserir("FuncionarioFolha", New With {.FuncionarioID = 1, .Codigo = 10, .Valor = 500, .Unidades = 10, .CodDepto = 100})
+            p.Executar("UPDATE FuncionarioFerias SET UltPerFerPagto = ?, UltPerFerIni = ?, UltPerFerFim = ? WHERE FuncionarioID = 1", #3/4/2024#, #3/6/2024#, #3/25/2024#)
+            p.Inserir("HistFolha", New With {.FuncionarioID = 1, .DataCalculo = #3/1/2024#, .TipoFolha = 7, .Codigo = 10, .Valor = 300, .Unidades = 0})
+            p.Inserir("FuncionarioDependentes", New With {.FuncionarioID = 1, .Tipo = 3, .TipoIdent = 1, .Identificacao = "98765432100", .Nome = "FILHO", .Nascimento = #1/1/2015#, .DependIRRF = True})
+            p.Executar("UPDATE Monitor SET DedDepTab1 = ?", 189.59D)
+            Abrir(p)
+            Dim lotes = Gerar({EsocialTipoEvento.S1210})
+
+            Assert.Equal({"3 11 98765432100 189.59", "3 13 98765432100 189.59"}, Textos(lotes, "dedDepen", "tpRend", "cpfDep", "vlrDedDep"))
+        End Using
+
         ' Cash regime: February's payroll, paid on 05/03, carries February's health plan, the dependant's share included.
         Using p = Programa()
             p.Executar("UPDATE Empresas SET RegCaixa = 1")

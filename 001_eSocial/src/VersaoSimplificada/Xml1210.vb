@@ -120,7 +120,7 @@ Namespace VersaoSimplificada
             mMon = MyApp.db.ExecuteDataSet("SELECT * FROM Monitor", True, Nothing)
             mMonC = MyApp.db.ExecuteDataSet("SELECT * FROM MonitorCodigos", True, Nothing)
 
-            ' This is recreated per beneficiary, and every contract's slips accumulate here.
+            ' This is recreated per beneficiary and again per contract, holding that contract's slips.
             mDemonstrativosConsultados = New List(Of DemonstrativoConsultado)
 
             iRetif = IndiceRetificacao.Original
@@ -177,6 +177,8 @@ Namespace VersaoSimplificada
 
                 '01. Armazenar Id do Func (para cada vínculo) a ser enviado posteriormente
                 listDbEvtos.Add(mGuia.DuplicarDbEvento(mFuncId, FuncHelper.DescRegistro(mFunc, True, FolhaHelper.DescApur(ap, True) & FuncHelper.DescRetif(iRetif))))
+
+                mDemonstrativosConsultados = New List(Of DemonstrativoConsultado)
 
                 Pagamentos()
 
@@ -802,6 +804,7 @@ Namespace VersaoSimplificada
                 ' Deductions are keyed by income type and dependent CPF, and a repeat adds to the
                 ' existing value. For example, two IRRF dependents and one payroll slip at 189.59
                 ' each give two type-11 entries of 189.59.
+                dependentesIRRFCur.MoveFirst()
                 While Not dependentesIRRFCur.EOF
 
                     Dim cpfDep As String = FuncHelper.CpfDependente(

@@ -211,6 +211,25 @@ Public Class MensageriaTests
             Assert.Equal({"2 39053344705 30 02 2024-03-10 10 1000 D100"}, Textos(lotes, "evtDeslig", "cpfTrab", "matricula", "mtvDeslig", "dtDeslig", "codRubr", "vrRubr", "codLotacao"))
             Assert.Equal({"2 71428793860 701 2024-03-20"}, Textos(lotes, "evtTSVTermino", "cpfTrab", "codCateg", "dtTerm"))
         End Using
+
+        ' A collective agreement in the month for rubric 10 in January (union month 3): the terminated employee's rubric 10
+        ' also goes to an agreement statement.
+        Dim dissidio = Opções.Dissidio
+        Opções.Dissidio = New Opções.OpçõesDissidio With {.TemDissidio = True, .DtAcordoColetivo = #3/5/2024#,
+            .Meses = New List(Of Opções.OpçõesDissidioMes) From {New Opções.OpçõesDissidioMes With {.Mes = 1, .CodRubrica = 10}}}
+        Try
+            Using p = Programa()
+                p.Inserir("Sindicatos", New With {.Codigo = 1, .Cnpj = "11222333000181", .DataBase = 3})
+                Funcionario(p, 3, "39053344705", New With {.Atividade = 3, .DataRescisao = #3/10/2024#, .CodMotDeslig = "02", .Sindicato = 1})
+                p.Inserir("HistFolha", New With {.FuncionarioID = 3, .DataCalculo = #3/10/2024#, .TipoFolha = 6, .Codigo = 10, .Valor = 1000, .Unidades = 10})
+                Abrir(p)
+                Dim lotes = Gerar({EsocialTipoEvento.S2299})
+
+                Assert.Equal({"2 2024-03-05 A 10 1000"}, Textos(lotes, "ideADC", "dtAcConv", "tpAcConv", "codRubr", "vrRubr"))
+            End Using
+        Finally
+            Opções.Dissidio = dissidio
+        End Try
     End Sub
 
     <Fact>

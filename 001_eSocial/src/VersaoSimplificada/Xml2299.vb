@@ -323,8 +323,8 @@ Namespace VersaoSimplificada
 			End Select
 
 			' Sheets whose rows were all filtered out, or a dissidio with an invalid month, leave
-			' infoPerApur Nothing. They are dropped rather than sent as an empty dmDev.
-			If dmDev.infoPerApur Is Nothing Then
+			' infoPerApur and infoPerAnt Nothing. They are dropped rather than sent as an empty dmDev.
+			If dmDev.infoPerApur Is Nothing AndAlso dmDev.infoPerAnt Is Nothing Then
 				dmDev = Nothing
 			Else
 				mEvt.evtDeslig.infoDeslig.verbasResc.dmDev.Add(dmDev)
@@ -577,6 +577,12 @@ NextRow:
 NextRow:
 				folha.MoveNext()
 			End While
+
+			' No rubric of the agreement months in this sheet: the block is dropped, not sent empty.
+			If ideEstabLot.detVerbas.Count = 0 Then
+				dmDev.infoPerAnt = Nothing
+				Return
+			End If
 
 			'infoAgNocivo
 			ideEstabLot.infoAgNocivo = New S2299.T_infoAgNocivo

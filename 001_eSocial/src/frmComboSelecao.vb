@@ -894,7 +894,7 @@ EventExitSub:
 		Me.Width = 263
 		
 		fraCustom.Visible = False
-		cmdPadrao.Visible = True
+		cmdPadrao.Visible = False
 		
 		fraIntervalo(0).Visible = False
 		fraIntervalo(1).Visible = False

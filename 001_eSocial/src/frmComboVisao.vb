@@ -96,7 +96,7 @@ Partial Friend Class frmComboVisao
 			End If
 
 			Atividade = objAdmINI.ObterValorLong("Mostrar", 255)
-			If Atividade < 0 Then
+			If Atividade < 0 Or Atividade > &H7F Then
 				Atividade = EVisaoAtividade.vaAtivos + EVisaoAtividade.vaAfastados + EVisaoAtividade.vaDesligados
 				SomenteLerINI = False
 			End If

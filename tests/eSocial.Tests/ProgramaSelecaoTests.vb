@@ -87,6 +87,17 @@ Public Class ProgramaSelecaoTests
             combo.AdmSelecao(True)
             Assert.Equal("SELECT * FROM Funcionarios AS f WHERE f.Empresa=3", combo.SQLSelecao)
         End Using
+
+        ' First run, no Visão in the INI: every status shown, DORA (dismissed before the competence) too, and that written.
+        Using p As New ProgramaTeste(iniciar:=False)
+            ProgramaBancoDadosTests.Empresas(p)
+            p.Inserir("Funcionarios", New With {.Empresa = 1, .Matricula = 8, .Nome = "DORA", .Atividade = 3, .DataRescisao = #12/1/2023#})
+            p.Iniciar()
+            p.Abrir()
+
+            Assert.Equal(1, gclsNavegacao.TabelaFuncionarios.RecordCount)
+            Assert.Equal(1 + 2 + 4, p.Ini("Visão").ObterValorLong("Mostrar", 0))
+        End Using
     End Sub
 
     <Fact>

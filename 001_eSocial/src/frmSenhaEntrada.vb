@@ -21,11 +21,11 @@ Friend Class frmSenhaEntrada
 
         mdb = BancoDados
 		
+		mrstMonitor = Monitor
 		If Monitor.EOF = True Then
 		Else
 			' Concatenating with "" turns a missing value into an empty string before lowercasing.
 			mstrSenhaOperacional = LCase("" & Monitor.FieldVal("SenhaOper"))
-			mrstMonitor = Monitor
 		End If
 		
 		dtpDataDia.Value = Today

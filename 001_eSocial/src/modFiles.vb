@@ -517,7 +517,8 @@ Module modFiles
             Dim Folder As String = Left(DirName, intPos - 1)
             ' Each prefix up to a backslash is created if missing: "C:\a\b" visits "C:", "C:\a"
             ' and "C:\a\b". A prefix ending in a colon is a drive and is skipped.
-            If Right(Folder, 1) <> mcDoisPontos And _
+            If Len(Folder) > Len(GetDriveName(DirName)) And _
+                    Right(Folder, 1) <> mcDoisPontos And _
                     Not PastaExiste(Folder) Then
                 MkDir(Folder)
             End If
@@ -550,7 +551,7 @@ Module modFiles
         nome = nome & " ({0})" & extensao
 
         ' Procurar por arquivos com o tal nome
-        Dim arquivos() As String = Directory.GetFiles(pasta, String.Format(nome, "*"))
+        Dim arquivos() As String = Directory.GetFiles(If(pasta = "", ".", pasta), String.Format(nome, "*"))
 
         Dim num As Integer
 

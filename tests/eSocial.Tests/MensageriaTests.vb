@@ -132,29 +132,39 @@ Public Class MensageriaTests
 
     <Fact>
     Public Sub CadastroDoTrabalhador_S2190_S2200_S2205_S2206_S2300_S2306()
-        Using p = Programa()
-            Funcionario(p, 1, "11144477735")
-            p.Inserir("FuncionarioLancamentos", New With {.FuncionarioID = 1, .Codigo = 1, .Valor = 3500, .DataCalculo = #3/1/2024#})
-            Funcionario(p, 2, "52998224725", New With {.CategTrabalhadorEsocial = 901, .TipoSalario = 4, .Vinculo = "90", .Admissao = #2/1/2024#})
-            p.Inserir("FuncionarioEstagiario", New With {.FuncionarioID = 2, .InstEnsinoEnderecoId = 1, .AgntIntegEnderecoId = 0, .NatEstagio = "O", .NivEstagio = 2,
-                      .AreaAtuacao = "TI", .NrApolice = "A1", .CnpjInstEnsino = "11222333000181", .NomeInstEnsino = "FACULDADE", .CpfSupervisor = "11144477735",
-                      .NomeSupervisor = "ANA", .VlrBolsa = 1200, .DtPrevTermino = #1/31/2025#})
-            ' Admission registered on the eSocial outside the program: no S-2200.
-            Funcionario(p, 3, "39053344705", New With {.NrReciboEsocial = "1.2.3"})
-            ' Admitted in three days: preliminary registration, and no change events yet.
-            Funcionario(p, 6, "86288366757", New With {.Admissao = Today.AddDays(3)})
-            Abrir(p)
-            Dim lotes = Gerar({EsocialTipoEvento.S2190, EsocialTipoEvento.S2200, EsocialTipoEvento.S2205, EsocialTipoEvento.S2206, EsocialTipoEvento.S2300, EsocialTipoEvento.S2306})
+        ' Opções as a user leaves them with an agreement date: effect date from the table, the dialog's preset 01/01.
+        Dim dissidio = Opções.Dissidio, dtEfeito = Opções.DtEfeito
+        Opções.Dissidio = New Opções.OpçõesDissidio With {.DtAcordoColetivo = #2/10/2024#}
+        Opções.DtEfeito = #1/1/2024#
+        Try
+            Using p = Programa()
+                Funcionario(p, 1, "11144477735")
+                p.Inserir("FuncionarioLancamentos", New With {.FuncionarioID = 1, .Codigo = 1, .Valor = 3500, .DataCalculo = #3/1/2024#})
+                Funcionario(p, 2, "52998224725", New With {.CategTrabalhadorEsocial = 901, .TipoSalario = 4, .Vinculo = "90", .Admissao = #2/1/2024#})
+                p.Inserir("FuncionarioEstagiario", New With {.FuncionarioID = 2, .InstEnsinoEnderecoId = 1, .AgntIntegEnderecoId = 0, .NatEstagio = "O", .NivEstagio = 2,
+                          .AreaAtuacao = "TI", .NrApolice = "A1", .CnpjInstEnsino = "11222333000181", .NomeInstEnsino = "FACULDADE", .CpfSupervisor = "11144477735",
+                          .NomeSupervisor = "ANA", .VlrBolsa = 1200, .DtPrevTermino = #1/31/2025#})
+                ' Admission registered on the eSocial outside the program: no S-2200.
+                Funcionario(p, 3, "39053344705", New With {.NrReciboEsocial = "1.2.3"})
+                ' Admitted in three days: preliminary registration, and no change events yet.
+                Funcionario(p, 6, "86288366757", New With {.Admissao = Today.AddDays(3)})
+                Abrir(p)
+                Dim lotes = Gerar({EsocialTipoEvento.S2190, EsocialTipoEvento.S2200, EsocialTipoEvento.S2205, EsocialTipoEvento.S2206, EsocialTipoEvento.S2300, EsocialTipoEvento.S2306})
 
-            Assert.Equal({$"2 86288366757 {Today.AddDays(3):yyyy-MM-dd} 60 101"}, Textos(lotes, "evtAdmPrelim", "cpfTrab", "dtAdm", "matricula", "codCateg"))
-            ' The preliminary registration has no receipt yet, so the admission is due as well.
-            Assert.Equal({"2 11144477735 FUNC 1 2024-01-15 10 101 3500 ANALISTA 212405 SP", $"2 86288366757 FUNC 6 {Today.AddDays(3):yyyy-MM-dd} 60 101 0 ANALISTA 212405 SP"},
-                         Textos(lotes, "evtAdmissao", "cpfTrab", "nmTrab", "dtAdm", "matricula", "codCateg", "vrSalFx", "nmCargo", "CBOCargo", "uf"))
-            Assert.Equal({"2 11144477735 FUNC 1", "2 52998224725 FUNC 2", "2 39053344705 FUNC 3"}, Textos(lotes, "evtAltCadastral", "cpfTrab", "nmTrab"))
-            Assert.Equal({$"2 11144477735 10 {Today:yyyy-MM-dd} 3500", $"2 39053344705 30 {Today:yyyy-MM-dd} 0"}, Textos(lotes, "evtAltContratual", "cpfTrab", "matricula", "dtAlteracao", "vrSalFx"))
-            Assert.Equal({"2 52998224725 901 2024-02-01 O 11222333000181"}, Textos(lotes, "evtTSVInicio", "cpfTrab", "codCateg", "dtInicio", "natEstagio", "cnpjInstEnsino"))
-            Assert.Equal({"2 52998224725 901 FACULDADE"}, Textos(lotes, "evtTSVAltContr", "cpfTrab", "codCateg", "nmRazao"))
-        End Using
+                Assert.Equal({$"2 86288366757 {Today.AddDays(3):yyyy-MM-dd} 60 101"}, Textos(lotes, "evtAdmPrelim", "cpfTrab", "dtAdm", "matricula", "codCateg"))
+                ' The preliminary registration has no receipt yet, so the admission is due as well.
+                Assert.Equal({"2 11144477735 FUNC 1 2024-01-15 10 101 3500 ANALISTA 212405 SP", $"2 86288366757 FUNC 6 {Today.AddDays(3):yyyy-MM-dd} 60 101 0 ANALISTA 212405 SP"},
+                             Textos(lotes, "evtAdmissao", "cpfTrab", "nmTrab", "dtAdm", "matricula", "codCateg", "vrSalFx", "nmCargo", "CBOCargo", "uf"))
+                Assert.Equal({"2 11144477735 FUNC 1", "2 52998224725 FUNC 2", "2 39053344705 FUNC 3"}, Textos(lotes, "evtAltCadastral", "cpfTrab", "nmTrab"))
+                ' No union, so no dissídio month in the table: no effect date.
+                Assert.Equal({$"2 11144477735 10 {Today:yyyy-MM-dd} 3500 ", $"2 39053344705 30 {Today:yyyy-MM-dd} 0 "}, Textos(lotes, "evtAltContratual", "cpfTrab", "matricula", "dtAlteracao", "vrSalFx", "dtEf"))
+                Assert.Equal({"2 52998224725 901 2024-02-01 O 11222333000181"}, Textos(lotes, "evtTSVInicio", "cpfTrab", "codCateg", "dtInicio", "natEstagio", "cnpjInstEnsino"))
+                Assert.Equal({"2 52998224725 901 FACULDADE"}, Textos(lotes, "evtTSVAltContr", "cpfTrab", "codCateg", "nmRazao"))
+            End Using
+        Finally
+            Opções.Dissidio = dissidio
+            Opções.DtEfeito = dtEfeito
+        End Try
     End Sub
 
     <Fact>

@@ -966,11 +966,12 @@ Namespace VersaoSimplificada
 
             Dim dtEfeito As Date = Opções.DtEfeito
             ' AndAlso binds tighter than OrElse, so this reads as: agreement date present AND
-            ' ((mesDissidio in 1..12) OR dtEfeito present). For example, with an agreement
-            ' date, mesDissidio 0 and a filled DtEfeito, dtEf is still written.
+            ' ((mesDissidio in 1..12) OR (manual date AND dtEfeito present)). For example, with an
+            ' agreement date, mesDissidio 0 and a filled DtEfeito, dtEf is still written unless the
+            ' date comes from the table.
             If DataHora.TemData(Opções.Dissidio.DtAcordoColetivo) AndAlso
                 (1 <= mesDissidio AndAlso mesDissidio <= 12 OrElse
-                 DataHora.TemData(dtEfeito)) Then
+                 Not Opções.DtEfeitoUsarTabela AndAlso DataHora.TemData(dtEfeito)) Then
                 ' With this option set, the effective date is rebuilt as day 1 of month
                 ' mesDissidio in the current competence year. Here mesDissidio is used as a
                 ' month number, so it must be 1 to 12 for New Date to accept it. For example, 5

@@ -582,17 +582,8 @@ proximo:
                     folha.MoveNext()
                 Loop
 
-                ' One period with no items drops the whole retroactive block, not just that
-                ' period. If there is no current-period data either, dmDev becomes Nothing through
-                ' ByRef, and Pagamento then stops at its Nothing check.
-                If remdiss.itensRemun.Count = 0 Then
-                    If dmDev.infoPerApur Is Nothing OrElse dmDev.infoPerApur.Count = 0 Then
-                        dmDev = Nothing
-                    Else
-                        dmDev.infoPerAnt = Nothing
-                    End If
-                    Exit Sub
-                End If
+                ' A period with no items is skipped; the periods already filled are kept.
+                If remdiss.itensRemun.Count = 0 Then Continue For
 
                 Select Case CShort(mFunc.FieldVal("CategTrabalhadorEsocial"))
                     ' Only 101 To 399 here; the current-period block also covers 731, 734 and 738.
@@ -606,6 +597,17 @@ proximo:
 
                 adc.idePeriodo.Add(dtdiss)
             Next
+
+            ' No period with items drops the retroactive block. If there is no current-period data
+            ' either, dmDev becomes Nothing through ByRef, and Pagamento then stops at its Nothing check.
+            If adc.idePeriodo.Count = 0 Then
+                If dmDev.infoPerApur Is Nothing OrElse dmDev.infoPerApur.Count = 0 Then
+                    dmDev = Nothing
+                Else
+                    dmDev.infoPerAnt = Nothing
+                End If
+                Exit Sub
+            End If
 
             dmDev.infoPerAnt.Add(adc)
         End Sub

@@ -63,6 +63,12 @@ Public Class MensageriaTests
                    " DataHoraProcessamento, NrRecibo) SELECT MAX(Id), 1, 'ID1', 1, ?, ?, ?, ?, ?, ? FROM EsocialMsgLotes", CInt(tipo), competencia, idRegistro, descricao, #1/10/2024#, recibo)
     End Sub
 
+    ' Opções' collective agreement of 05/03/2024 (in the competence) for these months' rubrics.
+    Private Shared Function Acordo(ParamArray meses() As (Mes As Integer, CodRubrica As Short)) As Opções.OpçõesDissidio
+        Return New Opções.OpçõesDissidio With {.TemDissidio = True, .DtAcordoColetivo = #3/5/2024#,
+            .Meses = meses.Select(Function(m) New Opções.OpçõesDissidioMes With {.Mes = m.Mes, .CodRubrica = m.CodRubrica}).ToList()}
+    End Function
+
     ' Opens the database, picks the employer and takes its test certificate (stubs/EsocialWs/make-certs.sh) as the program's.
     Private Shared Sub Abrir(p As ProgramaTeste)
         p.Abrir()
@@ -225,8 +231,7 @@ Public Class MensageriaTests
         ' A collective agreement in the month for rubric 10 in January (union month 3): the terminated employee's rubric 10
         ' also goes to an agreement statement.
         Dim dissidio = Opções.Dissidio
-        Opções.Dissidio = New Opções.OpçõesDissidio With {.TemDissidio = True, .DtAcordoColetivo = #3/5/2024#,
-            .Meses = New List(Of Opções.OpçõesDissidioMes) From {New Opções.OpçõesDissidioMes With {.Mes = 1, .CodRubrica = 10}}}
+        Opções.Dissidio = Acordo((1, 10))
         Try
             Using p = Programa()
                 p.Inserir("Sindicatos", New With {.Codigo = 1, .Cnpj = "11222333000181", .DataBase = 3})
@@ -304,8 +309,7 @@ Public Class MensageriaTests
         ' A collective agreement in the month for rubric 10 in January and rubric 11 in February (union month 3): the
         ' employee's rubric 10 goes to January's earlier period; February has none.
         Dim dissidio = Opções.Dissidio
-        Opções.Dissidio = New Opções.OpçõesDissidio With {.TemDissidio = True, .DtAcordoColetivo = #3/5/2024#,
-            .Meses = New List(Of Opções.OpçõesDissidioMes) From {New Opções.OpçõesDissidioMes With {.Mes = 1, .CodRubrica = 10}, New Opções.OpçõesDissidioMes With {.Mes = 2, .CodRubrica = 11}}}
+        Opções.Dissidio = Acordo((1, 10), (2, 11))
         Try
             Using p = Programa()
                 p.Inserir("Sindicatos", New With {.Codigo = 1, .Cnpj = "11222333000181", .DataBase = 3})

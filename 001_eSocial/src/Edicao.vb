@@ -138,7 +138,7 @@ Friend Class Edicao
         Dim campoEditado As String
 
         ' "123.456.789-09" gives "12345678909"; an empty result is Nothing.
-        campoEditado = Edicao.Filtro(Edicao.Fil2(campo))
+        campoEditado = Edicao.Filtro(Edicao.SubstituirNulosPorEspacos(campo))
         For i = 1 To Len(campoEditado)
             If InStr(" :.,/-\_;", Mid(campoEditado, i, 1)) = 0 Then
                 CampoSemEdicao = CampoSemEdicao & Mid(campoEditado, i, 1)
@@ -146,7 +146,7 @@ Friend Class Edicao
         Next i
     End Function
 
-    Public Shared Function Fil2(ByVal inputString As String) As String
+    Public Shared Function SubstituirNulosPorEspacos(ByVal inputString As String) As String
         Dim i, NumCaracteres As Integer
 
         NumCaracteres = Len(inputString)
@@ -157,7 +157,7 @@ Friend Class Edicao
             End If
         Next
 
-        Fil2 = inputString
+        SubstituirNulosPorEspacos = inputString
     End Function
 
     Public Shared Function Filtro(ByVal inputString As String) As String

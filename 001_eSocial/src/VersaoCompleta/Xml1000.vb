@@ -55,27 +55,27 @@ Friend Class Xml1000
         ' TipoOperacao decides which of the three payload types goes into infoEmpregador.Item. Any
         ' other value leaves Item empty.
         If (item.TipoOperacao = XmlTipoOperacaoEvento.Inclusão) Then
-            Dim info1 As S1000.eSocialEvtInfoEmpregadorInfoEmpregadorInclusao
+            Dim inclusao As S1000.eSocialEvtInfoEmpregadorInfoEmpregadorInclusao
 
-            info1 = New S1000.eSocialEvtInfoEmpregadorInfoEmpregadorInclusao()
-            ev.evtInfoEmpregador.infoEmpregador.Item = info1
+            inclusao = New S1000.eSocialEvtInfoEmpregadorInfoEmpregadorInclusao()
+            ev.evtInfoEmpregador.infoEmpregador.Item = inclusao
 
-            info1.idePeriodo = New S1000.TIdePeriodo()
-            info1.idePeriodo.iniValid = item.TabIniValid
+            inclusao.idePeriodo = New S1000.TIdePeriodo()
+            inclusao.idePeriodo.iniValid = item.TabIniValid
 
-            info1.infoCadastro = New S1000.TInfoEmpregador()
-            info1.infoCadastro.nmRazao = ConvStr(rst.FieldVal("Nome"))
-            info1.infoCadastro.classTrib = ConvStr(rst.FieldVal("ClassificacaoTrib"))
+            inclusao.infoCadastro = New S1000.TInfoEmpregador()
+            inclusao.infoCadastro.nmRazao = ConvStr(rst.FieldVal("Nome"))
+            inclusao.infoCadastro.classTrib = ConvStr(rst.FieldVal("ClassificacaoTrib"))
             ' Legal nature, cooperative and construction indicators are only filled for CNPJ
             ' employers. For CPF employers the Specified flags stay False.
             If (mGuia.Empregador.TipoInscricao = TiposInscricao.CNPJ) Then
-                info1.infoCadastro.natJurid = CampoSemEdicao(CStr(rst.FieldVal("NatJuridica")))
-                info1.infoCadastro.indCoop = CSByte(rst.FieldVal("TipoCooperativa"))
-                info1.infoCadastro.indCoopSpecified = True
-                info1.infoCadastro.indConstr = CSByte(rst.FieldVal("TipoConstrutora"))
-                info1.infoCadastro.indConstrSpecified = True
+                inclusao.infoCadastro.natJurid = CampoSemEdicao(CStr(rst.FieldVal("NatJuridica")))
+                inclusao.infoCadastro.indCoop = CSByte(rst.FieldVal("TipoCooperativa"))
+                inclusao.infoCadastro.indCoopSpecified = True
+                inclusao.infoCadastro.indConstr = CSByte(rst.FieldVal("TipoConstrutora"))
+                inclusao.infoCadastro.indConstrSpecified = True
             End If
-            info1.infoCadastro.indDesFolha = CSByte(rst.FieldVal("TipoDesoneracao"))
+            inclusao.infoCadastro.indDesFolha = CSByte(rst.FieldVal("TipoDesoneracao"))
 
             ' Val reads the leading number, so "07" and "7" both give 7. indOpcCP is only sent for
             ' classifications 7, 8 or 21, and only when TribProdutorRural is positive; zero leaves
@@ -83,44 +83,44 @@ Friend Class Xml1000
             Dim cl As Double = Val(rst.FieldVal("ClassificacaoTrib"))
             If (cl = 7 OrElse cl = 8 OrElse cl = 21) Then
                 If (CInt(rst.FieldVal("TribProdutorRural")) > 0) Then
-                    info1.infoCadastro.indOpcCP = CSByte(rst.FieldVal("TribProdutorRural"))
-                    info1.infoCadastro.indOpcCPSpecified = True
+                    inclusao.infoCadastro.indOpcCP = CSByte(rst.FieldVal("TribProdutorRural"))
+                    inclusao.infoCadastro.indOpcCPSpecified = True
                 End If
             End If
 
-            info1.infoCadastro.indOptRegEletron = CSByte(rst.FieldVal("TipoRegEletronico"))
+            inclusao.infoCadastro.indOptRegEletron = CSByte(rst.FieldVal("TipoRegEletronico"))
             If (mGuia.Empregador.TipoInscricao = TiposInscricao.CNPJ) Then
-                info1.infoCadastro.indEntEd = ConvBool(CBool(rst.FieldVal("EntidadeEducativa")))
+                inclusao.infoCadastro.indEntEd = ConvBool(CBool(rst.FieldVal("EntidadeEducativa")))
             End If
-            info1.infoCadastro.indEtt = ConvBool(CBool(rst.FieldVal("EmpresaDeTrabTemp")))
+            inclusao.infoCadastro.indEtt = ConvBool(CBool(rst.FieldVal("EmpresaDeTrabTemp")))
             ' The temporary-work registration number is only read when the flag is set.
             If (CBool(rst.FieldVal("EmpresaDeTrabTemp"))) Then
-                info1.infoCadastro.nrRegEtt = CStr(rst.FieldVal("NrRegEmpresaDeTrabTemp"))
+                inclusao.infoCadastro.nrRegEtt = CStr(rst.FieldVal("NrRegEmpresaDeTrabTemp"))
             End If
             ' This is an exact text comparison against the converted value, unlike the numeric Val
             ' test above. The four exemption fields are read only here, and CDate needs both dates
             ' present.
-            If (info1.infoCadastro.classTrib = "80") Then
-                info1.infoCadastro.dadosIsencao = New S1000.TInfoEmpregadorDadosIsencao()
-                info1.infoCadastro.dadosIsencao.ideMinLei = CStr(rst.FieldVal("IsencaoMinisterioLei"))
-                info1.infoCadastro.dadosIsencao.nrCertif = CStr(rst.FieldVal("IsencaoNrCertif"))
-                info1.infoCadastro.dadosIsencao.dtEmisCertif = CDate(rst.FieldVal("IsencaoDtEmissaoCertif"))
-                info1.infoCadastro.dadosIsencao.dtVencCertif = CDate(rst.FieldVal("IsencaoDtVencimentoCertif"))
+            If (inclusao.infoCadastro.classTrib = "80") Then
+                inclusao.infoCadastro.dadosIsencao = New S1000.TInfoEmpregadorDadosIsencao()
+                inclusao.infoCadastro.dadosIsencao.ideMinLei = CStr(rst.FieldVal("IsencaoMinisterioLei"))
+                inclusao.infoCadastro.dadosIsencao.nrCertif = CStr(rst.FieldVal("IsencaoNrCertif"))
+                inclusao.infoCadastro.dadosIsencao.dtEmisCertif = CDate(rst.FieldVal("IsencaoDtEmissaoCertif"))
+                inclusao.infoCadastro.dadosIsencao.dtVencCertif = CDate(rst.FieldVal("IsencaoDtVencimentoCertif"))
             End If
             ' The contact block is only built when Contato has text. The landline is added only
             ' when Telefone is not blank after trimming.
             If (Not String.IsNullOrEmpty(CStr(rst.FieldVal("Contato")))) Then
-                info1.infoCadastro.contato = New S1000.TInfoEmpregadorContato()
-                info1.infoCadastro.contato.nmCtt = ConvStr(rst.FieldVal("Contato"))
-                info1.infoCadastro.contato.cpfCtt = FiltrarNumeros(CStr(rst.FieldVal("CPFContato")))
+                inclusao.infoCadastro.contato = New S1000.TInfoEmpregadorContato()
+                inclusao.infoCadastro.contato.nmCtt = ConvStr(rst.FieldVal("Contato"))
+                inclusao.infoCadastro.contato.cpfCtt = FiltrarNumeros(CStr(rst.FieldVal("CPFContato")))
                 If (Trim(CStr(rst.FieldVal("Telefone"))).Length > 0) Then
-                    info1.infoCadastro.contato.foneFixo = Telefone(CStr(rst.FieldVal("DDD")), CStr(rst.FieldVal("Telefone")))
+                    inclusao.infoCadastro.contato.foneFixo = Telefone(CStr(rst.FieldVal("DDD")), CStr(rst.FieldVal("Telefone")))
                 End If
-                info1.infoCadastro.contato.email = ConvStr(rst.FieldVal("Email"))
+                inclusao.infoCadastro.contato.email = ConvStr(rst.FieldVal("Email"))
             End If
 
             ' The list always holds exactly one software house entry.
-            info1.infoCadastro.softwareHouse = New List(Of S1000.TInfoEmpregadorSoftwareHouse)()
+            inclusao.infoCadastro.softwareHouse = New List(Of S1000.TInfoEmpregadorSoftwareHouse)()
 
             Dim sh As S1000.TInfoEmpregadorSoftwareHouse
             sh = New S1000.TInfoEmpregadorSoftwareHouse()
@@ -129,7 +129,7 @@ Friend Class Xml1000
             sh.nmCont = "João Exemplo"
             sh.telefone = Telefone("11", "40000000")
             sh.email = "suporte@softhouse.example"
-            info1.infoCadastro.softwareHouse.Add(sh)
+            inclusao.infoCadastro.softwareHouse.Add(sh)
         Else
             ' Alteração fills the same fields with the same rules as Inclusão. A change to one
             ' branch needs the same change in the other.

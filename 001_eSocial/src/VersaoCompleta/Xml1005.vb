@@ -51,18 +51,18 @@ Class Xml1005
             Return Nothing
         Else
             ' Cria Registro de GuiaEventoESocial
-            Dim sub1 As String
-            Dim sub2 As String
+            Dim nomeTabela As String
+            Dim idRegistro As String
             ' The description code differs by source. A company is padded to three digits, for
             ' example 5 becomes "005", and a department goes through FormatarDepto.
             If item.SubTabelaWelralix = 1 Then
-                sub1 = "Empresa"
-                sub2 = String.Format("{0:000}", rs.FieldVal("Codigo"))
+                nomeTabela = "Empresa"
+                idRegistro = String.Format("{0:000}", rs.FieldVal("Codigo"))
             Else
-                sub1 = "Departamento"
-                sub2 = FormatarDepto(rs.FieldVal("Codigo"), False)
+                nomeTabela = "Departamento"
+                idRegistro = FormatarDepto(rs.FieldVal("Codigo"), False)
             End If
-            mGuia.CriarDbEvento(rs.FieldVal("Codigo"), TabHelper.DescRegistro(sub1, sub2, rs.FieldVal("Nome"), item, Nothing), item.TabIniValid, 0, item.SubTabelaWelralix)
+            mGuia.CriarDbEvento(rs.FieldVal("Codigo"), TabHelper.DescRegistro(nomeTabela, idRegistro, rs.FieldVal("Nome"), item, Nothing), item.TabIniValid, 0, item.SubTabelaWelralix)
 
             ' Cria o arquivo XML
             Dim o As New S1005.eSocial

@@ -111,22 +111,22 @@ Friend Class Xml1050 : Inherits XmlEventoBase
                     ' whose end is before its start subtracts 0.
                     jornada -= duracaoIntervalo
 
-                    Dim item01 As New S1050.TDadosHorContratualHorarioIntervalo
-                    item01.tpInterv = CSByte(Rst2.FieldVal("TipoIntervalo"))
+                    Dim intervalo As New S1050.TDadosHorContratualHorarioIntervalo
+                    intervalo.tpInterv = CSByte(Rst2.FieldVal("TipoIntervalo"))
 
                     ' durInterv is plain minutes with no night weighting. A break from 23:00 to
                     ' next-day 00:00 reports 60 here but takes 69 off durJornada.
                     duracao = CalcularDuracao(inicioIntervalo, fimIntervalo)
-                    item01.durInterv = duracao.ToString
+                    intervalo.durInterv = duracao.ToString
 
                     ' Only this type sends start and end times; other types send just the
                     ' duration.
-                    If (item01.tpInterv = 1) Then 'Parcial
-                        item01.iniInterv = Helpers.ConvHora(inicioIntervalo)
-                        item01.termInterv = Helpers.ConvHora(fimIntervalo)
+                    If (intervalo.tpInterv = 1) Then 'Parcial
+                        intervalo.iniInterv = Helpers.ConvHora(inicioIntervalo)
+                        intervalo.termInterv = Helpers.ConvHora(fimIntervalo)
                     End If
 
-                    interno.dadosHorContratual.horarioIntervalo.Add(item01)
+                    interno.dadosHorContratual.horarioIntervalo.Add(intervalo)
 
                     Rst2.MoveNext()
 
@@ -168,18 +168,18 @@ Friend Class Xml1050 : Inherits XmlEventoBase
                     duracaoIntervalo = CalcularDuracaoComNoturno(inicioIntervalo, fimIntervalo)
                     jornada -= duracaoIntervalo
 
-                    Dim item01 As New S1050.TDadosHorContratualHorarioIntervalo
-                    item01.tpInterv = CSByte(Rst2.FieldVal("TipoIntervalo"))
+                    Dim intervalo As New S1050.TDadosHorContratualHorarioIntervalo
+                    intervalo.tpInterv = CSByte(Rst2.FieldVal("TipoIntervalo"))
 
                     duracao = CalcularDuracao(inicioIntervalo, fimIntervalo)
-                    item01.durInterv = duracao.ToString
+                    intervalo.durInterv = duracao.ToString
 
-                    If (item01.tpInterv = 1) Then 'Parcial
-                        item01.iniInterv = Helpers.ConvHora(inicioIntervalo)
-                        item01.termInterv = Helpers.ConvHora(fimIntervalo)
+                    If (intervalo.tpInterv = 1) Then 'Parcial
+                        intervalo.iniInterv = Helpers.ConvHora(inicioIntervalo)
+                        intervalo.termInterv = Helpers.ConvHora(fimIntervalo)
                     End If
 
-                    interno.dadosHorContratual.horarioIntervalo.Add(item01)
+                    interno.dadosHorContratual.horarioIntervalo.Add(intervalo)
 
                     Rst2.MoveNext()
 

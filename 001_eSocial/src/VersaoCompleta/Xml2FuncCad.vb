@@ -455,7 +455,7 @@ Namespace VersaoCompleta
 
             Do While Not rsDep.EOF
 
-                Dim nv2 As New S2200.TDependente With {
+                Dim dependente As New S2200.TDependente With {
                     .tpDep = FuncHelper.ConvTipoDependente(CByte(rsDep("Tipo"))),
                     .nmDep = ConvStr(rsDep("Nome")),
                     .dtNascto = CDate(rsDep("Nascimento")),
@@ -464,7 +464,7 @@ Namespace VersaoCompleta
                     .depSF = ConvBool(CBool(rsDep("DependSalFam"))),
                     .incTrab = ConvBool(CBool(rsDep("IncapTrabalho")))}
 
-                x.evtAdmissao.trabalhador.dependente.Add(nv2)
+                x.evtAdmissao.trabalhador.dependente.Add(dependente)
 
                 rsDep.MoveNext()
 
@@ -1026,7 +1026,7 @@ skipAfastMsoft:
 
             Do While Not rsDep.EOF
 
-                Dim nv2 As New S2205.TDependente With {
+                Dim dependente As New S2205.TDependente With {
                     .tpDep = FuncHelper.ConvTipoDependente(CByte(rsDep("Tipo"))),
                     .nmDep = ConvStr(rsDep("Nome")),
                     .dtNascto = CDate(rsDep("Nascimento")),
@@ -1035,7 +1035,7 @@ skipAfastMsoft:
                     .depSF = ConvBool(CBool(rsDep("DependSalFam"))),
                     .incTrab = ConvBool(CBool(rsDep("IncapTrabalho")))}
 
-                x.evtAltCadastral.alteracao.dadosTrabalhador.dependente.Add(nv2)
+                x.evtAltCadastral.alteracao.dadosTrabalhador.dependente.Add(dependente)
 
                 rsDep.MoveNext()
 
@@ -1576,7 +1576,7 @@ skipAfastMsoft:
 
             Do While Not rsDep.EOF
 
-                Dim nv2 As New S2300.TDependente With {
+                Dim dependente As New S2300.TDependente With {
                     .tpDep = FuncHelper.ConvTipoDependente(CByte(rsDep("Tipo"))),
                     .nmDep = ConvStr(rsDep("Nome")),
                     .dtNascto = CDate(rsDep("Nascimento")),
@@ -1585,7 +1585,7 @@ skipAfastMsoft:
                     .depSF = ConvBool(CBool(rsDep("DependSalFam"))),
                     .incTrab = ConvBool(CBool(rsDep("IncapTrabalho")))}
 
-                x.evtTSVInicio.trabalhador.dependente.Add(nv2)
+                x.evtTSVInicio.trabalhador.dependente.Add(dependente)
 
                 rsDep.MoveNext()
 

@@ -63,11 +63,21 @@ Public Class MensageriaTests
                    " DataHoraProcessamento, NrRecibo) SELECT MAX(Id), 1, 'ID1', 1, ?, ?, ?, ?, ?, ? FROM EsocialMsgLotes", CInt(tipo), competencia, idRegistro, descricao, #1/10/2024#, recibo)
     End Sub
 
-    ' Opções' collective agreement of 05/03/2024 (in the competence) for these months' rubrics.
-    Private Shared Function Acordo(ParamArray meses() As (Mes As Integer, CodRubrica As Short)) As Opções.OpçõesDissidio
-        Return New Opções.OpçõesDissidio With {.TemDissidio = True, .DtAcordoColetivo = #3/5/2024#,
+    ' Runs caso on the program with union 1 (base month 3) and Opções' collective agreement of 05/03/2024 (in the competence)
+    ' for these months' rubrics; Opções as they were afterwards.
+    Private Shared Sub ComAcordo(caso As Action(Of ProgramaTeste), ParamArray meses() As (Mes As Integer, CodRubrica As Short))
+        Dim dissidio = Opções.Dissidio
+        Opções.Dissidio = New Opções.OpçõesDissidio With {.TemDissidio = True, .DtAcordoColetivo = #3/5/2024#,
             .Meses = meses.Select(Function(m) New Opções.OpçõesDissidioMes With {.Mes = m.Mes, .CodRubrica = m.CodRubrica}).ToList()}
-    End Function
+        Try
+            Using p = Programa()
+                p.Inserir("Sindicatos", New With {.Codigo = 1, .Cnpj = "11222333000181", .DataBase = 3})
+                caso(p)
+            End Using
+        Finally
+            Opções.Dissidio = dissidio
+        End Try
+    End Sub
 
     ' Opens the database, picks the employer and takes its test certificate (stubs/EsocialWs/make-certs.sh) as the program's.
     Private Shared Sub Abrir(p As ProgramaTeste)
@@ -230,21 +240,14 @@ Public Class MensageriaTests
 
         ' A collective agreement in the month for rubric 10 in January (union month 3): the terminated employee's rubric 10
         ' also goes to an agreement statement.
-        Dim dissidio = Opções.Dissidio
-        Opções.Dissidio = Acordo((1, 10))
-        Try
-            Using p = Programa()
-                p.Inserir("Sindicatos", New With {.Codigo = 1, .Cnpj = "11222333000181", .DataBase = 3})
-                Funcionario(p, 3, "39053344705", New With {.Atividade = 3, .DataRescisao = #3/10/2024#, .CodMotDeslig = "02", .Sindicato = 1})
-                p.Inserir("HistFolha", New With {.FuncionarioID = 3, .DataCalculo = #3/10/2024#, .TipoFolha = 6, .Codigo = 10, .Valor = 1000, .Unidades = 10})
-                Abrir(p)
-                Dim lotes = Gerar({EsocialTipoEvento.S2299})
+        ComAcordo(Sub(p)
+                      Funcionario(p, 3, "39053344705", New With {.Atividade = 3, .DataRescisao = #3/10/2024#, .CodMotDeslig = "02", .Sindicato = 1})
+                      p.Inserir("HistFolha", New With {.FuncionarioID = 3, .DataCalculo = #3/10/2024#, .TipoFolha = 6, .Codigo = 10, .Valor = 1000, .Unidades = 10})
+                      Abrir(p)
+                      Dim lotes = Gerar({EsocialTipoEvento.S2299})
 
-                Assert.Equal({"2 2024-03-05 A 10 1000"}, Textos(lotes, "ideADC", "dtAcConv", "tpAcConv", "codRubr", "vrRubr"))
-            End Using
-        Finally
-            Opções.Dissidio = dissidio
-        End Try
+                      Assert.Equal({"2 2024-03-05 A 10 1000"}, Textos(lotes, "ideADC", "dtAcConv", "tpAcConv", "codRubr", "vrRubr"))
+                  End Sub, (1, 10))
     End Sub
 
     <Fact>
@@ -308,21 +311,14 @@ Public Class MensageriaTests
 
         ' A collective agreement in the month for rubric 10 in January and rubric 11 in February (union month 3): the
         ' employee's rubric 10 goes to January's earlier period; February has none.
-        Dim dissidio = Opções.Dissidio
-        Opções.Dissidio = Acordo((1, 10), (2, 11))
-        Try
-            Using p = Programa()
-                p.Inserir("Sindicatos", New With {.Codigo = 1, .Cnpj = "11222333000181", .DataBase = 3})
-                Funcionario(p, 1, "11144477735", New With {.Sindicato = 1})
-                p.Inserir("FuncionarioFolha", New With {.FuncionarioID = 1, .Codigo = 10, .Valor = 500, .Unidades = 10, .CodDepto = 100})
-                Abrir(p)
-                Dim lotes = Gerar({EsocialTipoEvento.S1200})
+        ComAcordo(Sub(p)
+                      Funcionario(p, 1, "11144477735", New With {.Sindicato = 1})
+                      p.Inserir("FuncionarioFolha", New With {.FuncionarioID = 1, .Codigo = 10, .Valor = 500, .Unidades = 10, .CodDepto = 100})
+                      Abrir(p)
+                      Dim lotes = Gerar({EsocialTipoEvento.S1200})
 
-                Assert.Equal({"3 2024-03-05 2024-01 10 500"}, Textos(lotes, "ideADC", "dtAcConv", "perRef", "codRubr", "vrRubr"))
-            End Using
-        Finally
-            Opções.Dissidio = dissidio
-        End Try
+                      Assert.Equal({"3 2024-03-05 2024-01 10 500"}, Textos(lotes, "ideADC", "dtAcConv", "perRef", "codRubr", "vrRubr"))
+                  End Sub, (1, 10), (2, 11))
     End Sub
 
     <Fact>

@@ -328,8 +328,8 @@ Class RelConferirCP
             End If
         End If
 
-        ' Stops at the first row whose Valor equals the eSocial value; if none does, VlrFolha
-        ' keeps the value passed in.
+        ' Stops at the first row of the type's own codes whose Valor equals the eSocial value; if
+        ' none does, VlrFolha keeps the value passed in.
         Do While Not rsTomador.EOF
             'Verificar se o valor bateu com o que está no sistema da folha
             'Pegar o código do Departamento
@@ -382,7 +382,7 @@ Class RelConferirCP
             ' last row's.
             If IsTomador Then Tomador = rsTomador.FieldVal("CodDepto")
 
-            If VlreSocial = rsTomador.FieldVal("Valor") Then
+            If achouEvt And VlreSocial = rsTomador.FieldVal("Valor") Then
 
                 VlrFolha = rsTomador.FieldVal("Valor")
 

@@ -146,10 +146,13 @@ Public Class RelatoriosTests
     End Sub
 
     <Fact>
-    Public Sub ConferenciaDeCP_S5001ContraAFolha_MaisDe30LinhasPorFuncionario()
+    Public Sub ConferenciaDeCP_S5001ContraOsCodigosDaFolha_MaisDe30LinhasPorFuncionario()
         Using p = Programa()
+            ' ANA's base is also in code 291, which the base type matches; BRUNO's 2000 only in codes of other types (100, 328).
+            p.Inserir("Eventos", New With {.Codigo = 291, .Nome = "E291", .CodIncidContrPrevid = "00", .CodIncidIrrf = "00", .CodIncidFgts = "00"})
+            p.Inserir("FuncionarioFolha", New With {.FuncionarioID = 1, .Codigo = 291, .Valor = 3000D})
             Assert.Equal({"Conferência da Contribuição Previdenciária (CP)", "1||110-INSS Base Mês (Folha + Férias)|3000|3000", "1||210-INSS Desconto Mês (Folha + Férias)|270|270",
-                          "1||108201-CP empregado/avulso (8%, 9%, 11%)|270|270", "2||110-INSS Base Mês (Folha + Férias)|2000|2000"}, Relatorio(p, p.Mdi.MenuConferirCP))
+                          "1||108201-CP empregado/avulso (8%, 9%, 11%)|270|270", "2||110-INSS Base Mês (Folha + Férias)|2000|0"}, Relatorio(p, p.Mdi.MenuConferirCP))
             For i = 1 To 30
                 Retorno(p, 2, 2, 5001, 109000 + i, i, i)
             Next

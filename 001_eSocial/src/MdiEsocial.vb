@@ -495,7 +495,7 @@ Partial Friend Class MdiEsocial
             Else
                 Dim strVersaoOnline As String = Edicao.ExtrairTexto(strXmlUltimaVersao, "versao=""", """")
                 Dim strVersaoLocal As String = FileVersionInfo.GetVersionInfo(strLocalFile).FileVersion
-                precisaAtualizar = strVersaoOnline > strVersaoLocal
+                precisaAtualizar = New Version(strVersaoOnline) > New Version(strVersaoLocal)
             End If
         End If
 

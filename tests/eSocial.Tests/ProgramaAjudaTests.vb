@@ -40,7 +40,7 @@ Public Class ProgramaAjudaTests
     End Sub
 
     <Fact>
-    Public Sub VerificarAtualizacoes_SemServidorAvisa_BaixaEIniciaOInstalador_DaMesmaVersaoSoInicia()
+    Public Sub VerificarAtualizacoes_SemServidorAvisa_BaixaEIniciaOInstalador_DaMesmaVersaoSoInicia_DaMaiorBaixaDeNovo()
         ' The installer stand-in (stubs/Atualizacoes) adds a line to its registro beside itself each time it runs.
         Dim registro = Path.Combine(Path.GetDirectoryName(GetType(ProgramaTeste).Assembly.Location), Instalador.Programa.Registro)
         Dim executado = Function()
@@ -74,6 +74,15 @@ Public Class ProgramaAjudaTests
                     Assert.Equal(local, executado())
                     Assert.Equal(#1/1/2020#, File.GetLastWriteTime(local))
                     Assert.Empty(p.Mensagens)
+                    Assert.True(p.Mdi.IsDisposed)
+                End Using
+                ' A newer version with a part of more digits (10 against the installer's 2): downloaded again, then started.
+                File.Delete(registro)
+                File.WriteAllText(Path.Combine(Path.GetDirectoryName(GetType(Atualizacoes.Servidor).Assembly.Location), "UltimaVersaoInstalador.xml"), "<instalador versao=""10.0.0.0"" />")
+                Using p As New ProgramaTeste
+                    p.Mdi.VerificarAtualizacoesToolStripMenuItem.PerformClick()
+                    Assert.Equal(local, executado())
+                    Assert.NotEqual(#1/1/2020#, File.GetLastWriteTime(local))
                     Assert.True(p.Mdi.IsDisposed)
                 End Using
             End Using

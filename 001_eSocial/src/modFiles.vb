@@ -471,7 +471,7 @@ Module modFiles
     ''
     ''--------------------------------------------------------------------------------
     ''
-    Public Function GetFreeSpace(ByVal DirName As String) As Integer
+    Public Function GetFreeSpace(ByVal DirName As String) As Long
         Dim lLen As Integer
         Dim lSectorsPerCluster As Integer
         Dim lBytesPerSector As Integer
@@ -492,7 +492,7 @@ Module modFiles
             Exit Function
         End If
 
-        GetFreeSpace = lNumberOfFreeClusters * lSectorsPerCluster * lBytesPerSector
+        GetFreeSpace = CLng(lNumberOfFreeClusters) * lSectorsPerCluster * lBytesPerSector
 
     End Function
 

@@ -211,6 +211,7 @@ Friend Class AdoNetDatabase
     End Sub
 
     Private Sub OnRowUpdated(ByVal sender As Object, ByVal e As System.Data.OleDb.OleDbRowUpdatedEventArgs)
+        If _idFieldName Is Nothing Then Return
         If e.StatementType = System.Data.StatementType.Insert Then
             Dim cmd As System.Data.Common.DbCommand = CreateCommand("SELECT @@IDENTITY")
             e.Row(_idFieldName) = CType(cmd.ExecuteScalar(), Integer)
